@@ -102,7 +102,7 @@ Public Class CfgUser
             'prendo tutti i check e i bloccanti
             Dim lstItems As IEnumerable(Of Item) = ModulesRefreshState(mlstModules)
             Return lstItems.Where(Function(objItem As Item) _
-                   objItem.Version <> Item.eItemVer.Null AndAlso _
+                   objItem.Version <> Item.eItemVer.NotFound AndAlso _
                   (objItem.Modulo = "70" OrElse (objItem.Linea <> LINEA_AUX AndAlso _
                    Not objItem.Auxil))).ToList
         End Get
@@ -207,7 +207,7 @@ Public Class CfgUser
             'mi prendo solo i moduli in update
             Dim lstItems As IEnumerable(Of Item) = ItemsUserToUpd.Where(Function(objI) _
                                                (objI.Checked AndAlso objI.Linea <> LINEA_AUX) OrElse _
-                                               (objI.Version > Item.eItemVer.Null AndAlso objI.Version < Item.eItemVer.SameOrBigger AndAlso objI.Linea = LINEA_AUX))
+                                               (objI.Version > Item.eItemVer.NotFound AndAlso objI.Version < Item.eItemVer.SameOrBigger AndAlso objI.Linea = LINEA_AUX))
 
             lstItems = ComputeToInstall(lstItems, False)
             'punto su solo i moduli scaricati o scaricabili
@@ -342,14 +342,14 @@ Public Class CfgUser
             eStatus = Status()
             Status = eGlobalState.Trial
             ' Status is switched to Trial around this filter and then restored.
-            lstBC = mlstTrial.Where(Function(o) o.Version >= Item.eItemVer.OlderMinor).ToList
+            lstBC = mlstTrial.Where(Function(o) o.Version >= Item.eItemVer.Lower).ToList
             Status = eStatus
             Return lstBC
         End Get
     End Property
     <ScriptIgnore()> Public ReadOnly Property ItemsTrialInstallable() As List(Of Item)
         Get
-            Return mlstTrial.Where(Function(o) o.Version < Item.eItemVer.OlderMinor AndAlso _
+            Return mlstTrial.Where(Function(o) o.Version < Item.eItemVer.Lower AndAlso _
                                    o.Downloadable).ToList
         End Get
     End Property
@@ -358,7 +358,7 @@ Public Class CfgUser
             ' Auxiliary trial items stay until SameOrBigger, other items only below OlderMinor.
             ' The menu module is always excluded.
             Return mlstTrial.Where(Function(o) ((o.Auxil AndAlso o.Version < Item.eItemVer.SameOrBigger) OrElse _
-                                               (Not o.Auxil AndAlso o.Version < Item.eItemVer.OlderMinor)) AndAlso _
+                                               (Not o.Auxil AndAlso o.Version < Item.eItemVer.Lower)) AndAlso _
                                                o.Modulo <> MOD_MENU).ToList
         End Get
     End Property
@@ -867,7 +867,7 @@ Public Class CfgUser
             ' Obsolete items with Major above 0 and Version above Null that the user does not own
             ' are added to the install set. The loop also clears Checked on every ModItem as a
             ' side effect.
-            If objItem.Obsolete AndAlso objItem.Major > 0 AndAlso objItem.Version > Item.eItemVer.Null Then
+            If objItem.Obsolete AndAlso objItem.Major > 0 AndAlso objItem.Version > Item.eItemVer.NotFound Then
                 Dim objTemp = New User(objItem.Modulo, objItem.Major)
                 If Not ModUser.Contains(objTemp, objComparer) Then
                     lstModNoInst.Add(objTemp)
@@ -879,7 +879,7 @@ Public Class CfgUser
     Private Function ModulesRefreshState(ByVal vlstItems As IEnumerable(Of Item), Optional ByVal vblnReinst As Boolean = False) As IEnumerable(Of Item)
         For Each objDB As Item In vlstItems
             'solo gli upgradabili vengono controllati
-            If objDB.Version <= Item.eItemVer.OlderMinor OrElse vblnReinst Then
+            If objDB.Version <= Item.eItemVer.Lower OrElse vblnReinst Then
                 objDB.State = Item.eItemState.None
                 If IO.File.Exists(objDB.InstFile) Then
                     Dim objFileInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(objDB.InstFile)
@@ -926,7 +926,7 @@ Public Class CfgUser
     End Function
     Public Function ItemsToStartFx(ByVal vlstMod As IEnumerable(Of Item)) As List(Of Item)
 
-        Return vlstMod.Where(Function(objItem As Item) objItem.Version <> Item.eItemVer.Null AndAlso _
+        Return vlstMod.Where(Function(objItem As Item) objItem.Version <> Item.eItemVer.NotFound AndAlso _
                         objItem.Linea <> LINEA_AUX AndAlso _
                        Not objItem.Auxil).ToList
     End Function
@@ -1069,7 +1069,7 @@ Public Class CfgUser
     Public Function ComputeUsFilesINI(ByVal vstrNewPath As String) As Boolean
         Dim lstItems As List(Of Item) = ModulesRefreshState(mlstModules).Where(Function(o) o.State = Item.eItemState.Installed AndAlso
                                                                                     o.PathUs.Length > 0 AndAlso
-                                                                                   o.IniType = Item.eIniType.Ini).ToList
+                                                                                   o.IniType = 1).ToList
         For Each objI In lstItems
             '[EA] fisso!
             objI.IniSetPathUs(vstrNewPath)

@@ -67,7 +67,7 @@ Public Class DravoNiaLoad
 
   End Sub
   ' Aggiunge nuovo elemento
-  Public Function SqlLoad(ByVal vstrCampo As String, ByVal vvntVal As Object, ByVal vintTipo As VariantType) As Integer
+  Public Function SqlLoad(ByVal vstrCampo As String, ByVal vvntVal As Object, Optional ByVal vintTipo As VariantType = VariantType.Empty) As Integer
     ' A name already loaded makes Collection.Add raise; use SqlChange to replace a field. Returns
     ' the new field count.
     Dim udtField As tField

@@ -1065,7 +1065,7 @@ Public Module DravoNiaObj
     ''' <returns>stringa vuota se nessun errore altrimenti messaggio di errore</returns>
     ''' <remarks></remarks>
     Public Function EcSqlExec(ByRef rconDati As OleDbConnection, _
-        ByVal vstrSql As String, ByVal vlngAff As Integer) As String
+        ByVal vstrSql As String, Optional ByVal vlngAff As Integer = 0) As String
 
         Return EcSqlExec(rconDati, vstrSql, vlngAff, DirectCast(Nothing, OleDbTransaction))
     End Function
@@ -1563,7 +1563,7 @@ Public Module DravoNiaObj
         ColumnDbAdd = ""
         ' Switch takes the first true pair, so the order matters. A String with a positive length
         ' becomes VARCHAR, and one without a length falls through to MEMO.
-        strSql += Switch(vintType = VariantType.Short, "SHORT", _
+        strSql += Interaction.Switch(vintType = VariantType.Short, "SHORT", _
             vintType = VariantType.Integer, "LONG", _
             vintType = VariantType.Single, "SINGLE", _
             vintType = VariantType.Double, "DOUBLE", _
@@ -1608,7 +1608,7 @@ L0:
         ' This uses the same type mapping as ColumnDbAdd, but never adds a NOT NULL clause.
         strSql = "ALTER TABLE [" & vstrTable & "] ALTER COLUMN [" & vstrName & "] "
         ColumnDbUpd = ""
-        strSql += Switch(vintType = VariantType.Short, "SHORT", _
+        strSql += Interaction.Switch(vintType = VariantType.Short, "SHORT", _
             vintType = VariantType.Integer, "LONG", _
             vintType = VariantType.Single, "SINGLE", _
             vintType = VariantType.Double, "DOUBLE", _

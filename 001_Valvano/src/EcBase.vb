@@ -795,7 +795,7 @@ Public Module EcBase
 		' The column type comes from gridcols. D converts with CDate; N converts with CInt, which
 		' rounds fractional text with halves going to even; anything else stays text. An empty
 		' list returns "" whatever the type.
-		Select Case DravoNiaObj.SqlField(robjConnection, strField, 0, VariantType.String)
+		Select Case DravoNiaObj.SqlField(robjConnection, strField, 0S, VariantType.String)
 			Case "D" : Return CDate(vaValue)
 			Case "N" : Return CInt(vaValue)
 			Case Else : Return CStr(vaValue)
@@ -1513,7 +1513,7 @@ TheKeyIsntInCollection:
 		' Day 0 of the next month is the last day of this one, and month 12 rolls into the next
 		' year. Year 0 means 2000, a leap year, so February gives 29.
 		rdtmLastDay = DateSerial(vintYear, vintMonth + 1, 0)
-		DaysOfMonth = Day(rdtmLastDay)
+		DaysOfMonth = DateAndTime.Day(rdtmLastDay)
 	End Function
 
 	Public Sub Delay(ByVal vsngSeconds As Single)
@@ -1541,7 +1541,7 @@ TheKeyIsntInCollection:
 		'Utilizza:
 		'Utilizzata da:
 		'*****************
-		Elapsed = Timer
+		Elapsed = DateAndTime.Timer
 		' Timer counts seconds since midnight, and one wrap is corrected: a start of 86390 with
 		' Timer at 10 gives 20. Intervals of a day or more cannot be measured, and a Single start
 		' late in the day resolves only to about 1/128 s.
@@ -1619,7 +1619,7 @@ TheKeyIsntInCollection:
 
 		' Fields that are not found keep today's values, and a string starting with a separator is
 		' not parsed at all.
-		rintDay = Day(Now)
+		rintDay = DateAndTime.Day(Now)
 		rintMonth = Month(Now)
 		rintYear = Year(Now)
 
@@ -2067,7 +2067,7 @@ TheKeyIsntInCollection:
 
 		' Switch is an ordinary function, so every culture value is read on each call. The chosen
 		' value comes back as text, e.g. glDecimalDigit gives '2', and an unknown type gives "".
-		GetUserLocaleInfo = Switch( _
+		GetUserLocaleInfo = Interaction.Switch( _
 			 vlngLocaleType = eGlobalization.glCurrencySign, ci.NumberFormat.CurrencySymbol, _
 			 vlngLocaleType = eGlobalization.glDateSep, ci.DateTimeFormat.DateSeparator, _
 			 vlngLocaleType = eGlobalization.glDecimalDigit, ci.NumberFormat.NumberDecimalDigits, _

@@ -122,7 +122,7 @@ Public Class EcCtl
                                    String.Format("SELECT COUNT(*) FROM GridCols " & _
                                                  "WHERE Grid={0} AND Visible > 0", _
                                                  DravoNiaObj.SqlFormatField(vstrGrid, VariantType.String)), _
-                                   0, VariantType.String)
+                                   0S, VariantType.String)
 
       ' Only a zero return counts as opened. Anything else shows the error with the grid name and
       ' leaves the ListView without columns.
@@ -296,7 +296,7 @@ Public Class EcCtl
       ' CARICO LISTVIEW
       '-------------------
       ' disabilito ordinamento
-      lvwGrid.Sorting = SortOrder.None
+      lvwGrid.Sorting = Windows.Forms.SortOrder.None
 
       ' se fornita, apro SQL
       If DravoNiaObj.EcForwardOnly(rec, vstrSql, vconDati, "") = 0 Then
@@ -336,7 +336,7 @@ LVLoadErr:
 
       ' CARICO LISTVIEW
       ' disabilito ordinamento
-      lvwGrid.Sorting = SortOrder.None
+      lvwGrid.Sorting = Windows.Forms.SortOrder.None
 
       ' Each element binds to the DataRow overload, so an ObjIcon column can set the icon.
       For Each m_row In datEcCombo.Rows

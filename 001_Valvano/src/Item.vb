@@ -102,8 +102,8 @@ Public Class Item : Implements INotifyPropertyChanged : Implements ICloneable
     <ScriptIgnore()> Public Property UsFiles As New List(Of UsFile)
     <ScriptIgnore()> ReadOnly Property Index As Integer
         Get
-            With CfgUser
-                Dim lstrAz As List(Of Item) = .ItemLines.Where(Function(objL) objL.Sigla = Linea).ToList
+            With CfgUser.ItemLines
+                Dim lstrAz As List(Of Item) = .Where(Function(objL) objL.Sigla = Linea).ToList
                 If lstrAz Is Nothing Then Return 0
                 If lstrAz.Count = 0 Then Return 0
                 ' Mid is 1-based, so this is the third character of the Modulo, converted
@@ -303,7 +303,7 @@ Public Class Item : Implements INotifyPropertyChanged : Implements ICloneable
     <ScriptIgnore()> ReadOnly Property StatusVisible As Boolean
         Get
             Select Case CfgUser.Status
-                Case CfgUser.eGlobalState.None, CfgUser.eGlobalState.Guide, CfgUser.eGlobalState.Keys : Return True
+                Case CfgUser.eGlobalState.Start, CfgUser.eGlobalState.Guide, CfgUser.eGlobalState.Keys : Return True
                 Case CfgUser.eGlobalState.Store
                     If State = eItemState.Installed Then Return True
             End Select
@@ -313,7 +313,7 @@ Public Class Item : Implements INotifyPropertyChanged : Implements ICloneable
     <ScriptIgnore()> ReadOnly Property StartVisible As Boolean
         Get
             Select Case CfgUser.Status
-                Case CfgUser.eGlobalState.None : Return True
+                Case CfgUser.eGlobalState.Start : Return True
                 Case CfgUser.eGlobalState.Store
                     If State = eItemState.Installed Then Return True
                 Case CfgUser.eGlobalState.Trial
@@ -349,7 +349,7 @@ Public Class Item : Implements INotifyPropertyChanged : Implements ICloneable
             If IdleState > 0 Then Return False
             ' None and Trial fall through to False, and line "99_X" never shows info.
             Select Case CfgUser.Status
-                Case CfgUser.eGlobalState.None
+                Case CfgUser.eGlobalState.Start
                 Case CfgUser.eGlobalState.Trial
                 Case Else
                     If Linea <> "99_X" Then

@@ -465,7 +465,7 @@ L0:
         If vstrFormat = "" Then
             lstrT = vstrText
         Else
-            lstrT = Support.Format(vstrText, vstrFormat)
+            lstrT = Strings.Format(vstrText, vstrFormat)
         End If
         lstrT = EcBase.NullTrim(lstrT)
         lstrT = RTrim(lstrT)

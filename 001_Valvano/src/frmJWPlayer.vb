@@ -24,7 +24,7 @@ Public Class frmJWPlayer
     '   passando una funzione di callback che verra' richiamata
     '   quando la play comincia a suonare
     '****************************************************************
-    Public Sub New(ByVal vobjPlayCallbackFx As PlayCallback)
+    Public Sub New(ByVal vobjPlayCallbackFx As modJWPlayer.PlayCallback)
         ' Chiamata richiesta da Progettazione Windows Form.
         InitializeComponent()
 
@@ -36,7 +36,7 @@ Public Class frmJWPlayer
     ''' <summary>
     ''' Nothing is allowed and means Play events are not passed on to anyone.
     ''' </summary>
-    Private mobjPlayCallbackFx As PlayCallback = Nothing
+    Private mobjPlayCallbackFx As modJWPlayer.PlayCallback = Nothing
 
     Private _PlayerHostingType As ECJWPlayer.ePlayerLibraryHostingType = ECJWPlayer.ePlayerLibraryHostingType.eSelf
     Public Property PlayerHostingType() As ECJWPlayer.ePlayerLibraryHostingType

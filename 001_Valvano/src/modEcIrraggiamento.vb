@@ -896,6 +896,6 @@ Public Module modEcIrraggiamento
     ' ' Returns True if the specified year is a leap year.
     ' ' ParamName = "vintYear" The year to be tested.
     Public Function IsLeapYear(ByVal vintYear As Integer) As Boolean
-        Return (Day(DateSerial(vintYear, 2, 29)) = CInt(29))
+        Return (DateAndTime.Day(DateSerial(vintYear, 2, 29)) = CInt(29))
     End Function
 End Module

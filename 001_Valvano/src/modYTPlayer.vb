@@ -3,7 +3,7 @@ Imports System.Diagnostics.Process
 ''' Entry points that set up and open the player window. Every visible setting is applied before the
 ''' window is shown.
 ''' </summary>
-Module modYTPlayer
+Public Module modYTPlayer
 
     Delegate Sub PlayCallback(ByVal videoID As String)
     Enum eYTPlayerShowMode

@@ -112,7 +112,7 @@ Public Class uecText
 
         ' Aggiungere il codice di inizializzazione dopo la chiamata a InitializeComponent().
 
-        If EcBase.InstalledOS() >= eWinOs.WinVista Then
+        If EcBase.InstalledOS() >= EcBase.eInstalledOS.Vista_WindowsServer2008 Then
             Me.Vista = True
         Else
             Me.Vista = False
@@ -1113,7 +1113,7 @@ Public Class uecText
                     Dim sError As String = String.Empty
                     Dim objRet As Object = Nothing
 
-                    If DravoNiaObj.EcForwardOnly(rs, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eReturnValue.RetResult_OK Then
+                    If DravoNiaObj.EcForwardOnly(rs, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eDataErr.dravoNiaNormal Then
                         Do While rs.Read
                             If Me.Text = rs(Me.mudtCbo.CfgCols(0).Field) Then
                                 objRet = rs(Me.mudtCbo.ValueMember)
@@ -1138,7 +1138,7 @@ Public Class uecText
                     Dim sError As String = String.Empty
                     Dim objRet As Object = Nothing
 
-                    If DravoNiaObj.EcForwardOnly(rsCombo, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eReturnValue.RetResult_OK Then
+                    If DravoNiaObj.EcForwardOnly(rsCombo, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eDataErr.dravoNiaNormal Then
                         Dim rsConf As System.Data.Common.DbDataReader = Nothing
                         Dim sError2 As String = String.Empty
                         Dim strCol As String = String.Empty
@@ -1147,7 +1147,7 @@ Public Class uecText
                                                 "WHERE Grid='" & Replace(Me.mudtCbo.Grid, "'", "''") & "' " & _
                                                 "ORDER BY [Order]", _
                                                 Me.mudtCbo.ConConf, _
-                                                sError2) = eReturnValue.RetResult_OK Then
+                                                sError2) = eDataErr.dravoNiaNormal Then
                             ' Only the first configuration row is read.
                             rsConf.Read()
                             strCol = rsConf("Field")
@@ -1208,7 +1208,7 @@ Public Class uecText
                 'only one dataProvide
                 If DravoNiaObj.EcForwardOnly(rsConf, "SELECT * FROM GridCols " & _
                 "WHERE Grid='" & Replace(Me.mudtCbo.Grid, "'", "''") & "' " & _
-                "ORDER BY [Order]", Me.mudtCbo.ConConf, sError) = eReturnValue.RetResult_OK Then
+                "ORDER BY [Order]", Me.mudtCbo.ConConf, sError) = eDataErr.dravoNiaNormal Then
 
                     If rsConf.Read() Then
                         'Stesso codice della getObjectValue ma in set
@@ -1245,7 +1245,7 @@ Public Class uecText
 
                         sError = ""
                         ' When the query finds no row or fails, the text is cleared.
-                        If DravoNiaObj.EcForwardOnly(rs, sFrom, Me.mudtCbo.ConDati, sError) = eReturnValue.RetResult_OK Then
+                        If DravoNiaObj.EcForwardOnly(rs, sFrom, Me.mudtCbo.ConDati, sError) = eDataErr.dravoNiaNormal Then
                             If rs.Read Then
                                 Me.Text = rs(rsConf("Field").ToString)
                             Else
@@ -1652,7 +1652,7 @@ Public Class uecText
             Dim strErr As String = String.Empty
             Dim Sql As String = vstrSql
             Dim bound As tBound
-            If DravoNiaObj.EcForwardOnly(rs, Sql, Me.mudtCbo.ConDati, strErr) = eReturnValue.RetResult_OK Then
+            If DravoNiaObj.EcForwardOnly(rs, Sql, Me.mudtCbo.ConDati, strErr) = eDataErr.dravoNiaNormal Then
                 rs.Read()
                 For Each bound In Me.mudtCbo.Bound
                     bound.Ctrl.Text = rs(bound.ColName)
@@ -1775,7 +1775,7 @@ Public Class uecText
 
                         Dim Track As Object = GetObjValue(Me.mudtCbo.DatList, "Item", NextItem)
 
-                        Call clsEcCtl.LVAddRow(Me.mlvwCombo, Track, "", "x", 0, "\")
+                        Call clsEcCtl.LVAddRow(Me.mlvwCombo, Track, "", "x", 0S, "\")
 
                     Next
 
@@ -1800,7 +1800,7 @@ Public Class uecText
             Else
                 ' With a data connection the rows come from ComboSql, and only the prefix search
                 ' on the displayed text picks the starting row.
-                Call clsEcCtl.LVLoad(Me.mlvwCombo, Me.mudtCbo.Sql, Me.mudtCbo.ConDati, "", "x", 0, "\")
+                Call clsEcCtl.LVLoad(Me.mlvwCombo, Me.mudtCbo.Sql, Me.mudtCbo.ConDati, "", "x", 0S, "\")
                 If Me.mlvwCombo.Items.Count > 0 _
                 AndAlso (Not IsNothing(Me.mlvwCombo.FindItemWithText(Me.mctlDisplay.Text, False, 0, True))) Then
 

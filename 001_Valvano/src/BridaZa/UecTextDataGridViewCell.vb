@@ -174,7 +174,7 @@ Namespace BridaZa
                     Case comboInitType.ComboDBCFG
                         ' The grid name and the configuration connection choose the combo columns.
                         ' The table query supplies the rows.
-                        mobjUecTextControl.ComboInit(mstrGrid, mobjCFGConnection, "select * from " & mstrTabella & " " & mstrWhereComboInit, 8, mobjConnection, mstrValueMember)
+                        mobjUecTextControl.ComboInit(mstrGrid, mobjCFGConnection, "select * from " & mstrTabella & " " & mstrWhereComboInit, 8S, mobjConnection, mstrValueMember)
 
                 End Select
 
@@ -258,7 +258,7 @@ Namespace BridaZa
                 End If
 
                 If strCmd.Length > 0 Then
-                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.NoError Then
+                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
                         Do While objDR.Read
                             ' The first row whose ValueMember equals the value supplies the text
                             ' of the first combo column.
@@ -290,13 +290,13 @@ Namespace BridaZa
                 End If
 
                 If strCmd.Length > 0 Then
-                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.NoError Then
+                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
                         Dim objCFGDR As DbDataReader = Nothing
                         Dim strCFGError As String = String.Empty
                         Dim strDBDicField As String = String.Empty
                         ' Quotes in the grid name are doubled, so the name stays inside the SQL
                         ' string literal.
-                        If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.NoError Then
+                        If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.dravoNiaNormal Then
                             objCFGDR.Read()
                             strDBDicField = objCFGDR("Field")
                             ' Appending "" turns a DBNull Alias into an empty string before the
@@ -608,7 +608,7 @@ Namespace BridaZa
                                     End If
 
                                     If strCmd.Length > 0 Then
-                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.NoError Then
+                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
                                             Do While objDR.Read
                                                 If value = objDR.Item(Me.ValueMember) AndAlso mlstCols IsNot Nothing AndAlso mlstCols.Count > 0 Then
                                                     objValueToShow = objDR.Item(CType(mlstCols(0), EcCtl.tCols).Field)
@@ -639,14 +639,14 @@ Namespace BridaZa
                                     End If
 
                                     If strCmd.Length > 0 Then
-                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.NoError Then
+                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
                                             Dim objCFGDR As DbDataReader = Nothing
                                             Dim strCFGError As String = String.Empty
                                             Dim strDBDicField As String = String.Empty
                                             ' The display column is the Field of the first
                                             ' GridCols row for this grid, in Order sequence. A
                                             ' non-empty Alias replaces it.
-                                            If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.NoError Then
+                                            If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.dravoNiaNormal Then
                                                 objCFGDR.Read()
                                                 strDBDicField = objCFGDR("Field")
                                                 If objCFGDR("Alias") & "" <> "" Then
@@ -840,7 +840,7 @@ Namespace BridaZa
                     End If
 
                     If strCmd.Length > 0 Then
-                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.NoError Then
+                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
                             objDR.Read()
                             objValueType = objDR.Item(Me.ValueMember).GetType()
                         Else
@@ -868,7 +868,7 @@ Namespace BridaZa
                     End If
 
                     If strCmd.Length > 0 Then
-                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.NoError Then
+                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
                             objDR.Read()
                             objValueType = objDR.Item(Me.ValueMember).GetType()
                         Else
