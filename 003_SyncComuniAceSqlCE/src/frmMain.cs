@@ -304,7 +304,7 @@ namespace SyncComuniAceSqlCE
 			
 			// A return value other than DATA_CONNERR is taken as an open connection; cmdCopy stays
 			// disabled on this path, so no copy can start without a source.
-			if (DravoNiaObj.EcDatabase(ref mobjSourceCnn, "Microsoft.ACE.OLEDB.12.0", pathSource, "", "<DB_PASSWORD>", ref mstrErr) ==  DravoNiaObj.eDataErr.DATA_CONNERR) {
+			if (DravoNiaObj.EcDatabase(ref mobjSourceCnn, "Microsoft.ACE.OLEDB.12.0", pathSource, "", "<DB_PASSWORD>", ref mstrErr) ==  DravoNiaObj.eDataErr.dravoNiaError) {
 				Interaction.MsgBox("Errore apertura archivio sorgente: " + mstrErr, Constants.vbOKOnly, null);
 				lblStatus.Text = "Errore apertura archivio sorgente";
 				txtSource.Select();
@@ -316,13 +316,13 @@ namespace SyncComuniAceSqlCE
 			// DATA_EOF means the query returned no rows; only the default branch enables cmdCopy.
 			switch ((int)db_ret) {
                 //errore
-                case (int)DravoNiaObj.eDataErr.DATA_CONNERR:
+                case (int)DravoNiaObj.eDataErr.dravoNiaError:
                     Interaction.MsgBox("Errore lettura archivio sorgente: " + mstrErr, Constants.vbOKOnly, null);
 				    lblStatus.Text = "Errore lettura archivio sorgente";
 				    txtSource.Select();
 				    break;
                 //nessun campo
-                case (int)DravoNiaObj.eDataErr.DATA_EOF:
+                case (int)DravoNiaObj.eDataErr.dravoNiaEmpty:
                     lblStatus.Text = "Nessun dato presente nell'archivio sorgente";
 				    txtSource.Select();
 				    break;
@@ -420,7 +420,7 @@ namespace SyncComuniAceSqlCE
 			// With nothing checked, the destination is never opened and only the status text
 			// changes.
 			if (lstComuni.CheckedItems.Count > 0) {
-				if (DravoNiaObj.EcDatabase(ref objDestCnn, "Microsoft.SQLSERVER.CE.OLEDB.4.0", txtDest.Text, "", "<DB_PASSWORD>", ref mstrErr) ==  DravoNiaObj.eDataErr.DATA_CONNERR) {
+				if (DravoNiaObj.EcDatabase(ref objDestCnn, "Microsoft.SQLSERVER.CE.OLEDB.4.0", txtDest.Text, "", "<DB_PASSWORD>", ref mstrErr) ==  DravoNiaObj.eDataErr.dravoNiaError) {
 					Interaction.MsgBox("Errore apertura archivio destinazione: " + mstrErr, Constants.vbOKOnly, null);
 					lblStatus.Text = "Errore apertura archivio destinazione";
 					txtDest.Select();
