@@ -1157,7 +1157,7 @@ Public Class CfgUser
     End Function
     Private Shared Function IniGetParam(ByVal vstrItem As String, Optional ByVal vstrDefault As String = "") As String
 
-        Return EcSystem.RemoveSlash(EcSystem.IniGet("Ec-Menu", "PERCORSI", vstrItem, vstrDefault))
+        Return EcSystem.RemoveSlash(EcSystem.IniGet(EcSystem.GetCommonProgramFilesX86Folder & "\Valvano\Ec-Menu", "PERCORSI", vstrItem, vstrDefault))
 
     End Function
 

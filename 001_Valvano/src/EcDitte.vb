@@ -16,18 +16,18 @@ Public Module EcDitte
     Private Declare Function ApriArchivi Lib "EcArch20.dll" (ByVal eUtente As Integer) As Integer
     Private Declare Function ChiudiArchivi Lib "EcArch20.dll" (ByVal eUtente As Integer) As Integer
     Private Declare Function SetFlatStyle Lib "EcArch20.dll" (ByRef FlatStyle As Integer) As Integer
-    Private Declare Function StampaDBArchEx Lib "EcArch20.dll" (ByVal ParentWinHandle As Integer, ByVal Title As String, ByVal eUtente As Integer, ByVal UsaFiltroDitta As Integer, ByVal Archivi As Object) As Integer
+    Private Declare Function StampaDBArchEx Lib "EcArch20.dll" (ByVal ParentWinHandle As Integer, ByVal Title As String, ByVal eUtente As Integer, ByVal UsaFiltroDitta As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByVal Archivi As Object) As Integer
     ''' <summary>
     ''' The four arrays are ByRef Object so the library can return arrays through them.
     ''' </summary>
-    Private Declare Function SelezioneSQL Lib "EcArch20.dll" (ByVal hWndOwner As Integer, ByVal lngPrecCode As Integer, ByVal eArchivio As Integer, ByVal eUtente As Integer, ByVal blnMultiSel As Integer, ByRef GrupCaptions As Object, ByRef GrupDati As Object, ByRef ItemCaptions As Object, ByRef ItemDati As Object, ByVal strSQLWhereG As String, ByVal strSQLOrderG As String, ByVal strSQLWhereI As String, ByVal strSQLOrderI As String) As Integer
+    Private Declare Function SelezioneSQL Lib "EcArch20.dll" (ByVal hWndOwner As Integer, ByVal lngPrecCode As Integer, ByVal eArchivio As Integer, ByVal eUtente As Integer, ByVal blnMultiSel As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef GrupCaptions As Object, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef GrupDati As Object, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef ItemCaptions As Object, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef ItemDati As Object, ByVal strSQLWhereG As String, ByVal strSQLOrderG As String, ByVal strSQLWhereI As String, ByVal strSQLOrderI As String) As Integer
     Private Declare Function CompattaDBArch Lib "EcArch20.dll" (ByVal eArchivio As Integer, ByVal eUtente As Integer, ByVal PercorsoArch As String) As Integer
     Private Declare Function ControllaDitte Lib "EcArch20.dll" (ByVal eUtente As Integer) As Integer
     Private Declare Function GetArchPath Lib "EcArch20.dll" (ByVal eUtente As Integer, ByRef PercorsoArch As String) As Integer
     Private Declare Function GetArchVersion Lib "EcArch20.dll" (ByVal eUtente As Integer, ByVal eArchivio As Integer, ByRef Version As String) As Integer
     Private Declare Function ApriArchivio Lib "EcArch20.dll" (ByVal eArchivio As Integer, ByVal eUtente As Integer) As Integer
     Private Declare Function ChiudiArchivio Lib "EcArch20.dll" (ByVal eArchivio As Integer, ByVal eUtente As Integer) As Integer
-    Private Declare Function arcRec Lib "EcArch20.dll" Alias "LeggoRec" (ByVal eArchivio As Integer, ByVal eTabella As Integer, ByVal eUtente As Integer, ByVal Chiave As Integer, ByRef Captions As Object, ByRef Dati As Object) As Integer
+    Private Declare Function arcRec Lib "EcArch20.dll" Alias "LeggoRec" (ByVal eArchivio As Integer, ByVal eTabella As Integer, ByVal eUtente As Integer, ByVal Chiave As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef Captions As Object, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef Dati As Object) As Integer
     Private Declare Function arcFilterTbl Lib "EcArch20.dll" Alias "FiltraTbl" (ByVal eArchivio As Integer, ByVal eTabella As Integer, ByVal eUtente As Integer, ByVal strFilter As String, ByVal strOrder As String) As Integer
     Private Declare Function arcMoveRec Lib "EcArch20.dll" Alias "MuoviRec" (ByVal eArchivio As Integer, ByVal eTabella As Integer, ByVal eUtente As Integer, ByVal eOffset As Integer) As Integer
     Private Declare Function arcUpd Lib "EcArch20.dll" Alias "Modifica" (ByVal hWndOwner As Integer, ByVal eArchivio As Integer) As Integer

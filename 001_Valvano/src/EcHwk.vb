@@ -271,7 +271,7 @@ Public Module EcHwk
 		Dim out2 As String = ""
 		Dim out3 As String = ""
 		Dim out4 As String = ""
-		Hwk(vstrOp, vstrNome, "", "", "", out1, out2, out3, out4, True)
+		Return Hwk(vstrOp, vstrNome, "", "", "", out1, out2, out3, out4, True) >= 0
 	End Function
 
 	''' <summary>
