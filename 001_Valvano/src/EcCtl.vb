@@ -65,7 +65,7 @@ Public Class EcCtl
           i = i + 1
           lvwGrid.Columns.Add("_" & vstrName, "...", 0)
           ' The year comes first so that text order follows the calendar date.
-          lvwGrid.Columns(i).Tag = "Tyyyy-MM-dd hh:mm:ss"
+          lvwGrid.Columns(i).Tag = "Tyyyy-MM-dd HH:mm:ss"
       End Select
 
     End Sub
@@ -568,11 +568,11 @@ LVFmtColErr:
         ' Further parts are joined with vstrSep, skipping "_" columns, until vintKeys parts are
         ' in. ListView accepts the same Name on several items, so uniqueness depends on the key
         ' columns chosen.
-        If lintKeys > vintKeys Then Exit For
+        If lintKeys >= vintKeys Then Exit For
         ' se e' colonna data salto la riga
         If Left(lviRiga.ListView.Columns(i + 1).Name, 1) <> "_" Then
           LVRowKey = LVRowKey & vstrSep & _
-                     lviRiga.SubItems(i).Text
+                     lviRiga.SubItems(i + 1).Text
           ' salvo nuovo numero di chiavi
           lintKeys = lintKeys + 1
         End If

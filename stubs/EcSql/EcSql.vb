@@ -11,7 +11,17 @@
 '   a failure: "ERROR: " and the message (exit code 1).
 Module EcSql
 
+    ' DravoNiaObj starts this program as <startup folder>\EcSql.exe. Under Mono (MONO_IOMAP=all)
+    ' that path still finds the file, but the folder above becomes the application base, so the
+    ' assemblies beside this file are loaded from here.
     Function Main(ByVal args() As String) As Integer
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve,
+            Function(sender, e) Reflection.Assembly.LoadFrom(Path.Combine(
+                Path.GetDirectoryName(GetType(EcSql).Assembly.Location.Replace("\"c, "/"c)), New Reflection.AssemblyName(e.Name).Name & ".dll"))
+        Return Run(args)
+    End Function
+
+    Private Function Run(ByVal args() As String) As Integer
         Try
             Dim strFile As String = args(0)
             Dim strSql As String = args(1).Replace("%DBL_QTS%", """")
