@@ -122,7 +122,7 @@ Public Class EcCtl
                                    String.Format("SELECT COUNT(*) FROM GridCols " & _
                                                  "WHERE Grid={0} AND Visible > 0", _
                                                  DravoNiaObj.SqlFormatField(vstrGrid, VariantType.String)), _
-                                   0S, VariantType.String)
+                                   0S, VariantType.Integer)
 
       ' Only a zero return counts as opened. Anything else shows the error with the grid name and
       ' leaves the ListView without columns.
