@@ -65,7 +65,7 @@ Public Class EcCtl
           i = i + 1
           lvwGrid.Columns.Add("_" & vstrName, "...", 0)
           ' The year comes first so that text order follows the calendar date.
-          lvwGrid.Columns(i).Tag = "Tyyyy-MM-dd hh:mm:ss"
+          lvwGrid.Columns(i).Tag = "Tyyyy-MM-dd HH:mm:ss"
       End Select
 
     End Sub
@@ -122,7 +122,7 @@ Public Class EcCtl
                                    String.Format("SELECT COUNT(*) FROM GridCols " & _
                                                  "WHERE Grid={0} AND Visible > 0", _
                                                  DravoNiaObj.SqlFormatField(vstrGrid, VariantType.String)), _
-                                   0S, VariantType.String)
+                                   0S, VariantType.Integer)
 
       ' Only a zero return counts as opened. Anything else shows the error with the grid name and
       ' leaves the ListView without columns.
@@ -568,11 +568,11 @@ LVFmtColErr:
         ' Further parts are joined with vstrSep, skipping "_" columns, until vintKeys parts are
         ' in. ListView accepts the same Name on several items, so uniqueness depends on the key
         ' columns chosen.
-        If lintKeys > vintKeys Then Exit For
+        If lintKeys >= vintKeys Then Exit For
         ' se e' colonna data salto la riga
         If Left(lviRiga.ListView.Columns(i + 1).Name, 1) <> "_" Then
           LVRowKey = LVRowKey & vstrSep & _
-                     lviRiga.SubItems(i).Text
+                     lviRiga.SubItems(i + 1).Text
           ' salvo nuovo numero di chiavi
           lintKeys = lintKeys + 1
         End If
