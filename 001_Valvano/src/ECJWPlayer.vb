@@ -328,7 +328,6 @@ Public Class ECJWPlayer
             mdtInitStart = Now
             mobjEventsTimer = New Timer
             mobjEventsTimer.Interval = 250
-            AddHandler mobjEventsTimer.Tick, AddressOf mobjTimer_Tick
             mobjEventsTimer.Enabled = True
         End If
 

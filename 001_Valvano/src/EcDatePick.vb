@@ -146,6 +146,7 @@ Public Class EcDatePick
         Set(ByVal Value As Boolean)
             mblnShowChk = Value
             chkValid.Visible = Value
+            dtmDate.Enabled = Not Value OrElse chkValid.Checked
         End Set
     End Property
 #End Region

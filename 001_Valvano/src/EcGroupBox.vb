@@ -44,6 +44,7 @@ Public Class EcGroupBox
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         MyBase.OnPaint(e)
+        If Not mblnShowCollapseBtn Then Exit Sub
         If mblnPiu = True Then
             e.Graphics.DrawImage(My.Resources.Piu, mrectClick)
         Else
@@ -52,7 +53,7 @@ Public Class EcGroupBox
     End Sub
 
     Protected Overrides Sub OnMouseClick(ByVal e As System.Windows.Forms.MouseEventArgs)
-        If mrectClick.Contains(e.X, e.Y) Then
+        If mblnShowCollapseBtn AndAlso mrectClick.Contains(e.X, e.Y) Then
             mblnPiu = Not mblnPiu
             If mblnPiu = True Then
                 ' Kept so unfolding restores the height the box had when folded.

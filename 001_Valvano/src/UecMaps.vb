@@ -739,6 +739,14 @@ Public Class UecMaps
     End Property
     Private Shared mEcProxy As System.Net.IWebProxy = Nothing
     ''' <summary>
+    ''' Indirizzo del servizio delle mappe statiche: Ec-Menu [Options] StaticMapUrl
+    ''' </summary>
+    Private Shared ReadOnly Property StaticMapUrl() As String
+        Get
+            Return EcSystem.IniGet(ProxyManager.INI_FILE, ProxyManager.INI_OPTS, "StaticMapUrl", "https://maps.googleapis.com/maps/api/staticmap")
+        End Get
+    End Property
+    ''' <summary>
     ''' Dimensione massima, in pixel, della mappa statica consentita da un provider
     ''' Se la modalità non è utilizzata restituisce Size.Empty
     ''' </summary>
@@ -898,7 +906,7 @@ Public Class UecMaps
                     Case eMapType.eRoadmap Or eMapType.eTerrain
                 End Select
 
-                strUrl = String.Format("https://maps.googleapis.com/maps/api/staticmap?maptype={0}", strType) & _
+                strUrl = String.Format("{0}?maptype={1}", StaticMapUrl, strType) & _
                         String.Format("&center={0},{1}", Coordinate.DoubletoString(vCoord.Latitude), Coordinate.DoubletoString(vCoord.Longitude)) & _
                         String.Format("&zoom={0}&size={1}x{2}&scale={3}&format={4}", vintZoom, vData.PixelSize.Width, vData.PixelSize.Height, _
                                       vData.ScaleValue, strFormato)
@@ -1032,7 +1040,7 @@ Public Class UecMaps
                 ' The area is sent as two corners, NE first, separated by "|". Example:
                 ' visible=45.000000,10.000000|44.000000,9.000000. No centre or zoom is sent, so
                 ' the provider picks them to fit the area.
-                strUrl = String.Format("https://maps.googleapis.com/maps/api/staticmap?maptype={0}", strType) & _
+                strUrl = String.Format("{0}?maptype={1}", StaticMapUrl, strType) & _
                         String.Format("&visible={0},{1}|", Coordinate.DoubletoString(vBounds.NE.Latitude), Coordinate.DoubletoString(vBounds.NE.Longitude)) & _
                         String.Format("{0},{1}", Coordinate.DoubletoString(vBounds.SO.Latitude), Coordinate.DoubletoString(vBounds.SO.Longitude))
                 strUrl &= String.Format("&size={0}x{1}&scale={2}&format={3}", vData.PixelSize.Width, vData.PixelSize.Height, _
@@ -1247,7 +1255,7 @@ Public Class UecMaps
             'converte da base64 a base64-url
             hash = hash.Replace("+", "-").Replace("/", "_")
             'restituisce l'url completa della firma 
-            Return uri.Scheme & "://" & uri.Host & uri.LocalPath & uri.Query & "&signature=" & hash
+            Return uri.Scheme & "://" & uri.Authority & uri.LocalPath & uri.Query & "&signature=" & hash
 
         Catch ex As Exception
         End Try
@@ -1474,7 +1482,7 @@ Public Class UecMaps
             Dim mdblCoord As Double
             ' On a failed parse TryParse leaves 0, so unparsable text yields 0. Parsing uses the
             ' invariant culture, so a string with a comma decimal such as "45,5" also yields 0.
-            Double.TryParse(vstrCoord, NumberStyles.AllowDecimalPoint, CultureInfo.InvariantCulture, mdblCoord)
+            Double.TryParse(vstrCoord, NumberStyles.AllowDecimalPoint Or NumberStyles.AllowLeadingSign, CultureInfo.InvariantCulture, mdblCoord)
             Return mdblCoord
         End Function
 
@@ -1783,7 +1791,7 @@ Public Class UecMaps
     ''' <param name="vAuthData"></param>
     ''' <remarks></remarks>
     Public Sub MapAPILoad(ByVal vAuthData As MapsAuthData)
-        If vAuthData Is Nothing OrElse vAuthData.APIkey Is Nothing OrElse mAuthData.ClientID Is Nothing Then Throw New ArgumentNullException
+        If vAuthData Is Nothing OrElse vAuthData.APIkey Is Nothing OrElse vAuthData.ClientID Is Nothing Then Throw New ArgumentNullException
         mAuthData = vAuthData
         ' Keeps script error dialogs from the page from showing to the user.
         WebB.ScriptErrorsSuppressed = True

@@ -57,6 +57,7 @@ Public Module modYTPlayer
         objfrmYTPlayer.VideoID = videoID
         objfrmYTPlayer.IsPlaylist = isPlaylist
         objfrmYTPlayer.Autostart = vblnAutostart
+        objfrmYTPlayer.LocalWebServerPort = localWebServerPort
         objfrmYTPlayer.Width = vintWidth
         objfrmYTPlayer.Height = vintHeight
         ' CenterScreen takes effect when the window is first shown, using the width and height set
