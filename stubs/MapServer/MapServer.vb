@@ -46,44 +46,49 @@ Public Class Server
                 c.ReceiveTimeout = 10000
                 Dim s As NetworkStream = c.GetStream()
                 Dim r As New StreamReader(s, Text.Encoding.ASCII)
-                Dim strLine As String = r.ReadLine()
-                If strLine Is Nothing Then Exit Sub
-                Dim strAuth As String = ""
                 Do
-                    Dim h As String = r.ReadLine()
-                    If String.IsNullOrEmpty(h) Then Exit Do
-                    If h.StartsWith("Proxy-Authorization:", StringComparison.OrdinalIgnoreCase) Then strAuth = h.Substring(20).Trim()
+                    Dim strLine As String = r.ReadLine()
+                    If String.IsNullOrEmpty(strLine) Then Exit Do
+                    Dim strAuth As String = ""
+                    Do
+                        Dim h As String = r.ReadLine()
+                        If String.IsNullOrEmpty(h) Then Exit Do
+                        If h.StartsWith("Proxy-Authorization:", StringComparison.OrdinalIgnoreCase) Then strAuth = h.Substring(20).Trim()
+                    Loop
+                    SyncLock Requests
+                        Requests.Add(strLine)
+                    End SyncLock
+                    Handle(s, strLine.Split(" "c)(1), strAuth)
                 Loop
-                SyncLock Requests
-                    Requests.Add(strLine)
-                End SyncLock
-                Dim strTarget As String = strLine.Split(" "c)(1)
-                If strTarget.StartsWith("http://", StringComparison.OrdinalIgnoreCase) Then
-                    If mLogin.Length > 0 AndAlso strAuth <> "Basic " & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(mLogin & ":" & mPassword)) Then
-                        Answer(s, "407 Proxy Authentication Required", "text/plain", Text.Encoding.ASCII.GetBytes("Proxy authentication required"), "Proxy-Authenticate: Basic realm=""MapServer""")
-                        Exit Sub
-                    End If
-                    strTarget = New Uri(strTarget).PathAndQuery
-                    If Not strTarget.Split("?"c)(0).EndsWith("/staticmap") Then
-                        Answer(s, "200 OK", "text/plain", Text.Encoding.ASCII.GetBytes("OK"))
-                        Exit Sub
-                    End If
-                End If
-                Dim q As Specialized.NameValueCollection = Web.HttpUtility.ParseQueryString(If(strTarget.Contains("?"), strTarget.Substring(strTarget.IndexOf("?"c) + 1), ""))
-                Dim bytImg As Byte() = DrawMap(q)
-                If Not strTarget.Split("?"c)(0).EndsWith("/staticmap") OrElse bytImg Is Nothing Then
-                    Answer(s, "400 Bad Request", "text/plain", Text.Encoding.ASCII.GetBytes("Bad request"))
-                Else
-                    Answer(s, "200 OK", If(q("format") IsNot Nothing AndAlso q("format").StartsWith("jpg"), "image/jpeg", "image/png"), bytImg)
-                End If
             End Using
         Catch ex As Exception
         End Try
     End Sub
 
+    Private Sub Handle(ByVal s As Stream, ByVal strTarget As String, ByVal strAuth As String)
+        If strTarget.StartsWith("http://", StringComparison.OrdinalIgnoreCase) Then
+            If mLogin.Length > 0 AndAlso strAuth <> "Basic " & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(mLogin & ":" & mPassword)) Then
+                Answer(s, "407 Proxy Authentication Required", "text/plain", Text.Encoding.ASCII.GetBytes("Proxy authentication required"), "Proxy-Authenticate: Basic realm=""MapServer""")
+                Return
+            End If
+            strTarget = New Uri(strTarget).PathAndQuery
+            If Not strTarget.Split("?"c)(0).EndsWith("/staticmap") Then
+                Answer(s, "200 OK", "text/plain", Text.Encoding.ASCII.GetBytes("OK"))
+                Return
+            End If
+        End If
+        Dim q As Specialized.NameValueCollection = Web.HttpUtility.ParseQueryString(If(strTarget.Contains("?"), strTarget.Substring(strTarget.IndexOf("?"c) + 1), ""))
+        Dim bytImg As Byte() = DrawMap(q)
+        If Not strTarget.Split("?"c)(0).EndsWith("/staticmap") OrElse bytImg Is Nothing Then
+            Answer(s, "400 Bad Request", "text/plain", Text.Encoding.ASCII.GetBytes("Bad request"))
+        Else
+            Answer(s, "200 OK", If(q("format") IsNot Nothing AndAlso q("format").StartsWith("jpg"), "image/jpeg", "image/png"), bytImg)
+        End If
+    End Sub
+
     Private Shared Sub Answer(ByVal s As Stream, ByVal strStatus As String, ByVal strType As String, ByVal bytBody As Byte(), Optional ByVal strHeader As String = "")
         Dim strHead As String = "HTTP/1.1 " & strStatus & vbCrLf & "Content-Type: " & strType & vbCrLf & _
-            "Content-Length: " & bytBody.Length & vbCrLf & If(strHeader.Length > 0, strHeader & vbCrLf, "") & "Connection: close" & vbCrLf & vbCrLf
+            "Content-Length: " & bytBody.Length & vbCrLf & If(strHeader.Length > 0, strHeader & vbCrLf, "") & vbCrLf
         Dim bytHead As Byte() = Text.Encoding.ASCII.GetBytes(strHead)
         s.Write(bytHead, 0, bytHead.Length)
         s.Write(bytBody, 0, bytBody.Length)
