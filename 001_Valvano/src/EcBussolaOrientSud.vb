@@ -45,7 +45,7 @@ Public Class EcBussolaOrientSud
             ' Each band is 15 degrees wide and picks the picture nearest to 270 minus the angle
             ' for positive values, or 270 plus the angle for negative ones, wrapped at 360. For
             ' example, +30 gives bussola240 and -30 gives bussola300.
-            Select Case mdblGamma
+            Select Case Math.Round(mdblGamma)
                 Case 0 To 5
                     mobjBmp = My.Resources.Bussola270
                 Case 6 To 20

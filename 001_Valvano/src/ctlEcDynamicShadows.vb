@@ -1149,6 +1149,7 @@ Public Class ctlEcDynamicShadows
         End If
 
         rField = value
+        NotifyPropertyChanged(propertyName)
         Return True
     End Function
 

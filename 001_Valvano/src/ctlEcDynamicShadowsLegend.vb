@@ -181,6 +181,7 @@ Public Class ctlEcDynamicShadowsLegend
             Return False
         End If
         rField = value
+        NotifyPropertyChanged(propertyName)
         Return True
     End Function
 

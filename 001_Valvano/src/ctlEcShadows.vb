@@ -128,6 +128,7 @@ Public Class ctlEcShadows
         Dim objBMP As New Bitmap(picGraph.Width, picGraph.Height)
         Dim objRTF As New EcRTF()
         Dim objGraph As Graphics = Graphics.FromImage(objBMP)
+        objBMP.SetResolution(objGraph.DpiX, objGraph.DpiY)
         objGraph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         mszLabel = objGraph.MeasureString("-000°", objFont)
         ' The textboxes are child controls and are not painted into objBMP. placeTextBoxes still
@@ -541,10 +542,7 @@ Public Class ctlEcShadows
                         vobjGraph.DrawLine(objPen, SysPnt2PicPnt(vteCrdOriz(intIdx - 1).Pnt), SysPnt2PicPnt(vteCrdOriz(intIdx).Pnt))
 
 
-                        ' The hour number comes from how many lines have already been labelled,
-                        ' not from vsngW. It relies on the lines being drawn in order from -8 to
-                        ' 8, with intcount reset in drawGraph.
-                        Dim strLbl As String = String.Format("h:{0}", intcount + step_on)
+                        Dim strLbl As String = String.Format("h:{0}", 12 + vsngW / csngStepW)
 
                         Dim objFontNSEO As New Font(Me.Font.Name, 2.5, FontStyle.Regular)
                         Dim objSzhr As SizeF = vobjGraph.MeasureString(strLbl, objFontNSEO)
@@ -721,7 +719,7 @@ Public Class ctlEcShadows
                 Dim intSel As Integer = 0
                 Dim strTip As String = ""
                 ' Outside this range the tooltip is cleared and the selection is reset to -1.
-                If -130 <= mpointLast.X AndAlso mpointLast.X <= 130 AndAlso 0 <= mpointLast.Y AndAlso mpointLast.Y <= 90 Then
+                If msngX0 <= mpointLast.X AndAlso mpointLast.X <= msngX1 AndAlso 0 <= mpointLast.Y AndAlso mpointLast.Y <= 90 Then
                     ' On a hit intSel is incremented one step past the match, hence intSel - 1
                     ' below.
                     Do

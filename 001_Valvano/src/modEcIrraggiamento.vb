@@ -122,10 +122,10 @@ Public Module modEcIrraggiamento
 
             If sng_V = 0 Then
                 sngWp1 = CSng(90)
-                sngWp2 = sngWp1 + CSng(180)
+                sngWp2 = sngWp1 - CSng(180)
             Else
-                sngWp1 = Rad_to_Deg(CSng(System.Math.Atan(sng_U / sng_V)))
-                sngWp2 = sngWp1 + CSng(180)
+                sngWp1 = Rad_to_Deg(CSng(System.Math.Atan(-sng_U / sng_V)))
+                sngWp2 = sngWp1 + CSng(IIf(sngWp1 > 0, -180, 180))
             End If
         ElseIf sng_T = sng_U Then
             'Irraggiamento solare nullo

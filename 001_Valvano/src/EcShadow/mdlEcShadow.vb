@@ -309,6 +309,7 @@ Module mdlEcShadow
         ' The sign is carried only by the degrees, and the minutes are non-negative and rounded.
         ' For example, −12.25 gives −12 and 15.
         rintMins = (Abs(vsngAngle) - Abs(rintDeg)) * 60
+        If rintMins = 60 Then rintDeg += CInt(IIf(vsngAngle < 0, -1, 1)) : rintMins = 0
         '-----------------------------------------------------------------
     End Sub
 
@@ -502,9 +503,11 @@ Module mdlEcShadow
                 ' 6.5 gives "06:30". The times are solar, not clock time.
                 lintOre = Int(HourAngleToTime(lsngW))
                 lintMinuti = (HourAngleToTime(lsngW) - lintOre) * 60
+                If lintMinuti = 60 Then lintOre += 1 : lintMinuti = 0
                 lstrAlba = String.Format("{0:00}:{1:00}", lintOre, lintMinuti)
                 lintOre = Int(HourAngleToTime(-lsngW))
                 lintMinuti = (HourAngleToTime(-lsngW) - lintOre) * 60
+                If lintMinuti = 60 Then lintOre += 1 : lintMinuti = 0
                 lstrTramonto = String.Format("{0:00}:{1:00}", lintOre, lintMinuti)
         End Select
         '------------------------------------------------------------------------------

@@ -622,8 +622,7 @@ Namespace Stratigrafia
 					Case Else
 						Dim dblS As Double = EcBase.Sng2Dbl(vlstStrati(i).Spessore / 1000)
 						Dim dblLambda As Double = CalcLambda(vlstStrati(i), veTpCalc, vblnUseCoeffCorrCond)
-						If (dblLambda <> 0) Then dblResInterc = dblS / dblLambda
-						dblRes += dblResInterc
+						If (dblLambda <> 0) Then dblRes += dblS / dblLambda
 
 				End Select
 
@@ -1199,8 +1198,7 @@ Namespace Stratigrafia
                     Case Else
                         Dim dblS As Double = EcBase.Sng2Dbl(vlstStrati(i).Spessore / 1000)
                         Dim dblLambda As Double = CalcLambda(vlstStrati(i), veTpCalc, vblnUseCoeffCorrCond)
-                        If (dblLambda <> 0) Then dblResInterc = dblS / dblLambda
-                        dblResTerm += dblResInterc
+                        If (dblLambda <> 0) Then dblResTerm += dblS / dblLambda
 
                 End Select
 
