@@ -50,6 +50,7 @@ Friend Class ButtonCmd
 
     Protected Overrides Sub OnMouseEnter(ByVal e As System.EventArgs)
         MyBase.OnMouseEnter(e)
+        If Not System.Windows.Forms.ComboBoxRenderer.IsSupported Then Exit Sub
         If mblnPressed = True Then Exit Sub
         meState = PushButtonState.Hot
         Me.Invalidate()

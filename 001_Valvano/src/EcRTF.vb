@@ -624,7 +624,7 @@ L0:     If ErrorCls("RtfPicture", Err) Then Resume
         ' Works on a copy so the caller's bitmap is left as it is, with the source resolution
         ' carried over.
         Dim myMap As Bitmap = New Bitmap(vbmpImg)
-        myMap.SetResolution(vbmpImg.HorizontalResolution, vbmpImg.VerticalResolution)
+        If vbmpImg.HorizontalResolution > 0 Then myMap.SetResolution(vbmpImg.HorizontalResolution, vbmpImg.VerticalResolution)
         vnumScalex = Math.Round(100 * (vintWidth / myMap.Width), 0, MidpointRounding.AwayFromZero)
         vnumScaley = Math.Round(100 * (vintHeigth / myMap.Height), 0, MidpointRounding.AwayFromZero)
 
@@ -942,9 +942,9 @@ L0:     If ErrorCls("PageFooter", Err) Then Resume
         Dim strQuery = "SELECT * FROM Report WHERE Report='" & Replace(vstrReport, "'", "''") & "' AND Section='" & vstrSection & "' ORDER BY OrderBy"
         If DravoNiaObj.EcForwardOnly(vrsRpt, strQuery, mdbRpt, vstrErr) <> 0 Then GoTo L0
 
+        vrsRpt.Read()
         If vrsRpt.Item("OrderBy") = 0 Then
             If vrsRpt.Item("Alignment") = 1 Then GoTo L0
-            If recData.HasRows Then GoTo L0
             ' PageBeforeAfter is a bit set: &H1 breaks the page before the section and &H2 after
             ' it, so 3 does both. The OnGroup handler may still change the page-before choice.
             vblnPageBefore = (vrsRpt("PageBeforeAfter") And &H1) <> 0
@@ -1045,7 +1045,7 @@ L1:     If ErrorCls("Group", Err) Then Resume
         Dim vintLangID As Integer, vstrRtn As String
         Dim vblnSameLine As Boolean
         Dim vblnText As Boolean
-        Dim vstrData As String
+        Dim vstrData As Object
 
         On Error GoTo L2
         'Funzione: Gestisce la stampa dei label, di text box e di picture contenuti nel report
@@ -1467,7 +1467,7 @@ L0:     If ErrorCls("FormatStr", Err) Then Resume
         'Creato: 12/11/1998
         vstrErr = EcBase.ECStringFormat(My.Resources.strEcRtfErr01, UCase(vstrNomeRoutine), Err.Source, CStr(Err.Number), Err.Description)
         RaiseEvent OnError(vstrErr, Err.Number, vintRes)
-        If VarType(vintRes) = 0 Then
+        If vintRes = 0 Then
             'The error raise continue an unload function
             If Err.Number = 18 Then
                 Err.Raise(18, "EcRTF", My.Resources.strEcRtfErr02)

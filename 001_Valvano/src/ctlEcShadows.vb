@@ -135,7 +135,7 @@ Public Class ctlEcShadows
         drawGraph(objGraph, picGraph.ClientSize)
         placeTextBoxes(objGraph)
         ' The picture is embedded in the RTF at 85% of its pixel size.
-        Return objRTF.RtfPicturePNG(objBMP, objBMP.Width * 0.85, objBMP.Height * 0.85)
+        Return objRTF.RtfPicturePNG(objBMP, CInt(objBMP.Width * 0.85), CInt(objBMP.Height * 0.85))
     End Function
 
     Public Sub ShadowTool()
