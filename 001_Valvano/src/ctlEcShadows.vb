@@ -128,7 +128,6 @@ Public Class ctlEcShadows
         Dim objBMP As New Bitmap(picGraph.Width, picGraph.Height)
         Dim objRTF As New EcRTF()
         Dim objGraph As Graphics = Graphics.FromImage(objBMP)
-        objBMP.SetResolution(objGraph.DpiX, objGraph.DpiY)
         objGraph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         mszLabel = objGraph.MeasureString("-000°", objFont)
         ' The textboxes are child controls and are not painted into objBMP. placeTextBoxes still
