@@ -218,6 +218,7 @@ Partial Public Class EcBindingList(Of T)
                     'Inserisco gli oggetti senza preoccuparmi di cambiare la lista
                     MyBase.Add(objItem)
                 Next
+                objListState = creationStatus.None
 
             ' Here the pre-sort snapshot holds the full unsorted set. It is loaded, taken as the
             ' unfiltered set, and the saved filter is applied again.
@@ -234,6 +235,7 @@ Partial Public Class EcBindingList(Of T)
 
                 'Imposto il filtro
                 Filter = mstrFilter
+                objListState = creationStatus.Filtered
 
             Case creationStatus.FilteredThenAdvanceSorted, creationStatus.FilteredThenPlainSorted
                 Clear()
@@ -241,19 +243,19 @@ Partial Public Class EcBindingList(Of T)
                     'Inserisco gli oggetti senza preoccuparmi di cambiare la lista
                     MyBase.Add(objItem)
                 Next
+                objListState = creationStatus.Filtered
 
             Case creationStatus.Filtered
                 'Non è necessaria nessuna operazione perchè la lista non è ordinata
-                Exit Sub
 
             Case creationStatus.None
                 'Non è necessaria nessuna operazione perchè la lista non è ordinata
-                Exit Sub
 
         End Select
 
         'Ripristino lo stato operazione
         menuCurrentOperation = objCommitState
+        menuListStatus = objListState
     End Sub
 
     Protected Overrides Sub ClearItems()
@@ -358,6 +360,7 @@ Partial Public Class EcBindingList(Of T)
             ' therefore matches none of their state cases and only rebuilds the visible list.
             menuListStatus = creationStatus.ShutUpAndWork
 
+            Try
             Select Case objListState
                 Case creationStatus.None
                     'Lista non filtrata e non ordinata (ramo classico)
@@ -450,10 +453,12 @@ Partial Public Class EcBindingList(Of T)
 
             End Select
 
+            Finally
             'Ripristino lo stato creazione
             menuListStatus = objNewListState
             ' Both values are put back as they were, so an insert never changes the list state.
             menuCurrentOperation = objCommitState
+            End Try
 
         Else
             'Siamo in qualche strana modalità quindi non faccio niente di particolare

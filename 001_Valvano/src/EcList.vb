@@ -375,6 +375,7 @@ Public Class EcList(Of T)
                 ' do their raw work. The saved status is put back at the end.
                 menuCurrentOperation = currentStatus.Inserting
                 menuListStatus = creationStatus.ShutUpAndWork
+                Try
                 Select Case originalStatus
                     Case creationStatus.None
                         'Aggiungo l'oggetto solo alla lista base
@@ -463,9 +464,10 @@ Public Class EcList(Of T)
                         mlstCollectionNotSorted.AddRange(Me)
                         Me.ApplySortCore(mSortProperty, mSortDirection)
                 End Select
-
+                Finally
                 menuListStatus = status
                 menuCurrentOperation = initialStatus
+                End Try
 
             Case Else
                 MyBase.InsertItem(index, item)

@@ -95,10 +95,9 @@ Public Module EcSystem
         Return AddSlash(lstrPath)
     End Function
 
-    ' Codice di due lettere minuscole ("it", "en"...): Ec-Menu [Options] Language, altrimenti la
-    ' lingua dell'interfaccia.
+    ' Codice di due lettere minuscole ("it", "en"...) della lingua dell'interfaccia.
     Public Function IniGetLanguage() As String
-        Return Left(IniGet("Ec-Menu", "Options", "Language", Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName), 2).ToLower
+        Return Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
     End Function
 
 #End Region

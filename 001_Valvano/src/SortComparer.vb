@@ -47,7 +47,7 @@ Friend Class SortComparer(Of T)
         If TypeOf xValue Is IComparable Then      ' uses IComparable.CompareTo()
             retValue = CType(xValue, IComparable).CompareTo(yValue)
         ElseIf TypeOf yValue Is IComparable Then  ' uses IComparable.CompareTo()
-            retValue = CType(yValue, IComparable).CompareTo(xValue)
+            retValue = -CType(yValue, IComparable).CompareTo(xValue)
         Else                                      ' uses Equals() and ToString()
             ' Nothing is treated as an empty string, so missing values sort together with empty
             ' text.

@@ -87,10 +87,11 @@ Friend Class frmUEcStudio
 
     ''' <summary>
     ''' A user close (such as Alt+F4) is treated as Annulla and cancelled, so the form is only
-    ''' hidden and the caller can still read Updated.
+    ''' hidden and the caller can still read Updated. Mono also reports UserClosing when OK or
+    ''' Annulla hide the dialog; the form is then no longer visible.
     ''' </summary>
     Private Sub frmUEcStudio_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If eventArgs.CloseReason = CloseReason.UserClosing Then
+        If eventArgs.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
             cmdAnnulla_Click(cmdAnnulla, New System.EventArgs())
             eventArgs.Cancel = True
         End If
