@@ -140,16 +140,27 @@ Public Class MessagesTests
     End Sub
 
     <Fact>
-    Public Sub AboutShowsProductLicenseeAndVersions()
+    Public Sub AboutShowsProductLicenseeAndVersionsAndOpensTheLink()
+        Dim strDir As String = Path.Combine(Path.GetTempPath, "i7web" & Guid.NewGuid.ToString("N"))
+        Dim strWeb As String = Path.Combine(strDir, "web.sh")
+        Directory.CreateDirectory(strDir)
+        File.WriteAllText(strWeb, "#!/bin/sh" & vbLf & "touch """ & strDir & "/aperto""" & vbLf)
+        Process.Start("chmod", "+x " & strWeb).WaitForExit()
         Dim strSeen As String = Nothing
         Using ui = New UiDriver().Answer("frmUEcAbout", Sub(f)
-                                                            strSeen = f.Text & "|" & String.Join("|", {"lblProductName", "lblVersion", "lblLibrariesVer", "lblScritta", "lblNome", "lnkWeb"}.Select(Function(n) f.Controls(n).Text))
+                                                            strSeen = f.Text & "|" & String.Join("|", {"lblProductName", "lblVersion", "lblLibrariesVer", "lblScritta", "lblNome"}.Select(Function(n) f.Controls(n).Text))
+                                                            Dim lnk As LinkLabel = UiDriver.Ctl(Of LinkLabel)(f, "lnkWeb")
+                                                            GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lnk, {New LinkLabelLinkClickedEventArgs(lnk.Links(0))})
                                                             UiDriver.Ctl(Of Button)(f, "cmdOK").PerformClick()
                                                         End Sub)
-            AboutEc("EC 700", "Prodotto", 3, 5, 2, "Studio Rossi", "Via Roma 1", "0123", vstrEcAppVer:="1.2", vstrEcLibVer:="3.4")
+            AboutEc("EC 700", "Prodotto", 3, 5, 2, "Studio Rossi", "Via Roma 1", "0123", strWeb, vstrEcAppVer:="1.2", vstrEcLibVer:="3.4")
             Assert.True(ui.Done)
         End Using
-        Assert.Equal("Informazioni su Prodotto|EC 700 - Prodotto|Versione 3.5.2|(T 1.2, L 3.4)|Prodotto concesso in licenza a:|Studio Rossi|https://www.vendor.example", strSeen)
+        Assert.Equal("Informazioni su Prodotto|EC 700 - Prodotto|Versione 3.5.2|(T 1.2, L 3.4)|Prodotto concesso in licenza a:|Studio Rossi", strSeen)
+        Dim dtmEnd As Date = Now.AddSeconds(10)
+        Do Until File.Exists(Path.Combine(strDir, "aperto")) OrElse Now > dtmEnd : Threading.Thread.Sleep(50) : Loop
+        Assert.True(File.Exists(Path.Combine(strDir, "aperto")))
+        Directory.Delete(strDir, True)
     End Sub
 
     <Fact>
