@@ -737,7 +737,7 @@ Namespace BridaZa
                 If Not mblmInvokingCellFormatting Then
                     Me.mblmInvokingCellFormatting = True
                     DirectCast(Me.DataGridView, UecDataGridView).InvokeCellFormatting(New DataGridViewCellFormattingEventArgs(Me.ColumnIndex, Me.RowIndex, value, Me.ValueType, cellStyle))
-                    Me.mblmInvokingCellFormatting = True
+                    Me.mblmInvokingCellFormatting = False
                 End If
 
             Catch ex As Exception

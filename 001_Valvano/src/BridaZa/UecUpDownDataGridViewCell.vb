@@ -241,7 +241,7 @@ Public Class UecUpDownDataGridViewCell
                 End If
             End If
             If mobjPaintingNUD.IsDisposed Then
-                mobjPaintingNUD = New UecUpDownControl
+                mobjPaintingNUD = New NumericUpDown() With {.BorderStyle = BorderStyle.None}
             End If
 
 

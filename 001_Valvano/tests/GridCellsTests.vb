@@ -1,0 +1,140 @@
+Imports System.Data.SQLite
+Imports System.Globalization
+Imports System.Threading
+Imports Valvano.BridaZa
+
+' J31: the grid's cells. Formats are checked in the invariant culture (period as separator).
+Public Class Combo
+    Public Property ID As Long
+    Public Property Nome As String
+End Class
+
+Public Class GridCellsTests
+    Implements IDisposable
+
+    Private ReadOnly mobjCulture As CultureInfo = Thread.CurrentThread.CurrentCulture
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Thread.CurrentThread.CurrentCulture = mobjCulture
+    End Sub
+
+    Private Function GridOf(ParamArray cells() As DataGridViewCell) As UecDataGridView
+        Dim g As New UecDataGridView With {.AllowUserToAddRows = False}
+        For i As Integer = 0 To cells.Length - 1
+            g.Columns.Add(TextColumn("c" & i, cells(i)))
+        Next
+        g.Rows.Add(1)
+        Return g
+    End Function
+
+    <Fact>
+    Public Sub TextCellsFormatDecimalIntegerAndText()
+        Dim dec As New UecTextDataGridViewCell, lng As New UecTextDataGridViewCell, txt As New UecTextDataGridViewCell
+        dec.SetDecimal("0.00")
+        lng.SetInteger("000")
+        txt.SetText()
+        Dim g As UecDataGridView = GridOf(dec, lng, txt)
+        g(0, 0).Value = 12.5
+        g(1, 0).Value = 7
+        g(2, 0).Value = "testo"
+        Using frm As Form = Host(g)
+            Assert.Equal("12.50", g(0, 0).FormattedValue)
+            Assert.Equal("007", g(1, 0).FormattedValue)
+            Assert.Equal("testo", g(2, 0).FormattedValue)
+            Assert.Equal(DataGridViewContentAlignment.MiddleRight, g(0, 0).InheritedStyle.Alignment)
+            g(0, 0).Value = "abc"
+            Assert.Equal("0.00", g(0, 0).FormattedValue)
+        End Using
+    End Sub
+
+    ' Each cell raises the grid's CellFormatting at every paint, not at its first paint only (Mono's
+    ' row raises it once more per cell, so the count is compared paint by paint).
+    <Fact>
+    Public Sub CellFormattingIsRaisedAtEveryPaint()
+        Dim dec As New UecTextDataGridViewCell
+        dec.SetDecimal()
+        Dim g As UecDataGridView = GridOf(dec)
+        Dim n As Integer = 0
+        AddHandler g.CellFormatting, Sub(s, e) If e.ColumnIndex = 0 AndAlso e.RowIndex = 0 Then n += 1
+        Using frm As Form = Host(g, False)
+            Shot(g)
+            Dim first As Integer = n
+            Shot(g)
+            Assert.True(first > 0)
+            Assert.Equal(2 * first, n)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CombosShowTheTextOfTheirValueMember()
+        Using cnn As New SQLiteConnection("Data Source=:memory:")
+            cnn.Open()
+            Using cmd As New SQLiteCommand("CREATE TABLE Voci (ID INTEGER, Nome TEXT); INSERT INTO Voci VALUES (1, 'Uno'), (2, 'Due');" &
+                    "CREATE TABLE GridCols (Grid TEXT, [Order] INTEGER, [Table] TEXT, Field TEXT, Alias TEXT, Width INTEGER, Visible INTEGER, Caption TEXT, ColType TEXT, ColFormat TEXT);" &
+                    "INSERT INTO GridCols VALUES ('VOCI', 1, 'Voci', 'Nome', NULL, 80, 1, 'Nome', 'T', NULL), ('VOCI', 2, 'Voci', 'ID', NULL, 0, 0, 'ID', 'I', NULL);", cnn)
+                cmd.ExecuteNonQuery()
+            End Using
+            Dim col As New EcCtl.tCols With {.Field = "Nome", .Visible = 1, .Width = 80, .ColType = "T"}
+            Dim lst As New UecTextDataGridViewCell, sql As New UecTextDataGridViewCell, cfg As New UecTextDataGridViewCell
+            For Each c As UecTextDataGridViewCell In {lst, sql, cfg}
+                c.SetText("", uecText.eCmdType.ecCmdComboList)
+                c.ValueMember = "ID"
+                c.ColonneCombo.Add(col)
+                c.DBConnection = cnn
+                c.Tabella = "Voci"
+            Next
+            lst.ComboType = UecTextDataGridViewCell.comboInitType.ComboObjList
+            lst.ObjList = New List(Of Combo) From {New Combo With {.ID = 1, .Nome = "Uno"}, New Combo With {.ID = 2, .Nome = "Due"}}
+            sql.ComboType = UecTextDataGridViewCell.comboInitType.ComboSelect
+            cfg.ComboType = UecTextDataGridViewCell.comboInitType.ComboDBCFG
+            cfg.ColonneCombo = New ArrayList
+            cfg.CFGConnection = cnn
+            cfg.ComboCFGGrid = "VOCI"
+            Dim g As UecDataGridView = GridOf(lst, sql, cfg)
+            Using frm As Form = Host(g)
+                For i As Integer = 0 To 2
+                    g(i, 0).Value = 2L
+                    Assert.Equal("Due", g(i, 0).FormattedValue)
+                    Assert.Equal(2L, CType(g(i, 0), UecTextDataGridViewCell).SelectedValue)
+                Next
+                Assert.Equal(GetType(Long), g(1, 0).ValueType)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SpinAndCalendarCellsFormatTheirValues()
+        Dim g As UecDataGridView = GridOf(New UecUpDownDataGridViewCell With {.DecimalPlaces = 2}, New UecCalendarDataGridViewCell)
+        g(0, 0).Value = 3.5D
+        g(1, 0).Value = New Date(2024, 3, 15, 10, 30, 0)
+        Assert.Equal("3.50", g(0, 0).FormattedValue)
+        Assert.Equal(New Date(2024, 3, 15).ToShortDateString(), g(1, 0).FormattedValue)
+        g(1, 0).Value = DBNull.Value
+        Assert.Equal(Date.Now.ToShortDateString(), g(1, 0).FormattedValue)
+    End Sub
+
+    ' The shared spin control is disposed with the first grid's form; the one put in its place must
+    ' paint without failing (it used to be an editing control with no grid, whose TextChanged threw).
+    <Fact>
+    Public Sub SpinCellsPaintAfterTheFirstFormCloses()
+        Dim errors As Integer = 0
+        Dim onError As EventHandler(Of Runtime.ExceptionServices.FirstChanceExceptionEventArgs) =
+            Sub(s, e) If TypeOf e.Exception Is NullReferenceException Then errors += 1
+        Using frm As Form = Host(GridOf(New UecUpDownDataGridViewCell With {.DecimalPlaces = 2}), False)
+            Shot(frm.Controls(0))
+        End Using
+        Dim g As UecDataGridView = GridOf(New UecUpDownDataGridViewCell With {.DecimalPlaces = 2})
+        g(0, 0).Value = 3.5D
+        Using frm As Form = Host(g, False)
+            AddHandler AppDomain.CurrentDomain.FirstChanceException, onError
+            Shot(g)
+            RemoveHandler AppDomain.CurrentDomain.FirstChanceException, onError
+            Assert.Equal(0, errors)
+            Assert.Equal("3.50", g.Controls.OfType(Of NumericUpDown).Single().Text)
+        End Using
+    End Sub
+End Class
