@@ -41,7 +41,7 @@ Public Class GridCellsTests
         g(0, 0).Value = 12.5
         g(1, 0).Value = 7
         g(2, 0).Value = "testo"
-        Using frm As Form = Host(g)
+        Using frm As Form = HostGrid(g)
             Assert.Equal("12.50", g(0, 0).FormattedValue)
             Assert.Equal("007", g(1, 0).FormattedValue)
             Assert.Equal("testo", g(2, 0).FormattedValue)
@@ -60,10 +60,10 @@ Public Class GridCellsTests
         Dim g As UecDataGridView = GridOf(dec)
         Dim n As Integer = 0
         AddHandler g.CellFormatting, Sub(s, e) If e.ColumnIndex = 0 AndAlso e.RowIndex = 0 Then n += 1
-        Using frm As Form = Host(g, False)
-            Shot(g)
+        Using frm As Form = HostGrid(g, False)
+            Snap(g)
             Dim first As Integer = n
-            Shot(g)
+            Snap(g)
             Assert.True(first > 0)
             Assert.Equal(2 * first, n)
         End Using
@@ -95,7 +95,7 @@ Public Class GridCellsTests
             cfg.CFGConnection = cnn
             cfg.ComboCFGGrid = "VOCI"
             Dim g As UecDataGridView = GridOf(lst, sql, cfg)
-            Using frm As Form = Host(g)
+            Using frm As Form = HostGrid(g)
                 For i As Integer = 0 To 2
                     g(i, 0).Value = 2L
                     Assert.Equal("Due", g(i, 0).FormattedValue)
@@ -124,14 +124,14 @@ Public Class GridCellsTests
         Dim errors As Integer = 0
         Dim onError As EventHandler(Of Runtime.ExceptionServices.FirstChanceExceptionEventArgs) =
             Sub(s, e) If TypeOf e.Exception Is NullReferenceException Then errors += 1
-        Using frm As Form = Host(GridOf(New UecUpDownDataGridViewCell With {.DecimalPlaces = 2}), False)
-            Shot(frm.Controls(0))
+        Using frm As Form = HostGrid(GridOf(New UecUpDownDataGridViewCell With {.DecimalPlaces = 2}), False)
+            Snap(frm.Controls(0))
         End Using
         Dim g As UecDataGridView = GridOf(New UecUpDownDataGridViewCell With {.DecimalPlaces = 2})
         g(0, 0).Value = 3.5D
-        Using frm As Form = Host(g, False)
+        Using frm As Form = HostGrid(g, False)
             AddHandler AppDomain.CurrentDomain.FirstChanceException, onError
-            Shot(g)
+            Snap(g)
             RemoveHandler AppDomain.CurrentDomain.FirstChanceException, onError
             Assert.Equal(0, errors)
             Assert.Equal("3.50", g.Controls.OfType(Of NumericUpDown).Single().Text)

@@ -6,7 +6,7 @@ Imports Valvano.BridaZa
 Friend Module GridKit
     ' Spin cells are drawn on a form never shown: under Mono the painting control they put in the grid
     ' makes each paint ask for another, so the message loop never empties.
-    Friend Function Host(ctl As Control, Optional show As Boolean = True) As Form
+    Friend Function HostGrid(ctl As Control, Optional show As Boolean = True) As Form
         Dim frm As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0), .Size = New Size(640, 360)}
         ctl.Dock = DockStyle.Fill
         frm.Controls.Add(ctl)
@@ -14,19 +14,6 @@ Friend Module GridKit
         frm.Show()
         Pump()
         Return frm
-    End Function
-
-    Friend Sub Pump()
-        For i As Integer = 1 To 5
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Next
-    End Sub
-
-    Friend Function Shot(ctl As Control) As Bitmap
-        Dim bmp As New Bitmap(ctl.Width, ctl.Height)
-        ctl.DrawToBitmap(bmp, New Rectangle(0, 0, ctl.Width, ctl.Height))
-        Return bmp
     End Function
 
     Friend Function Count(bmp As Bitmap, r As Rectangle, test As Func(Of Color, Boolean)) As Integer
@@ -91,8 +78,8 @@ Public Class GridTests
         g.RowsHeaderColumn = New List(Of String) From {"", "", "WWW"}
         g.RowsHeaderColumnImage = New List(Of Image) From {Nothing, Nothing, Nothing, Solid(Color.Blue)}
         g.RowsHeaderColumnTip = New List(Of String) From {"", "suggerimento"}
-        Using frm As Form = Host(g)
-            Dim bmp As Bitmap = Shot(g)
+        Using frm As Form = HostGrid(g)
+            Dim bmp As Bitmap = Snap(g)
             Assert.True(Count(bmp, g.GetCellDisplayRectangle(0, -1, False), Function(c) c.R > 200 AndAlso c.G < 50) > 100)
             Assert.True(Count(bmp, g.GetCellDisplayRectangle(-1, 2, False), Function(c) c.B > 200 AndAlso c.R < 50) > 100)
             Assert.True(Count(bmp, g.GetCellDisplayRectangle(-1, 1, False), AddressOf Dark) > 10)
@@ -115,7 +102,7 @@ Public Class GridTests
     <Fact>
     Public Sub AutoEditClickBeginsEdit()
         Dim g As UecDataGridView = NewGrid()
-        Using frm As Form = Host(g)
+        Using frm As Form = HostGrid(g)
             Raise(g, "OnCellClick", New DataGridViewCellEventArgs(2, 1))
             Assert.True(g.IsCurrentCellInEditMode)
             Assert.Equal(New Point(2, 1), g.CurrentCellAddress)
@@ -150,7 +137,7 @@ Public Class GridTests
                                End Sub
         Dim dropped As UecDataGridViewExternalDropEventArgs = Nothing
         AddHandler g.ExternalDragDrop, Sub(s, e) dropped = e
-        Using frm As Form = Host(g)
+        Using frm As Form = HostGrid(g)
             Drag(g, g.Rows(0), 0, 3)
             Assert.Equal(0, moved.OldIndex)
             Assert.Equal(2, moved.NewIndex)
@@ -171,7 +158,7 @@ Public Class GridTests
     <Fact>
     Public Sub CopyWhileEditingGivesCurrentCellText()
         Dim g As UecDataGridView = NewGrid()
-        Using frm As Form = Host(g)
+        Using frm As Form = HostGrid(g)
             g.CurrentCell = g(2, 2)
             g.BeginEdit(True)
             g.EditingControl.Text = "nuovo"
@@ -190,7 +177,7 @@ Public Class GridTests
         g.SaveColumnsWidth = True
         Valvano.EcSystem.IniSet("griglie.ini", "Prova", "dg_ColsWidth", "80|120|60")
         Assert.True(File.Exists(ini))
-        Using frm As Form = Host(g)
+        Using frm As Form = HostGrid(g)
             g.Columns(2).Width = 90
             Assert.Equal("80|120|60", Valvano.EcSystem.IniGet("griglie.ini", "Prova", "dg_ColsWidth"))
             g.InitGridDataFromINI()
@@ -204,7 +191,7 @@ Public Class GridTests
     Public Sub GroupBandSpansColumnsAndIsCopied()
         Dim g As UecDataGridViewGroupH = NewGrid(New UecDataGridViewGroupH)
         g.ColumnHeadersHeight = 44
-        Using frm As Form = Host(g)
+        Using frm As Form = HostGrid(g)
             ' In the band, the lines between A, B and C go under a group over the three, and the
             ' caption is drawn in the middle of B.
             Dim rb As Rectangle = g.GetCellDisplayRectangle(1, -1, True)
@@ -212,11 +199,11 @@ Public Class GridTests
             Dim caption As New Rectangle(rb.Left + 20, rb.Top + 1, rb.Width - 40, 14)
             Dim bg As Integer = g.ColumnHeadersDefaultCellStyle.BackColor.ToArgb()
             Dim line As Func(Of Color, Boolean) = Function(c) c.ToArgb() <> bg
-            Dim before As Integer = Count(Shot(g), seams, line)
+            Dim before As Integer = Count(Snap(g), seams, line)
             Assert.True(before > 0)
-            Assert.Equal(0, Count(Shot(g), caption, AddressOf Dark))
+            Assert.Equal(0, Count(Snap(g), caption, AddressOf Dark))
             g.ColumnsHeaderGroupAdd("A", "Gruppo", 3)
-            Dim bmp As Bitmap = Shot(g)
+            Dim bmp As Bitmap = Snap(g)
             Assert.Equal(0, Count(bmp, seams, line))
             Assert.True(Count(bmp, caption, AddressOf Dark) > 10)
 
@@ -227,7 +214,7 @@ Public Class GridTests
 
             Assert.True(g.ColumnsHeaderGroupRemove("A"))
             Assert.False(g.ColumnsHeaderGroupRemove("A"))
-            Assert.Equal(before, Count(Shot(g), seams, line))
+            Assert.Equal(before, Count(Snap(g), seams, line))
             g.ColumnsHeaderGroupAdd("B", "Altro", 2)
             g.ColumnsHeaderGroupClear()
             Assert.StartsWith(",,," & vbCrLf, g.GetClipboardContent().GetText(TextDataFormat.CommaSeparatedValue))
