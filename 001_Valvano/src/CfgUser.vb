@@ -355,7 +355,7 @@ Public Class CfgUser
     End Property
     <ScriptIgnore()> Public ReadOnly Property ItemsTrialToInstall() As List(Of Item)
         Get
-            ' Auxiliary trial items stay until SameOrBigger, other items only below OlderMinor.
+            ' Auxiliary trial items stay until SameOrBigger, other items only below Lower.
             ' The menu module is always excluded.
             Return mlstTrial.Where(Function(o) ((o.Auxil AndAlso o.Version < Item.eItemVer.SameOrBigger) OrElse _
                                                (Not o.Auxil AndAlso o.Version < Item.eItemVer.Lower)) AndAlso _
@@ -864,7 +864,7 @@ Public Class CfgUser
         'gestione moduli obsoleti
         For Each objItem In ModItem
             objItem.Checked = False
-            ' Obsolete items with Major above 0 and Version above Null that the user does not own
+            ' Obsolete items with Major above 0 and Version above NotFound that the user does not own
             ' are added to the install set. The loop also clears Checked on every ModItem as a
             ' side effect.
             If objItem.Obsolete AndAlso objItem.Major > 0 AndAlso objItem.Version > Item.eItemVer.NotFound Then

@@ -302,7 +302,7 @@ namespace SyncComuniAceSqlCE
 			txtSource.Text = pathSource;
 			txtDest.Text = pathDest;
 			
-			// A return value other than DATA_CONNERR is taken as an open connection; cmdCopy stays
+			// A return value other than dravoNiaError is taken as an open connection; cmdCopy stays
 			// disabled on this path, so no copy can start without a source.
 			if (DravoNiaObj.EcDatabase(ref mobjSourceCnn, "Microsoft.ACE.OLEDB.12.0", pathSource, "", "<DB_PASSWORD>", ref mstrErr) ==  DravoNiaObj.eDataErr.dravoNiaError) {
 				Interaction.MsgBox("Errore apertura archivio sorgente: " + mstrErr, Constants.vbOKOnly, null);
@@ -313,7 +313,7 @@ namespace SyncComuniAceSqlCE
 			
 			System.Data.OleDb.OleDbDataReader objRs = null;
 			DravoNiaObj.eDataErr db_ret = DravoNiaObj.EcForwardOnly(ref objRs, "SELECT * FROM Comuni", ref mobjSourceCnn, ref mstrErr);
-			// DATA_EOF means the query returned no rows; only the default branch enables cmdCopy.
+			// dravoNiaEmpty means the query returned no rows; only the default branch enables cmdCopy.
 			switch ((int)db_ret) {
                 //errore
                 case (int)DravoNiaObj.eDataErr.dravoNiaError:
