@@ -5,10 +5,6 @@ Imports Valvano
 ' window would call them) and checked on their state, events and drawing.
 Public Class ControlsTests
 
-    Private Shared Sub Fire(ByVal c As Object, ByVal strMethod As String, ByVal e As EventArgs)
-        c.GetType().GetMethod(strMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
-    End Sub
-
     Private Shared Function MouseAt(ByVal x As Integer, ByVal y As Integer) As MouseEventArgs
         Return New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
     End Function
@@ -26,12 +22,6 @@ Public Class ControlsTests
         Return c.R = c.G AndAlso c.G = c.B AndAlso c.R <= 128
     End Function
 
-    Private Shared Function Snap(ByVal c As Control) As Bitmap
-        Dim bmp As New Bitmap(c.Width, c.Height)
-        c.DrawToBitmap(bmp, New Rectangle(0, 0, c.Width, c.Height))
-        Return bmp
-    End Function
-
     ' J32
     <Fact>
     Public Sub ButtonsAndTogglesRaiseTheirEvents()
@@ -39,11 +29,11 @@ Public Class ControlsTests
         Dim intClicks, intChanges As Integer
         AddHandler btn.Click, Sub(s, e) intClicks += 1
         AddHandler btn.CheckedChanged, Sub(s, e) intChanges += 1
-        Fire(btn, "OnMouseDown", MouseAt(5, 5)) : Fire(btn, "OnMouseUp", MouseAt(5, 5))
-        Fire(btn, "OnMouseDown", MouseAt(5, 5)) : Fire(btn, "OnMouseUp", MouseAt(50, 5))
+        CallPriv(btn, "OnMouseDown", MouseAt(5, 5)) : CallPriv(btn, "OnMouseUp", MouseAt(5, 5))
+        CallPriv(btn, "OnMouseDown", MouseAt(5, 5)) : CallPriv(btn, "OnMouseUp", MouseAt(50, 5))
         Assert.Equal(1, intClicks)
         btn.CheckOnClick = True
-        Fire(btn, "OnMouseDown", MouseAt(5, 5)) : Fire(btn, "OnMouseUp", MouseAt(5, 5))
+        CallPriv(btn, "OnMouseDown", MouseAt(5, 5)) : CallPriv(btn, "OnMouseUp", MouseAt(5, 5))
         Assert.True(btn.Checked)
         btn.Checked = True
         Assert.Equal(1, intChanges)
@@ -63,10 +53,10 @@ Public Class ControlsTests
         Dim rb As New ECRadioButton With {.CheckStyle = ECRadioButton.eStyleCheck.ENumValue, .CheckedOnEnumValue = 2, .AllowDeselection = True}
         Dim lstProps As New List(Of String)
         AddHandler rb.PropertyChanged, Sub(s, e) lstProps.Add(e.PropertyName)
-        Fire(rb, "OnClick", EventArgs.Empty)
+        CallPriv(rb, "OnClick", EventArgs.Empty)
         Assert.True(rb.Checked)
         Assert.Equal(2, rb.EnumValue)
-        Fire(rb, "OnClick", EventArgs.Empty)
+        CallPriv(rb, "OnClick", EventArgs.Empty)
         Assert.False(rb.Checked)
         Assert.Equal(-1, rb.EnumValue)
         Assert.Equal({"EnumValue", "EnumValue"}, lstProps.ToArray)
@@ -75,10 +65,10 @@ Public Class ControlsTests
         Dim x As New ctlX
         Dim intX As Integer
         AddHandler x.CheckedChanged, Sub(s, e) intX += 1
-        Fire(x, "OnClick", EventArgs.Empty)
+        CallPriv(x, "OnClick", EventArgs.Empty)
         Assert.True(x.Checked)
         x.ReadOnly = True
-        Fire(x, "OnClick", EventArgs.Empty)
+        CallPriv(x, "OnClick", EventArgs.Empty)
         Assert.True(x.Checked)
         Assert.False(x.ReadWrite)
         x.Unchecked = True
@@ -97,14 +87,14 @@ Public Class ControlsTests
         Using bmp As Bitmap = Snap(gb)
             Assert.False(SameCorner(bmp, bmpPlain))
         End Using
-        Fire(gb, "OnMouseClick", MouseAt(5, 5))
+        CallPriv(gb, "OnMouseClick", MouseAt(5, 5))
         Assert.Equal(15, gb.Height)
-        Fire(gb, "OnMouseClick", MouseAt(5, 5))
+        CallPriv(gb, "OnMouseClick", MouseAt(5, 5))
         Assert.Equal(80, gb.Height)
         Assert.Equal("CE", String.Concat(lstEv))
 
         gb.ShowCollapseBtn = False
-        Fire(gb, "OnMouseClick", MouseAt(5, 5))
+        CallPriv(gb, "OnMouseClick", MouseAt(5, 5))
         Assert.Equal(80, gb.Height)
         Using bmp As Bitmap = Snap(gb)
             Assert.True(SameCorner(bmp, bmpPlain))
@@ -135,11 +125,11 @@ Public Class ControlsTests
         Dim pnl As New ECPanel With {.HighLightOnMouseHover = True, .BorderWidth = 2}
         Dim child As New Label
         pnl.Controls.Add(child)
-        Fire(pnl, "OnMouseEnter", EventArgs.Empty)
+        CallPriv(pnl, "OnMouseEnter", EventArgs.Empty)
         Assert.True(pnl.HighLighted)
-        Fire(pnl, "OnMouseLeave", EventArgs.Empty)
+        CallPriv(pnl, "OnMouseLeave", EventArgs.Empty)
         Assert.False(pnl.HighLighted)
-        Fire(child, "OnMouseEnter", EventArgs.Empty)
+        CallPriv(child, "OnMouseEnter", EventArgs.Empty)
         Assert.True(pnl.HighLighted)
     End Sub
 
@@ -150,20 +140,20 @@ Public Class ControlsTests
         Dim ciOld = Threading.Thread.CurrentThread.CurrentCulture
         Try
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
-            Fire(num, "OnKeyDown", New KeyEventArgs(Keys.Decimal))
+            CallPriv(num, "OnKeyDown", New KeyEventArgs(Keys.Decimal))
             Dim kp As New KeyPressEventArgs("."c)
-            Fire(num, "OnKeyPress", kp)
+            CallPriv(num, "OnKeyPress", kp)
             Assert.Equal(","c, kp.KeyChar)
-            Fire(num, "OnKeyDown", New KeyEventArgs(Keys.OemPeriod))
+            CallPriv(num, "OnKeyDown", New KeyEventArgs(Keys.OemPeriod))
             kp = New KeyPressEventArgs("."c)
-            Fire(num, "OnKeyPress", kp)
+            CallPriv(num, "OnKeyPress", kp)
             Assert.Equal("."c, kp.KeyChar)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = ciOld
         End Try
         num.Value = 5
         num.AllowMouseWheel = False
-        Fire(num, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 1, 1, 120))
+        CallPriv(num, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 1, 1, 120))
         Assert.Equal(5D, num.Value)
 
         Dim tb As New ctlEcTextBox
@@ -178,10 +168,10 @@ Public Class ControlsTests
         Assert.Equal(dtp.MinDate, dp.Value)
         ' Ticked and unticked as the user does (Mono's CheckBox raises CheckStateChanged only
         ' through CheckState, not through Checked).
-        Fire(dp.Controls(0).Controls.OfType(Of CheckBox).Single, "OnClick", EventArgs.Empty)
+        CallPriv(dp.Controls(0).Controls.OfType(Of CheckBox).Single, "OnClick", EventArgs.Empty)
         Assert.True(dtp.Enabled)
         Assert.Equal(New Date(2020, 3, 4), dp.Value)
-        Fire(dp.Controls(0).Controls.OfType(Of CheckBox).Single, "OnClick", EventArgs.Empty)
+        CallPriv(dp.Controls(0).Controls.OfType(Of CheckBox).Single, "OnClick", EventArgs.Empty)
         Assert.True(dp.NullDate)
         Assert.False(dtp.Enabled)
         Dim lstProps As New List(Of String)
@@ -223,7 +213,7 @@ Public Class ControlsTests
         Try
             Dim bal As New ECBalloon With {.BackColor = Color.LightYellow}
             bal.SetBalloon(btn, New Bitmap(100, 60))
-            Fire(btn, "OnMouseMove", MouseAt(10, 10))
+            CallPriv(btn, "OnMouseMove", MouseAt(10, 10))
             Dim fb As Form = Application.OpenForms.OfType(Of frmBalloon).Single
             Assert.Equal(New Size(112, 112), fb.Size)
             Dim pntCursor As Point = btn.PointToScreen(New Point(10, 10))
@@ -233,7 +223,7 @@ Public Class ControlsTests
                 Application.DoEvents() : Threading.Thread.Sleep(10)
             Loop
             Assert.Equal(1.0, fb.Opacity, 2)
-            Fire(btn, "OnMouseLeave", EventArgs.Empty)
+            CallPriv(btn, "OnMouseLeave", EventArgs.Empty)
             dtEnd = Now.AddSeconds(5)
             Do While Not fb.IsDisposed AndAlso Now < dtEnd
                 Application.DoEvents() : Threading.Thread.Sleep(10)

@@ -228,22 +228,6 @@ Public Class DataTests
         End Using
     End Sub
 
-    ' Runs vproAction while a timer closes every message box it opens; gives how many it closed.
-    Private Shared Function Closing(vproAction As Action) As Integer
-        Dim intN As Integer
-        Using tmr As New System.Windows.Forms.Timer() With {.Interval = 200}
-            AddHandler tmr.Tick, Sub()
-                                     For Each frm In Application.OpenForms.Cast(Of Form).ToArray()
-                                         intN += 1
-                                         frm.Close()
-                                     Next
-                                 End Sub
-            tmr.Start()
-            vproAction()
-        End Using
-        Return intN
-    End Function
-
     <Fact>
     Public Sub J16_J19_ErrorsAreShownAndGiveNothing()
         Dim con = OpenCnn("SqlCe", NewDb())
@@ -251,10 +235,10 @@ Public Class DataTests
         Dim strSql As String = Nothing
         clsLoad.SqlLoad("Data", "domani", VariantType.Date)
         Using lvw As New ListView()
-            Dim intShown = Closing(Sub()
+            Dim intShown = LicenceKit.Boxes(Sub()
                                        Assert.Equal(0, New EcCtl().LVSet(lvw, "Comuni", con))
                                        strSql = clsLoad.SqlFormat()
-                                   End Sub)
+                                   End Sub).Count
             Assert.Equal(0, lvw.Columns.Count)
             Assert.Equal("", strSql)
             Assert.Equal(2, intShown)

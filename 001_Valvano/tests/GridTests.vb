@@ -168,8 +168,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub ColumnWidthsAreRestoredFromIniAndSavedBack()
-        Dim tmp As String = Path.Combine(Path.GetTempPath(), "grid" & Guid.NewGuid().ToString("N"))
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", tmp)
+        Dim tmp As String = LicenceKit.NewHome()
         Dim ini As String = Path.Combine(tmp, "Windows", "griglie.ini")
         Dim g As UecDataGridView = NewGrid()
         g.IniName = "griglie.ini"

@@ -41,8 +41,8 @@ Public Class MessagesTests
         Dim objSeen As New List(Of String)
         Using ui = New UiDriver().
             Answer("dlgMessage", Sub(f)
-                                     objSeen.Add(f.Text & "|" & UiDriver.Ctl(Of Label)(f, "lblMessage").Text & "|" & UiDriver.Ctl(Of CheckBox)(f, "chkRepeat").Text)
-                                     UiDriver.Ctl(Of CheckBox)(f, "chkRepeat").Checked = True
+                                     objSeen.Add(f.Text & "|" & Find(Of Label)(f, "lblMessage").Text & "|" & Find(Of CheckBox)(f, "chkRepeat").Text)
+                                     Find(Of CheckBox)(f, "chkRepeat").Checked = True
                                      Key(f, Keys.Enter)
                                  End Sub).
             Answer("dlgMessage", Sub(f) Key(f, Keys.Escape)).
@@ -133,7 +133,7 @@ Public Class MessagesTests
         objSplash.SplashUser("Studio Rossi", "Via Roma 1", "0123")
         Dim frm As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType.Name = "frmUEcSplash")
         Assert.Equal("EC 700|Prodotto|Versione 3.5|Prodotto concesso in licenza a:|Studio Rossi|Via Roma 1|0123",
-                     String.Join("|", {"lblProductCode", "lblProductName", "lblVersion", "lblScritta", "lblNome", "lblIndirizzo", "lblNumero"}.Select(Function(n) UiDriver.Ctl(Of Label)(frm, n).Text)))
+                     String.Join("|", {"lblProductCode", "lblProductName", "lblVersion", "lblScritta", "lblNome", "lblIndirizzo", "lblNumero"}.Select(Function(n) Find(Of Label)(frm, n).Text)))
         Assert.NotNull(frm.BackgroundImage)
         objSplash.SplashClose(0)
         Assert.True(frm.IsDisposed)
@@ -149,9 +149,9 @@ Public Class MessagesTests
         Dim strSeen As String = Nothing
         Using ui = New UiDriver().Answer("frmUEcAbout", Sub(f)
                                                             strSeen = f.Text & "|" & String.Join("|", {"lblProductName", "lblVersion", "lblLibrariesVer", "lblScritta", "lblNome"}.Select(Function(n) f.Controls(n).Text))
-                                                            Dim lnk As LinkLabel = UiDriver.Ctl(Of LinkLabel)(f, "lnkWeb")
+                                                            Dim lnk As LinkLabel = Find(Of LinkLabel)(f, "lnkWeb")
                                                             GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lnk, {New LinkLabelLinkClickedEventArgs(lnk.Links(0))})
-                                                            UiDriver.Ctl(Of Button)(f, "cmdOK").PerformClick()
+                                                            Find(Of Button)(f, "cmdOK").PerformClick()
                                                         End Sub)
             AboutEc("EC 700", "Prodotto", 3, 5, 2, "Studio Rossi", "Via Roma 1", "0123", strWeb, vstrEcAppVer:="1.2", vstrEcLibVer:="3.4")
             Assert.True(ui.Done)
@@ -168,15 +168,15 @@ Public Class MessagesTests
         Dim strStudio As String = "Vecchio", strIndir As String = "Via Vecchia"
         Using ui = New UiDriver().
             Answer("frmUEcStudio", Sub(f)
-                                       UiDriver.Ctl(Of TextBox)(f, "txtLavStudio").Text = ""
-                                       UiDriver.Ctl(Of Button)(f, "cmdOK").PerformClick()
+                                       Find(Of TextBox)(f, "txtLavStudio").Text = ""
+                                       Find(Of Button)(f, "cmdOK").PerformClick()
                                    End Sub).
             AnswerMsgBox(DialogResult.OK).
             Answer("frmUEcStudio", Sub(f)
-                                       UiDriver.Ctl(Of TextBox)(f, "txtLavStudio").Text = "Studio Nuovo"
-                                       UiDriver.Ctl(Of Button)(f, "cmdOK").PerformClick()
+                                       Find(Of TextBox)(f, "txtLavStudio").Text = "Studio Nuovo"
+                                       Find(Of Button)(f, "cmdOK").PerformClick()
                                    End Sub).
-            Answer("frmUEcStudio", Sub(f) UiDriver.Ctl(Of Button)(f, "cmdAnnulla").PerformClick())
+            Answer("frmUEcStudio", Sub(f) Find(Of Button)(f, "cmdAnnulla").PerformClick())
             Assert.True(DatiStudio("Utente", "Via Utente", "0123", True, strStudio, strIndir))
             Assert.Equal({"|Inserire il nome dello studio." & vbCrLf}, ui.Texts)
             Assert.Equal("Studio Nuovo", strStudio)
@@ -189,7 +189,7 @@ Public Class MessagesTests
     <Fact>
     Public Sub ComboFormSelectsTheClickedItemAndRaisesClick()
         Using frm As Form = CType(Activator.CreateInstance(GetType(EcMsg).Assembly.GetType("Valvano.frmUEcCombo"), True), Form)
-            Dim lvw As ListView = UiDriver.Ctl(Of ListView)(frm, "lvwCombo")
+            Dim lvw As ListView = Find(Of ListView)(frm, "lvwCombo")
             lvw.View = View.List
             lvw.Items.AddRange({New ListViewItem("uno"), New ListViewItem("due")})
             Dim intClicks As Integer = 0

@@ -5,12 +5,6 @@ Imports Valvano
 ' players stop at their browser check); what their own code does is tested here.
 Public Class PlayersTests
 
-    Private Shared Function Priv(ByVal o As Object, ByVal strName As String, ParamArray args() As Object) As Object
-        Dim mi As MethodInfo = o.GetType().GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance)
-        If mi IsNot Nothing Then Return mi.Invoke(o, args)
-        Return o.GetType().GetField(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
-    End Function
-
     Private Shared Function Fetch(ByVal strUrl As String) As String
         Using wc As New Net.WebClient With {.Proxy = Nothing, .Encoding = Text.Encoding.UTF8}
             Dim dtEnd As Date = Now.AddSeconds(10)
@@ -65,9 +59,9 @@ Public Class PlayersTests
         Assert.Equal(ECJWPlayer.eInitError.eNeedLicenseKey, pl.Initialize())
         pl.PlayerLicenseKey = "LIC"
         Assert.Equal(ECJWPlayer.eInitError.eNeedIE8, pl.Initialize())
-        Assert.Contains("4.0", CStr(Priv(pl, "GetHtmlError", ECJWPlayer.eInitError.eNeedIE8)))
+        Assert.Contains("4.0", CStr(CallPriv(pl, "GetHtmlError", ECJWPlayer.eInitError.eNeedIE8)))
 
-        Dim strPage As String = CStr(Priv(pl, "GetHtml", ECJWPlayer.eRenderingMode.eHTML5))
+        Dim strPage As String = CStr(CallPriv(pl, "GetHtml", ECJWPlayer.eRenderingMode.eHTML5))
         Assert.Contains("<script src=""http://127.0.0.1/jwplayer.js""></script>" & vbLf & "<script>jwplayer.key=""LIC"";</script>", strPage.Replace(vbCr, ""))
         Assert.Contains("setup({file: ""http://127.0.0.1/v.mp4"", autostart: true, image: ""http://127.0.0.1/i.png"", primary:""html5""", strPage.Replace("  ", " "))
         Assert.DoesNotMatch("_[A-Z]+_URL_|_PLAYLIST_|_AUTOSTART_|_LICENSE_KEY_", strPage)
@@ -76,7 +70,7 @@ Public Class PlayersTests
         pl.ListbarPosition = "right" : pl.ListbarSize = 200 : pl.ListbarLayout = "basic"
         pl.PlayerHostingType = ECJWPlayer.ePlayerLibraryHostingType.eCluod
         pl.Autostart = False
-        strPage = CStr(Priv(pl, "GetHtml", ECJWPlayer.eRenderingMode.eFlash))
+        strPage = CStr(CallPriv(pl, "GetHtml", ECJWPlayer.eRenderingMode.eFlash))
         Assert.Contains("primary:""flash""", strPage)
         Assert.Contains("setup({ playlist: [{sources: [{file: ""RsCwQpYTKc8""}], title: """ & GetVideoPillolaEC700Desc(0) & """, description: """", image: """"},", strPage)
         Assert.Contains("""}], listbar: {position: ""right"", size: 200, layout: ""basic""},", strPage)

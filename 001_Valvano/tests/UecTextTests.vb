@@ -6,11 +6,6 @@ Imports Valvano
 ' custom control.
 Public Class UecTextTests
 
-    ' Raises a control's own event the way Windows Forms does, through its protected On... method.
-    Private Shared Sub Raise(ctl As Control, strMethod As String, e As EventArgs)
-        GetType(Control).GetMethod(strMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctl, {e})
-    End Sub
-
     Private Shared Function Inner(u As uecText, strName As String) As Control
         Return u.Controls(strName)
     End Function
@@ -39,16 +34,16 @@ Public Class UecTextTests
                 txt.Focus()
                 txt.Text = "250"
                 Dim kp As New KeyPressEventArgs("x"c)
-                Raise(txt, "OnKeyPress", kp)
+                CallPriv(txt, "OnKeyPress", kp)
                 Assert.True(kp.Handled)
                 ' Enter is swallowed and a Tab sent. Xvfb has no window manager, so Mono has no
                 ' active window to send it to: the move itself is left to the leave below.
                 Dim intKeys As Integer
                 AddHandler uL.KeyPress, Sub() intKeys += 1
                 kp = New KeyPressEventArgs(ChrW(13))
-                Raise(txt, "OnKeyPress", kp)
+                CallPriv(txt, "OnKeyPress", kp)
                 Assert.True(kp.Handled)
-                Raise(txt, "OnKeyPress", New KeyPressEventArgs("7"c))
+                CallPriv(txt, "OnKeyPress", New KeyPressEventArgs("7"c))
                 Assert.Equal(1, intKeys)
                 uL.PerformLeave()
                 Assert.Equal("100", uL.Text)
@@ -83,9 +78,9 @@ Public Class UecTextTests
                 Dim intClicks As Integer
                 AddHandler uC.CommandClick, Sub() intClicks += 1
                 CType(Inner(uC, "cmdText"), Button).PerformClick()
-                Raise(Inner(uC, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.F4))
-                Raise(Inner(uC, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.Down Or Keys.Alt))
-                Raise(Inner(uC, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.Down))
+                CallPriv(Inner(uC, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.F4))
+                CallPriv(Inner(uC, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.Down Or Keys.Alt))
+                CallPriv(Inner(uC, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.Down))
                 Assert.Equal(3, intClicks)
                 Assert.Equal("...", Inner(uC, "cmdText").Text)
 
@@ -119,8 +114,8 @@ Public Class UecTextTests
                 Dim cmd = Inner(u, "cmdText")
                 Dim fld = cmd.GetType().GetField("meState", BindingFlags.Instance Or BindingFlags.NonPublic)
                 Dim objNormal = fld.GetValue(cmd)
-                Raise(cmd, "OnMouseEnter", EventArgs.Empty)
-                Raise(cmd, "OnMouseLeave", EventArgs.Empty)
+                CallPriv(cmd, "OnMouseEnter", EventArgs.Empty)
+                CallPriv(cmd, "OnMouseLeave", EventArgs.Empty)
                 ' Mono has no visual styles, so leaving skips its reset; entering must skip too.
                 Assert.False(ComboBoxRenderer.IsSupported)
                 Assert.Equal(objNormal, fld.GetValue(cmd))
@@ -150,7 +145,7 @@ Public Class UecTextTests
                 Assert.Equal("ID", uTab.ValueMember)
 
                 For Each strExp In {"Beta", "Bravo", "Beta", "Charlie"}
-                    Raise(uList, "OnKeyDown", New KeyEventArgs(If(strExp = "Charlie", Keys.C, Keys.B)))
+                    CallPriv(uList, "OnKeyDown", New KeyEventArgs(If(strExp = "Charlie", Keys.C, Keys.B)))
                     Assert.Equal(strExp, uList.Text)
                 Next
                 uList.SelectedIndex = 0
@@ -159,13 +154,13 @@ Public Class UecTextTests
                 ' F4 opens the list of the combo; Enter on a row takes it.
                 Dim intPicks As Integer
                 AddHandler uTab.ComboClick, Sub() intPicks += 1
-                Raise(uTab, "OnKeyDown", New KeyEventArgs(Keys.F4))
+                CallPriv(uTab, "OnKeyDown", New KeyEventArgs(Keys.F4))
                 Assert.True(uTab.DroppedDown)
                 Dim lvw = CType(GetType(uecText).GetField("_mlvwCombo", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(uTab), ListView)
                 Assert.Equal({"Acciaio", "Rame", "Ghisa"}, lvw.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 Assert.True(lvw.Items(2).Selected)
                 lvw.Items(0).Selected = True
-                Raise(lvw, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+                CallPriv(lvw, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
                 Assert.False(uTab.DroppedDown)
                 Assert.Equal("Acciaio", uTab.Text)
                 Assert.Equal(1, intPicks)
@@ -195,20 +190,20 @@ Public Class UecTextTests
             Using frm = Host(uSql, uK)
                 uSql.SelectedValue = 8
                 Assert.Equal("Sughero", uSql.Text)
-                Raise(Inner(uSql, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.Down Or Keys.Alt))
+                CallPriv(Inner(uSql, "txtText"), "OnKeyDown", New KeyEventArgs(Keys.Down Or Keys.Alt))
                 Assert.True(uSql.DroppedDown)
                 Dim lvw = CType(GetType(uecText).GetField("_mlvwCombo", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(uSql), ListView)
                 Assert.Equal({"Materiale", "W/mK"}, lvw.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text).Take(2))
                 Assert.Equal("0,30", lvw.Items(0).SubItems(1).Text)
                 lvw.Items(0).Selected = True
-                Raise(lvw, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+                CallPriv(lvw, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
                 Assert.Equal("Laterizio", uSql.Text)
                 Assert.Equal(7L, uSql.SelectedValue)
 
                 uK.DroppedDown = True
                 Assert.True(uK.DroppedDown)
                 Dim lbl = CType(uK.CustomComboCtrl, Control).Controls.Find("lblTrasm03", True)(0)
-                Raise(lbl, "OnClick", EventArgs.Empty)
+                CallPriv(lbl, "OnClick", EventArgs.Empty)
                 Assert.False(uK.DroppedDown)
                 Assert.Equal("1,20", uK.Text)
             End Using

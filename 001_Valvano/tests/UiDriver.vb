@@ -54,10 +54,6 @@ Friend Class UiDriver
                                           End Sub))
     End Sub
 
-    Public Shared Function Ctl(Of T As Control)(ByVal frm As Form, ByVal vstrName As String) As T
-        Return CType(frm.Controls.Find(vstrName, True).First, T)
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         mobjTimer.Dispose()
     End Sub
