@@ -9,10 +9,11 @@ Public Class ECRadioButton
     Implements INotifyPropertyChanged
 
     ''' <summary>
-    ''' PropertyChanged is how a binding on EnumValue or Checked sees changes made inside the
-    ''' control, such as a click, and writes them back to the data source.
+    ''' PropertyChanged and EnumValueChanged are how a binding on EnumValue or Checked sees
+    ''' changes made inside the control, such as a click, and writes them back to the data source.
     ''' </summary>
     Public Event PropertyChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+    Public Event EnumValueChanged As EventHandler
     ''' <summary>
     ''' Modalità di rendering dell'icona dello stato del radio button
     ''' </summary>
@@ -134,6 +135,7 @@ Public Class ECRadioButton
                     mintEnumValue = Value
                     MyBase.Checked = (EnumValue = CheckedOnEnumValue)
                     RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("EnumValue"))    'Devo aggiornare gli altri RadioButton collegati allo stesso campo
+                    RaiseEvent EnumValueChanged(Me, EventArgs.Empty)
                 End If
             End If
         End Set

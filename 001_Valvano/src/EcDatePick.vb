@@ -158,7 +158,7 @@ Public Class EcDatePick
     ''' <summary>
     ''' Also fires when the tick changes through NullDate, Checked or Value.
     ''' </summary>
-    Private Sub chkValid_CheckStateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkValid.CheckStateChanged
+    Private Sub chkValid_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkValid.CheckedChanged
         RaiseEvent NullDateChanged(Me, New EventArgs())
         RaiseEvent CheckedChanged(Me, New EventArgs())
 

@@ -640,14 +640,14 @@ Public Class ctlEcLayers
 
       Select Case meDrawMode
         Case eLayersDrawMode.Left2Right
-          sngDeltaH = Math.Max(msngSpessore * sngYPerPixelForZ1, 1)
+          sngDeltaH = Math.Max(msngSpessore / sngYPerPixelForZ1, 1)
           ' This centres the whole stack horizontally. With the numbers above and a total of 300,
           ' the stack starts at 262.5 - 150 = 112.5 px from the left edge.
           sngWOffset = picDraw.Width / 2 - msngSpessore / sngXPerPixelForZ1 / 2
           sngHOffset = sngMargin / 2
 
         Case eLayersDrawMode.Top2Bottom
-          sngDeltaW = Math.Max(msngSpessore * sngYPerPixelForZ1, 1)
+          sngDeltaW = Math.Max(msngSpessore / sngYPerPixelForZ1, 1)
           sngWOffset = sngMargin / 2
           sngHOffset = picDraw.Height / 2 - msngSpessore / sngYPerPixelForZ1 / 2
 

@@ -61,6 +61,22 @@ Public Class ControlsTests
         Assert.Equal(-1, rb.EnumValue)
         Assert.Equal({"EnumValue", "EnumValue"}, lstProps.ToArray)
         Assert.False(rb.AutoCheck)
+        ' Two radios bound to one Version: a click on the second writes 2 back to the source.
+        Dim objPrj As New ListsTests.Project
+        Dim frm As New Form
+        Dim rb1 As New ECRadioButton With {.CheckStyle = ECRadioButton.eStyleCheck.ENumValue, .CheckedOnEnumValue = 1}
+        Dim rb2 As New ECRadioButton With {.CheckStyle = ECRadioButton.eStyleCheck.ENumValue, .CheckedOnEnumValue = 2, .Top = 30}
+        frm.Controls.AddRange({rb1, rb2})
+        rb1.DataBindingsAddEnumValue(objPrj, "Version")
+        rb2.DataBindingsAddEnumValue(objPrj, "Version")
+        frm.Show()
+        Try
+            rb2.PerformClick()
+            Assert.Equal(2, objPrj.Version)
+            Assert.True(rb2.Checked)
+        Finally
+            frm.Close()
+        End Try
 
         Dim x As New ctlX
         Dim intX As Integer
@@ -166,14 +182,16 @@ Public Class ControlsTests
         Assert.False(dtp.Enabled)
         dp.Value = New Date(2020, 3, 4)
         Assert.Equal(dtp.MinDate, dp.Value)
-        ' Ticked and unticked as the user does (Mono's CheckBox raises CheckStateChanged only
-        ' through CheckState, not through Checked).
-        CallPriv(dp.Controls(0).Controls.OfType(Of CheckBox).Single, "OnClick", EventArgs.Empty)
+        ' Ticked and unticked from code: the picker follows and NullDateChanged is raised.
+        Dim intNull As Integer
+        AddHandler dp.NullDateChanged, Sub(s, e) intNull += 1
+        dp.Checked = True
         Assert.True(dtp.Enabled)
         Assert.Equal(New Date(2020, 3, 4), dp.Value)
-        CallPriv(dp.Controls(0).Controls.OfType(Of CheckBox).Single, "OnClick", EventArgs.Empty)
+        dp.Value = dtp.MinDate
         Assert.True(dp.NullDate)
         Assert.False(dtp.Enabled)
+        Assert.Equal(2, intNull)
         Dim lstProps As New List(Of String)
         AddHandler dp.PropertyChanged, Sub(s, e) lstProps.Add(e.PropertyName)
         dp.ShowCheckBox = False
@@ -258,19 +276,28 @@ Public Class ControlsTests
             Assert.True(IsMesh(bmp.GetPixel(150, 60)))
             Assert.Equal(Color.Blue.ToArgb, bmp.GetPixel(300, 60).ToArgb)
             Assert.Equal(Color.White.ToArgb, bmp.GetPixel(420, 60).ToArgb)
+            ' The stack is 300 units high on the same scale (5 units a pixel): 60 px from 12.5.
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(300, 90).ToArgb)
         End Using
         lay.MoveLayer(0, 1)
         lay.UpdateLayer(0, 100)
         Assert.Equal(2, lay.LayerCount)
-        ' Now blue 100 then mesh 100: 200 px centred from 162.5.
+        ' Now blue 100 then mesh 100: 200 px centred from 162.5, 40 px high.
         Using bmp As Bitmap = Snap(pic)
-            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(150, 60).ToArgb)
-            Assert.Equal(Color.Blue.ToArgb, bmp.GetPixel(200, 60).ToArgb)
-            Assert.True(IsMesh(bmp.GetPixel(300, 60)))
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(150, 30).ToArgb)
+            Assert.Equal(Color.Blue.ToArgb, bmp.GetPixel(200, 30).ToArgb)
+            Assert.True(IsMesh(bmp.GetPixel(300, 30)))
         End Using
+        ' Top to bottom: 200 units at 5 a pixel, 40 px high from 42.5 and as wide from 12.5.
+        lay.DrawMode = ctlEcLayers.eLayersDrawMode.Top2Bottom
+        Using bmp As Bitmap = Snap(pic)
+            Assert.Equal(Color.Blue.ToArgb, bmp.GetPixel(30, 50).ToArgb)
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(100, 50).ToArgb)
+        End Using
+        lay.DrawMode = ctlEcLayers.eLayersDrawMode.Left2Right
         lay.Enabled = False
         Using bmp As Bitmap = Snap(pic)
-            Dim c As Color = bmp.GetPixel(200, 60)
+            Dim c As Color = bmp.GetPixel(200, 30)
             Assert.True(c.R = c.G AndAlso c.G = c.B)
         End Using
     End Sub
