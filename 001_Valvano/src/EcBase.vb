@@ -906,7 +906,8 @@ TheKeyIsntInCollection:
 
 		IsKey = False
 		Select Case TypeName(objTmp.Item(vstrKey))
-			Case ""
+			Case "Nothing"
+				Exit Function
 		End Select
 		IsKey = True
 		Exit Function
@@ -926,7 +927,8 @@ TheKeyIsntInCollection:
 
 		IsKey = False
 		Select Case TypeName(objTmp.Item(vstrKey))
-			Case ""
+			Case "Nothing"
+				Exit Function
 		End Select
 		IsKey = True
 

@@ -237,7 +237,8 @@ Err_:
                 .SqlLoad("Alignment", style.Alignment)
                 SqlRes = .SqlFormatInsert("Report")
                 DravoNiaObj.EcSqlExec(dbRpt, SqlRes)
-                style = colimn.InheritedStyle
+                ' Mono's column InheritedStyle is the column's own style alone: the grid's fills what it lacks.
+                style = New DataGridViewCellStyle(grid.DefaultCellStyle) : style.ApplyStyle(colimn.InheritedStyle)
                 .SqlLoadClear()
                 .SqlLoad("Report", frmRpt.Name)
                 .SqlLoad("Section", "Grid")

@@ -112,26 +112,20 @@ Public Class RtfDbTests
             colImp.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
             grd.Columns.Add(colImp)
             grd.Rows.Add()
-            ' Mono's column InheritedStyle is the column's own style, not merged with the grid's.
-            For Each col As DataGridViewColumn In grd.Columns
-                col.DefaultCellStyle.Font = New Font("Arial", 9)
-            Next
             Dim intHead = grd.ColumnHeadersHeight * grd.Rows(0).Height
-            frm.Controls.Add(New Label With {.Name = "lblTitle", .Text = "Lavori", .Top = 5, .Height = 20})
+            ' A plain grid on a form without lblTitle: no title row, fonts and colours from the grid.
             frm.Controls.Add(grd)
 
             EcRtfLoad.LoadTable(frm, dbRpt)
-            Assert.Equal(7L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Report='tabLavori'", 0S, VariantType.Long))
+            Assert.Equal(6L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Report='tabLavori'", 0S, VariantType.Long))
 
             Dim rtf As New EcRTF
             Dim s = rtf.Initialize(dbRpt) & rtf.TableParag("tabLavori", dbDati, "SELECT * FROM Righe", -5, True) & rtf.Terminate()
-            Assert.Contains("Lavori\par}", s)
             Assert.Contains("\trrh" & intHead & vbCrLf & "\trhdr", s)
             Assert.Contains("\cellx2100", s)
-            Assert.Contains("\cellx3100", s)
+            Assert.Contains("\clcbpat8\cellx3100", s)
             Assert.Contains("Descrizione\cell", s)
-            Assert.Contains("\qr\f0\fs", s)
-            Assert.Contains("1200,50\cell", s)
+            Assert.Contains("\qr\f0\fs" & Math.Round(grd.Font.Size * 2) & "\b0\i0\ul0\cf1 1200,50\cell", s)
             ' Header, 3 data rows and 2 blank rows up to the 5 asked for.
             Assert.Equal(6, Count(s, "\row"))
             Assert.Equal(4, Count(s, "\clbrdrt\brdrs\clbrdrb\brdrs\clbrdrl\brdrs\clbrdrr\brdrs"))
