@@ -73,7 +73,9 @@ Friend Class frmUEcStudio
 #Region "Controls events handlers"
     Private Sub cmdAnnulla_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAnnulla.Click
         mblnUpdate = False
-        Me.Hide()
+        ' Hidden first, so the FormClosing that Mono raises on DialogResult sees it closed; Mono
+        ' enables the caller's window again only when the dialog ends through DialogResult.
+        Me.Hide() : Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub cmdCopia_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCopia.Click
@@ -82,7 +84,7 @@ Friend Class frmUEcStudio
     End Sub
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
-        If Not CheckItem() Then Me.Hide()
+        If Not CheckItem() Then Me.Hide() : Me.DialogResult = DialogResult.OK
     End Sub
 
     ''' <summary>

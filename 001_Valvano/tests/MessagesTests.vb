@@ -177,12 +177,17 @@ Public Class MessagesTests
                                        Find(Of Button)(f, "cmdOK").PerformClick()
                                    End Sub).
             Answer("frmUEcStudio", Sub(f) Find(Of Button)(f, "cmdAnnulla").PerformClick())
+            Dim frmCaller As New Form
+            frmCaller.Show()
             Assert.True(DatiStudio("Utente", "Via Utente", "0123", True, strStudio, strIndir))
+            Assert.True(frmCaller.Enabled)
             Assert.Equal({"|Inserire il nome dello studio." & vbCrLf}, ui.Texts)
             Assert.Equal("Studio Nuovo", strStudio)
             Assert.Equal("Via Vecchia", strIndir)
             Assert.False(DatiStudio("Utente", "Via Utente", "0123", True, strStudio, strIndir))
+            Assert.True(frmCaller.Enabled)
             Assert.Equal("Studio Nuovo", strStudio)
+            frmCaller.Close()
         End Using
     End Sub
 
