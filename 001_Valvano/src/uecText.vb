@@ -1735,6 +1735,8 @@ Public Class uecText
         ' is reused and only re-hosted.
         If Me.mctlCustomComboCtrl Is Nothing Then
             Me.mDropDownHost = New ToolStripControlHost(CType(Me.mlvwCombo, System.Windows.Forms.Control))
+            ' Mono's host would give the list the drop-down's larger font after the list is sized.
+            If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then Me.mDropDownHost.Font = Me.mlvwCombo.Font
         Else
             Me.mDropDownHost = New ToolStripControlHost(CType(Me.mctlCustomComboCtrl, System.Windows.Forms.Control))
             Me.mDropDownHost.Padding = System.Windows.Forms.Padding.Empty

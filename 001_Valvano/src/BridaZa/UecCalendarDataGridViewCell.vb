@@ -18,7 +18,8 @@ Namespace BridaZa
 #Region " CELL "
 
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
-      MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+      ' Mono's grid has already created the editor from EditType; its base would replace it.
+      If EcBase.InstalledOS() <> EcBase.eInstalledOS.Unix Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
 
       ' This cast holds because the grid creates its editing control from EditType.
       ctl = CType(DataGridView.EditingControl, UecCalendarControl)

@@ -340,7 +340,8 @@ Public Class UecTextControl
             End If
         End Get
         Set(ByVal value As Object)
-            Text = CType(value, String)
+            ' As the getter: a combo list with a ValueMember takes the key (Mono's BeginEdit sets it back).
+            If CommandType = uecText.eCmdType.ecCmdComboList AndAlso ValueMember IsNot Nothing AndAlso ValueMember.Length > 0 Then SelectedValue = value Else Text = CType(value, String)
         End Set
     End Property
 
@@ -501,7 +502,8 @@ Public Class UecTextControl
             TB = CType(Controls(0), TextBox)
             'Si invia il messaggio (tasto premuto alla casella di testo), e non viene gestito da qui
             If TB IsNot Nothing And Me.CommandType <> eCmdType.ecCmdComboList Then
-                SendMessage(TB.Handle, m.Msg, m.WParam, m.LParam)
+                ' USER32's SendMessage does nothing under Mono: there the message goes to the text box's WndProc.
+                If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then ReflectMessage(TB.Handle, m) Else SendMessage(TB.Handle, m.Msg, m.WParam, m.LParam)
                 ProcessKeyEventArgs = True
             Else
                 ProcessKeyEventArgs = MyBase.ProcessKeyEventArgs(m)

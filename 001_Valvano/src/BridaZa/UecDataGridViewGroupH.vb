@@ -168,7 +168,9 @@ Namespace BridaZa
           ' Skips the columns the group covers, so they are not emitted one by one as well.
           j += iColspan
         End While
-        Return strRet & vbCrLf
+        ' Mono copies no row-header cell, so the first separator goes; lines end as the copied ones do.
+        If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix AndAlso strRet.Length > 0 Then strRet = strRet.Substring(1)
+        Return strRet & Environment.NewLine
       Catch ex As Exception
         Return ""
       End Try
@@ -341,7 +343,10 @@ Namespace BridaZa
       End If
       gridPen.Dispose()
       'ridisegno il testo dell'header per evitare disposizioni centraliz, vincolando alla parte inferiore come disegnato
+      ' Mono centres the text in the whole cell whatever rect is: it is moved down to the centre of rect.
+      If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then e.Graphics.TranslateTransform(0, (hgroupHeight + 1) \ 2)
       e.PaintContent(rect) : e.Handled = True
+      If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then e.Graphics.TranslateTransform(0, -((hgroupHeight + 1) \ 2))
     End Sub
     ''' <summary>
     ''' While the group header is enabled, any other sizing mode is reset, because the band needs a

@@ -97,6 +97,8 @@ Namespace BridaZa
                 Me.SelectedValue = mobjUecTextControl.SelectedValue
                 Me.Value = Me.SelectedValue
             End If
+            ' A drop-down still open would stay on screen once the editor is gone.
+            If mobjUecTextControl IsNot Nothing Then mobjUecTextControl.DroppedDown = False
             ' The reference is released before the base detach, so no handler in this cell touches
             ' the control after the grid has taken it back.
             mobjUecTextControl = Nothing
@@ -119,8 +121,9 @@ Namespace BridaZa
             ReDim tcolCmb(mlstCols.Count - 1)
 
             ' The base call has to come first, because it creates the editing control that is read
-            ' just below.
-            MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+            ' just below. Mono's grid has already created it from EditType; its base would replace it
+            ' with a plain text box.
+            If EcBase.InstalledOS() <> EcBase.eInstalledOS.Unix Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
 
             ' The cast holds because EditType returns UecTextControl.
             mobjUecTextControl = CType(Me.DataGridView.EditingControl, UecTextControl)
@@ -235,6 +238,15 @@ Namespace BridaZa
                     Next
                     Return ""
                 End If
+            End If
+
+            ' In a DataTable combo, the row whose ValueMember equals the key gives the text of the
+            ' first combo column, as in an object list.
+            If Me.CommandType = uecText.eCmdType.ecCmdComboList AndAlso Me.ValueMember IsNot Nothing AndAlso Me.ValueMember.Length > 0 AndAlso Me.ComboType = comboInitType.ComboDataTable AndAlso mobjDataTable IsNot Nothing AndAlso value IsNot Nothing AndAlso (TypeOf value IsNot String OrElse CStr(value).Length <> 0) Then
+                For Each objRow As DataRow In mobjDataTable.Rows
+                    If value = objRow(Me.ValueMember) Then Return objRow(Me.ColonneCombo(0).Field).ToString
+                Next
+                Return ""
             End If
 
             ' In a select combo, the query runs on every formatting call. ComboSql takes
@@ -665,6 +677,10 @@ Namespace BridaZa
                                         EcObjClose(objDR)
                                     End If
                                 End If
+                            ElseIf Me.ComboType = comboInitType.ComboDataTable AndAlso mobjDataTable IsNot Nothing Then
+                                For Each objRow As DataRow In mobjDataTable.Rows
+                                    If value = objRow(Me.ValueMember) Then objValueToShow = objRow(Me.ColonneCombo(0).Field) : Exit For
+                                Next
                             End If
                         Else
                             objValueToShow = value
@@ -717,6 +733,7 @@ Namespace BridaZa
                     ' Drawing only happens when the area is positive in both directions.
                     If objCellImageRect.Width > 0 AndAlso objCellImageRect.Height > 0 Then
                         mobjPaintingCell.DrawToBitmap(objBMP, objCellImageRect)
+                        If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then DrawChildrenToBitmap(mobjPaintingCell, objBMP)
                         rectDestination = New Rectangle(cellCurrBounds.Location, cellCurrBounds.Size)
                         graphics.DrawImage(objBMP, rectDestination, objCellImageRect, GraphicsUnit.Pixel)
                     End If
@@ -743,6 +760,22 @@ Namespace BridaZa
             Catch ex As Exception
 
             End Try
+        End Sub
+        ''' <summary>
+        ''' Mono's DrawToBitmap paints a control without its children, and a text box with no window
+        ''' draws neither its alignment nor its colour: the children are drawn here, a text box's
+        ''' text with TextRenderer.
+        ''' </summary>
+        Friend Shared Sub DrawChildrenToBitmap(ByVal ctl As Control, ByVal bmp As Bitmap)
+            For Each objChild As Control In ctl.Controls
+                If objChild.Visible AndAlso TypeOf objChild Is TextBox Then
+                    Using objG As Graphics = Graphics.FromImage(bmp)
+                        TextRenderer.DrawText(objG, objChild.Text, objChild.Font, objChild.Bounds, objChild.ForeColor, (New TextFormatFlags() {TextFormatFlags.Left, TextFormatFlags.Right, TextFormatFlags.HorizontalCenter})(CType(objChild, TextBox).TextAlign))
+                    End Using
+                ElseIf objChild.Visible Then
+                    objChild.DrawToBitmap(bmp, objChild.Bounds)
+                End If
+            Next
         End Sub
         ''' <summary>
         ''' Accetta il valore del controllo di editing e chiude il controllo

@@ -101,9 +101,10 @@ Public Function GetEditingControlFormattedValue(ByVal context As DataGridViewDat
 	End Function
 
 	''' <summary>
-	''' Text selection is done in OnEnter instead.
+	''' Text selection is done in OnEnter too; Mono's grid keeps the focus, so OnEnter never runs there.
 	''' </summary>
 	Public Sub PrepareEditingControlForEdit(ByVal selectAll As Boolean) Implements IDataGridViewEditingControl.PrepareEditingControlForEdit
+		If selectAll Then Me.Select(0, Me.Text.Length)
 	End Sub
 
 	Public ReadOnly Property RepositionEditingControlOnValueChange() As Boolean Implements IDataGridViewEditingControl.RepositionEditingControlOnValueChange
@@ -138,7 +139,8 @@ Public Function GetEditingControlFormattedValue(ByVal context As DataGridViewDat
 
         Dim txtCtrl As TextBox = DirectCast(Me.Controls(1), TextBox)
         If txtCtrl IsNot Nothing Then
-            SendMessage(txtCtrl.Handle, m.Msg, m.WParam, m.LParam)
+            ' USER32's SendMessage does nothing under Mono: there the message goes to the text box's WndProc.
+            If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then ReflectMessage(txtCtrl.Handle, m) Else SendMessage(txtCtrl.Handle, m.Msg, m.WParam, m.LParam)
             Return True
         End If
 
@@ -192,8 +194,11 @@ Public Class UecUpDownDataGridViewCell
 
 		Dim tmpString As String = System.String.Empty
 
-		MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+		' Mono's grid has already created the editor from EditType; its base would replace it.
+		If EcBase.InstalledOS() <> EcBase.eInstalledOS.Unix Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
         mobjNUDCtl = DirectCast(Me.DataGridView.EditingControl, UecUpDownControl)
+        ' OnTextChanged below needs the grid; Mono gives it only after this sub.
+        mobjNUDCtl.EditingControlDataGridView = Me.DataGridView
 
         mobjNUDCtl.TextAlign = mobjHAlignment
         ' NumericUpDown moves the other bound when the two cross. Setting Maximum first keeps both
@@ -207,7 +212,7 @@ Public Class UecUpDownDataGridViewCell
 
         ' Null, DBNull and empty text are stored back in the cell as 0 before the range check and
         ' formatting.
-        If (Me.Value Is Nothing) OrElse (Me.Value Is DBNull.Value) OrElse (CType(Me.Value, String).Equals(System.String.Empty)) Then Me.Value = 0
+        If (Me.Value Is Nothing) OrElse (Me.Value Is DBNull.Value) OrElse (CType(Me.Value, String).Equals(System.String.Empty)) Then Me.Value = 0D
         ' The control's Value setter throws outside Minimum to Maximum, so an out-of-range value
         ' is not given to it. The Text below still shows that value, e.g. 3.5 with two decimals as
         ' "3.50".
@@ -284,7 +289,8 @@ Public Class UecUpDownDataGridViewCell
                 drpRect = GetAdjustedEditingControlBounds(drpRect, cellStyle)
                 Dim drpCtl As NumericUpDown = mobjPaintingNUD
                 ' Parent the editing control to the DataGridView so its display can be controlled.
-                If EcBase.InstalledOS() < 13 Then
+                ' Not under Mono: there each paint of the parented control makes the grid paint again.
+                If EcBase.InstalledOS() < 13 AndAlso EcBase.InstalledOS() <> EcBase.eInstalledOS.Unix Then
                     drpCtl.Parent = DataGridView
                 End If
 
@@ -313,6 +319,7 @@ Public Class UecUpDownDataGridViewCell
 
                 If drpPos.Width > 0 AndAlso drpPos.Height > 0 Then 'if width or height = 0 an error is raised
                     mobjPaintingNUD.DrawToBitmap(bmp, drpPos)
+                    If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then UecTextDataGridViewCell.DrawChildrenToBitmap(mobjPaintingNUD, bmp)
                     graphics.DrawImage(bmp, New Rectangle(drpRect.Location, drpRect.Size), drpPos, GraphicsUnit.Pixel)
                 End If
 
@@ -333,8 +340,8 @@ Public Class UecUpDownDataGridViewCell
 
 	Public Overloads Overrides Sub PositionEditingControl(ByVal setLocation As Boolean, ByVal setSize As Boolean, ByVal cellBounds As Rectangle, ByVal cellClip As Rectangle, ByVal cellStyle As DataGridViewCellStyle, ByVal singleVerticalBorderAdded As Boolean, ByVal singleHorizontalBorderAdded As Boolean, ByVal isFirstDisplayedColumn As Boolean, ByVal isFirstDisplayedRow As Boolean)
         ' The editing panel takes the cell bounds, and the control fills the adjusted area inside
-        ' it.
-        Dim vDrpVerch As Rectangle = MyBase.PositionEditingPanel(cellBounds, cellClip, cellStyle, singleVerticalBorderAdded, singleHorizontalBorderAdded, isFirstDisplayedColumn, isFirstDisplayedRow)
+        ' it. Mono has no editing panel (PositionEditingPanel throws): the control takes the cell bounds.
+        Dim vDrpVerch As Rectangle = If(EcBase.InstalledOS() = EcBase.eInstalledOS.Unix, cellBounds, MyBase.PositionEditingPanel(cellBounds, cellClip, cellStyle, singleVerticalBorderAdded, singleHorizontalBorderAdded, isFirstDisplayedColumn, isFirstDisplayedRow))
         vDrpVerch = GetAdjustedEditingControlBounds(vDrpVerch, cellStyle)
         MyBase.DataGridView.EditingControl.Location = New Point(vDrpVerch.X, vDrpVerch.Y)
         MyBase.DataGridView.EditingControl.Size = New Size(vDrpVerch.Width, vDrpVerch.Height)
@@ -369,8 +376,9 @@ Public Class UecUpDownDataGridViewCell
 	End Function
 
 	Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
-        ' Empty values are stored as 0, so the cell never holds null or DBNull through this path.
-        If (value Is Nothing) OrElse (value Is DBNull.Value) OrElse (CType(value, String).Equals(System.String.Empty)) Then value = 0
+        ' Empty values are stored as 0, so the cell never holds null or DBNull through this path. A
+        ' Decimal 0: Mono parses typed text with the type of the stored value.
+        If (value Is Nothing) OrElse (value Is DBNull.Value) OrElse (CType(value, String).Equals(System.String.Empty)) Then value = 0D
         Return MyBase.SetValue(rowIndex, value)
     End Function
 
