@@ -42,6 +42,12 @@ Public Class GridCellsTests
         g(1, 0).Value = 7
         g(2, 0).Value = "testo"
         Using frm As Form = HostGrid(g)
+            ' Each cell paints its value (dark text on the white cell).
+            g.ClearSelection()
+            Dim bmp As Bitmap = Snap(g)
+            For i As Integer = 0 To 2
+                Assert.True(Count(bmp, g.GetCellDisplayRectangle(i, 0, False), AddressOf Dark) > 10)
+            Next
             Assert.Equal("12.50", g(0, 0).FormattedValue)
             Assert.Equal("007", g(1, 0).FormattedValue)
             Assert.Equal("testo", g(2, 0).FormattedValue)
@@ -79,8 +85,8 @@ Public Class GridCellsTests
                 cmd.ExecuteNonQuery()
             End Using
             Dim col As New EcCtl.tCols With {.Field = "Nome", .Visible = 1, .Width = 80, .ColType = "T"}
-            Dim lst As New UecTextDataGridViewCell, sql As New UecTextDataGridViewCell, cfg As New UecTextDataGridViewCell
-            For Each c As UecTextDataGridViewCell In {lst, sql, cfg}
+            Dim lst As New UecTextDataGridViewCell, sql As New UecTextDataGridViewCell, cfg As New UecTextDataGridViewCell, tab As New UecTextDataGridViewCell
+            For Each c As UecTextDataGridViewCell In {lst, sql, cfg, tab}
                 c.SetText("", uecText.eCmdType.ecCmdComboList)
                 c.ValueMember = "ID"
                 c.ColonneCombo.Add(col)
@@ -94,9 +100,15 @@ Public Class GridCellsTests
             cfg.ColonneCombo = New ArrayList
             cfg.CFGConnection = cnn
             cfg.ComboCFGGrid = "VOCI"
-            Dim g As UecDataGridView = GridOf(lst, sql, cfg)
+            tab.ComboType = UecTextDataGridViewCell.comboInitType.ComboDataTable
+            tab.DataTable = New DataTable
+            tab.DataTable.Columns.Add("ID", GetType(Long))
+            tab.DataTable.Columns.Add("Nome", GetType(String))
+            tab.DataTable.Rows.Add(1L, "Uno")
+            tab.DataTable.Rows.Add(2L, "Due")
+            Dim g As UecDataGridView = GridOf(lst, sql, cfg, tab)
             Using frm As Form = HostGrid(g)
-                For i As Integer = 0 To 2
+                For i As Integer = 0 To 3
                     g(i, 0).Value = 2L
                     Assert.Equal("Due", g(i, 0).FormattedValue)
                     Assert.Equal(2L, CType(g(i, 0), UecTextDataGridViewCell).SelectedValue)
@@ -117,6 +129,46 @@ Public Class GridCellsTests
         Assert.Equal(Date.Now.ToShortDateString(), g(1, 0).FormattedValue)
     End Sub
 
+    ' A click into each cell shows the cell's own editor: command and padlock buttons raise
+    ' UecCellCommandClick (the padlock unlocks), the combo list drops down, typed values are stored.
+    <Fact>
+    Public Sub ClickIntoEachCellEditsWithItsOwnEditor()
+        Dim dec As New UecTextDataGridViewCell, cmd As New UecTextDataGridViewCell, pad As New UecTextDataGridViewCell, cbo As New UecTextDataGridViewCell
+        dec.SetDecimal("0.00")
+        cmd.SetText("", uecText.eCmdType.ecCmdCommand)
+        pad.SetText("", uecText.eCmdType.ecCmdPadLock, True)
+        cbo.SetText("", uecText.eCmdType.ecCmdComboList)
+        cbo.ValueMember = "ID"
+        cbo.ColonneCombo.Add(New EcCtl.tCols With {.Field = "Nome", .Visible = 1, .Width = 80, .ColType = "T"})
+        cbo.ComboType = UecTextDataGridViewCell.comboInitType.ComboObjList
+        cbo.ObjList = New List(Of Combo) From {New Combo With {.ID = 1, .Nome = "Uno"}, New Combo With {.ID = 2, .Nome = "Due"}}
+        Dim g As UecDataGridView = GridOf(dec, cmd, pad, cbo, New UecUpDownDataGridViewCell With {.DecimalPlaces = 2}, New UecCalendarDataGridViewCell)
+        g(0, 0).Value = 3
+        g(3, 0).Value = 2L
+        g(4, 0).Value = 3.5D
+        Dim clicks As Integer = 0, drops As Integer = 0
+        AddHandler g.UecCellCommandClick, Sub(s, e) clicks += 1
+        AddHandler g.UecCellDropDown, Sub(s, e) drops += 1
+        Dim editors() As Type = {GetType(UecTextControl), GetType(UecTextControl), GetType(UecTextControl), GetType(UecTextControl), GetType(UecUpDownControl), GetType(UecCalendarControl)}
+        Using frm As Form = HostGrid(g)
+            For i As Integer = 0 To 5
+                ' The pointer rests on the cell's button, at its right end.
+                Dim r As Rectangle = g.GetCellDisplayRectangle(i, 0, False)
+                Cursor.Position = g.PointToScreen(New Point(r.Right - 6, r.Y + r.Height \ 2))
+                Raise(g, "OnCellClick", New DataGridViewCellEventArgs(i, 0))
+                Assert.IsType(editors(i), g.EditingControl)
+                If i = 0 Then TypeKeys(g, "7.25")
+                If i = 4 Then TypeKeys(g, "12.5")
+                If i = 5 Then CType(g.EditingControl, UecCalendarControl).Value = New Date(2024, 4, 15)
+                g.EndEdit()
+            Next
+            Assert.Equal(2, clicks)
+            Assert.Equal(1, drops)
+            Assert.False(CType(g(2, 0), UecTextDataGridViewCell).UecReadOnly)
+            Assert.Equal({"7.25", "Due", "12.50", New Date(2024, 4, 15).ToShortDateString()}, {g(0, 0).FormattedValue, g(3, 0).FormattedValue, g(4, 0).FormattedValue, g(5, 0).FormattedValue})
+        End Using
+    End Sub
+
     ' The shared spin control is disposed with the first grid's form; the one put in its place must
     ' paint without failing (it used to be an editing control with no grid, whose TextChanged threw).
     <Fact>
@@ -134,7 +186,13 @@ Public Class GridCellsTests
             Snap(g)
             RemoveHandler AppDomain.CurrentDomain.FirstChanceException, onError
             Assert.Equal(0, errors)
-            Assert.Equal("3.50", g.Controls.OfType(Of NumericUpDown).Single().Text)
+            ' The painting control stays out of the grid (there each paint asked for another), so the
+            ' shown grid stays responsive, and the cell paints its value.
+            Assert.Empty(g.Controls.OfType(Of NumericUpDown))
+            frm.Show()
+            Pump()
+            g.ClearSelection()
+            Assert.True(Count(Snap(g), g.GetCellDisplayRectangle(0, 0, False), AddressOf Dark) > 10)
         End Using
     End Sub
 End Class

@@ -4,8 +4,6 @@ Imports Valvano.BridaZa
 ' Helpers for the grid tests (J29-J31): a shown form, the grid drawn to a bitmap, pixel counts
 ' and the grid's protected mouse/drag handlers called as the window system would.
 Friend Module GridKit
-    ' Spin cells are drawn on a form never shown: under Mono the painting control they put in the grid
-    ' makes each paint ask for another, so the message loop never empties.
     Friend Function HostGrid(ctl As Control, Optional show As Boolean = True) As Form
         Dim frm As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0), .Size = New Size(640, 360)}
         ctl.Dock = DockStyle.Fill
@@ -46,6 +44,13 @@ Friend Module GridKit
         Dim r As Rectangle = g.GetCellDisplayRectangle(col, row, False)
         Return New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)
     End Function
+
+    ' Characters typed on the focused grid reach it as WM_CHAR messages.
+    Friend Sub TypeKeys(g As Control, text As String)
+        For Each ch As Char In text
+            GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {Message.Create(g.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+        Next
+    End Sub
 
     Friend Function TextColumn(name As String, Optional cell As DataGridViewCell = Nothing) As UecDataGridViewColumn
         Dim col As New UecDataGridViewColumn With {.Name = name, .Width = 100}
@@ -97,15 +102,14 @@ Public Class GridTests
         End Using
     End Sub
 
-    ' A click on a cell begins editing only with AutoEdit. (Combo cells cannot drop down under Mono:
-    ' its DataGridViewTextBoxCell.InitializeEditingControl always installs its own TextBox editor.)
+    ' A click on a cell begins editing, with the cell's own editor, only with AutoEdit.
     <Fact>
     Public Sub AutoEditClickBeginsEdit()
         Dim g As UecDataGridView = NewGrid()
         Using frm As Form = HostGrid(g)
-            Raise(g, "OnCellClick", New DataGridViewCellEventArgs(2, 1))
-            Assert.True(g.IsCurrentCellInEditMode)
-            Assert.Equal(New Point(2, 1), g.CurrentCellAddress)
+            Raise(g, "OnCellClick", New DataGridViewCellEventArgs(1, 1))
+            Assert.IsType(Of UecTextControl)(g.EditingControl)
+            Assert.Equal(New Point(1, 1), g.CurrentCellAddress)
             g.EndEdit()
             g.AutoEdit = False
             Raise(g, "OnCellClick", New DataGridViewCellEventArgs(2, 3))
@@ -192,8 +196,9 @@ Public Class GridTests
         g.ColumnHeadersHeight = 44
         Using frm As Form = HostGrid(g)
             ' In the band, the lines between A, B and C go under a group over the three, and the
-            ' caption is drawn in the middle of B.
+            ' caption is drawn in the middle of B; B's own header text stays readable below it.
             Dim rb As Rectangle = g.GetCellDisplayRectangle(1, -1, True)
+            Dim own As New Rectangle(rb.Left + 2, rb.Top + rb.Height * 2 \ 3, rb.Width - 4, rb.Height \ 3 - 2)
             Dim seams As New Rectangle(rb.Left - 2, rb.Top + 3, 3, 8)
             Dim caption As New Rectangle(rb.Left + 20, rb.Top + 1, rb.Width - 40, 14)
             Dim bg As Integer = g.ColumnHeadersDefaultCellStyle.BackColor.ToArgb()
@@ -205,18 +210,20 @@ Public Class GridTests
             Dim bmp As Bitmap = Snap(g)
             Assert.Equal(0, Count(bmp, seams, line))
             Assert.True(Count(bmp, caption, AddressOf Dark) > 10)
+            Assert.True(Count(bmp, own, AddressOf Dark) > 10)
 
+            ' The group line lines up with the copied lines (Mono copies no row-header cell).
             g.SelectAll()
             Dim od As DataObject = g.GetClipboardContent()
-            Assert.StartsWith(",Gruppo,," & vbCrLf, od.GetText(TextDataFormat.CommaSeparatedValue))
-            Assert.StartsWith(vbTab & "Gruppo" & vbTab & vbTab & vbCrLf, od.GetText(TextDataFormat.Text))
+            Assert.StartsWith("Gruppo,," & Environment.NewLine & "0,0,c0", od.GetText(TextDataFormat.CommaSeparatedValue))
+            Assert.StartsWith("Gruppo" & vbTab & vbTab & Environment.NewLine & "0" & vbTab, od.GetText(TextDataFormat.Text))
 
             Assert.True(g.ColumnsHeaderGroupRemove("A"))
             Assert.False(g.ColumnsHeaderGroupRemove("A"))
             Assert.Equal(before, Count(Snap(g), seams, line))
             g.ColumnsHeaderGroupAdd("B", "Altro", 2)
             g.ColumnsHeaderGroupClear()
-            Assert.StartsWith(",,," & vbCrLf, g.GetClipboardContent().GetText(TextDataFormat.CommaSeparatedValue))
+            Assert.StartsWith(",," & Environment.NewLine, g.GetClipboardContent().GetText(TextDataFormat.CommaSeparatedValue))
         End Using
     End Sub
 End Class
