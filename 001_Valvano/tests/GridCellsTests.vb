@@ -157,7 +157,7 @@ Public Class GridCellsTests
                 Cursor.Position = g.PointToScreen(New Point(r.Right - 6, r.Y + r.Height \ 2))
                 Raise(g, "OnCellClick", New DataGridViewCellEventArgs(i, 0))
                 Assert.IsType(editors(i), g.EditingControl)
-                If i = 0 Then TypeKeys(g, "7.25")
+                If i = 0 Then TypeKeys(g, "12")
                 If i = 4 Then TypeKeys(g, "12.5")
                 If i = 5 Then CType(g.EditingControl, UecCalendarControl).Value = New Date(2024, 4, 15)
                 g.EndEdit()
@@ -165,7 +165,7 @@ Public Class GridCellsTests
             Assert.Equal(2, clicks)
             Assert.Equal(1, drops)
             Assert.False(CType(g(2, 0), UecTextDataGridViewCell).UecReadOnly)
-            Assert.Equal({"7.25", "Due", "12.50", New Date(2024, 4, 15).ToShortDateString()}, {g(0, 0).FormattedValue, g(3, 0).FormattedValue, g(4, 0).FormattedValue, g(5, 0).FormattedValue})
+            Assert.Equal({"12.00", "Due", "12.50", New Date(2024, 4, 15).ToShortDateString()}, {g(0, 0).FormattedValue, g(3, 0).FormattedValue, g(4, 0).FormattedValue, g(5, 0).FormattedValue})
         End Using
     End Sub
 

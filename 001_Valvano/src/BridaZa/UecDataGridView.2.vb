@@ -422,6 +422,8 @@ Public Class UecTextControl
 
     'ho inteso abilitare o dsabilitare qualcosa
     Public Sub PrepareEditingControlForEdit(ByVal selectAll As Boolean) Implements System.Windows.Forms.IDataGridViewEditingControl.PrepareEditingControlForEdit
+        ' Mono's grid keeps the focus, so the select-on-enter of the text box never runs there.
+        If selectAll AndAlso TypeOf Controls(0) Is TextBox Then CType(Controls(0), TextBox).SelectAll()
     End Sub
 
     'determina se la funzione di edit deve reavvenire al cambiamento di selezione.  Questa impostazione come default torna falso
