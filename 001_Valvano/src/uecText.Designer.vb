@@ -9,6 +9,8 @@ Partial Class uecText
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            ' The last drop-down goes with the control (its host disposes the list or custom control).
+            If disposing AndAlso Me.mDropDown IsNot Nothing Then Me.mDropDown.Dispose()
         Finally
             MyBase.Dispose(disposing)
         End Try

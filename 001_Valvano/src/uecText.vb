@@ -560,12 +560,12 @@ Public Class uecText
                 End Select
         End Select
 
-        ' ecCrTab is the default set in the constructor. Enter is swallowed and a Tab is sent, so
-        ' focus moves to the next control.
+        ' ecCrTab is the default set in the constructor. Enter is swallowed and the form selects
+        ' the next control in tab order, as Tab would (Mono's SendKeys sends nothing here).
         If Me.SubstCR = eSubstCR.ecCrTab Then
             If e.KeyChar = vbCr Then
                 e.Handled = True
-                System.Windows.Forms.SendKeys.Send("{TAB}")
+                Me.ParentForm.SelectNextControl(Me, True, True, True, True)
             End If
         End If
         ' Handled keys are not forwarded to this control's KeyPress handlers.
@@ -1739,11 +1739,14 @@ Public Class uecText
             Me.mDropDownHost = New ToolStripControlHost(CType(Me.mctlCustomComboCtrl, System.Windows.Forms.Control))
             Me.mDropDownHost.Padding = System.Windows.Forms.Padding.Empty
             Me.mDropDownHost.Margin = System.Windows.Forms.Padding.Empty
+            Me.mDropDownHost.AutoSize = False
             If TypeOf Me.mctlCustomComboCtrl Is UserControl Then
                 Me.mDropDownHost.Font = CType(Me.mctlCustomComboCtrl, UserControl).Font
                 Me.mDropDownHost.BackColor = CType(Me.mctlCustomComboCtrl, UserControl).BackColor
             End If
         End If
+        ' The previous drop-down is disposed, its host taken out first so the reused control lives on.
+        If Me.mDropDown IsNot Nothing Then Me.mDropDown.Items.Clear() : Me.mDropDown.Dispose()
         Me.mDropDown = New ToolStripDropDown
         Me.mDropDown.Padding = System.Windows.Forms.Padding.Empty
         Me.mDropDown.Margin = System.Windows.Forms.Padding.Empty

@@ -48,17 +48,16 @@ Public Class SolarControlsTests
         Dim t As New uecText With {.CommandType = uecText.eCmdType.ecCmdCombo, .CustomComboCtrl = k}
         Using frm = Host(t, 200, 24)
             t.Dock = DockStyle.None
-            t.DroppedDown = True
-            Pump()
+            ' The drop-down button opens the picker; the value 1.6 is clicked where it shows.
+            Dim cmd = t.Controls("cmdCbo")
+            ClickAt(cmd.PointToScreen(New Point(cmd.Width \ 2, cmd.Height \ 2)))
             Assert.True(t.DroppedDown)
-            Dim lbl = Find(Of Label)(k, "lblTrasm03")
-            Assert.Equal((1.2).ToString("0.0"), lbl.Text)
-            CallPriv(lbl, "OnClick", EventArgs.Empty)
-            Pump()
+            Dim lbl = Find(Of Label)(k, "lblTrasm08")
+            Assert.Equal((1.6).ToString("0.0"), lbl.Text)
+            ClickAt(lbl.PointToScreen(New Point(lbl.Width \ 2, lbl.Height \ 2)))
             Assert.False(t.DroppedDown)
-            Assert.Equal(1.2, k.SelectedValue)
-            Assert.Equal((1.2).ToString(), t.Text)
-            CType(Priv(t, "_mDropDown"), IDisposable).Dispose()
+            Assert.Equal(1.6, k.SelectedValue)
+            Assert.Equal((1.6).ToString(), t.Text)
         End Using
     End Sub
 

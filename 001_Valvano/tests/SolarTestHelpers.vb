@@ -26,6 +26,12 @@ Public Module SolarTestHelpers
         Next
     End Sub
 
+    ''' <summary>A real pointer click at a screen point of the test's display (xdotool).</summary>
+    Public Sub ClickAt(p As Point)
+        Diagnostics.Process.Start("xdotool", "mousemove " & p.X & " " & p.Y & " click 1").WaitForExit()
+        Pump()
+    End Sub
+
     Public Function Find(Of T As Control)(root As Control, name As String) As T
         Return CType(root.Controls.Find(name, True)(0), T)
     End Function

@@ -36,13 +36,13 @@ Public Class UecTextTests
                 Dim kp As New KeyPressEventArgs("x"c)
                 CallPriv(txt, "OnKeyPress", kp)
                 Assert.True(kp.Handled)
-                ' Enter is swallowed and a Tab sent. Xvfb has no window manager, so Mono has no
-                ' active window to send it to: the move itself is left to the leave below.
+                ' Enter is swallowed and the next control in tab order takes the focus.
                 Dim intKeys As Integer
                 AddHandler uL.KeyPress, Sub() intKeys += 1
                 kp = New KeyPressEventArgs(ChrW(13))
                 CallPriv(txt, "OnKeyPress", kp)
                 Assert.True(kp.Handled)
+                Assert.True(Inner(uD, "txtText").Focused)
                 CallPriv(txt, "OnKeyPress", New KeyPressEventArgs("7"c))
                 Assert.Equal(1, intKeys)
                 uL.PerformLeave()
