@@ -9,68 +9,6 @@ Public Class EcList(Of T)
     Inherits BindingList(Of T)
     Implements IBindingListView
 
-    Private Enum parsingFilterState
-        pfsReadingPropertyName
-        pfsEqualChar
-        pfsMinorChar
-        pfsMajorChar
-        pfsReadingStringValue
-        pfsReadingNumericValue
-        pfsCheckDoubleApice
-        pfsError
-        pfsIdle
-        pfsDotChar
-        pfsReadingMonth
-        pfsReadingDay
-        pfsReadingYear
-        pfsReadingMinutes
-        pfsReadingSeconds
-        pfsReadingHour
-        pfsEscape
-        pfsL
-        pfsI
-        pfsK
-        pfsE
-        pfsReadingOperator
-        pfsReadingSubproperty
-        pfsMinusChar
-    End Enum
-
-    ''' <summary>
-    ''' The operation in progress. ClearItems and InsertItem do their bookkeeping only when this is
-    ''' Idle. Each public operation saves the value, sets its own, and restores the saved value when
-    ''' done.
-    ''' </summary>
-    Private Enum currentStatus
-        Filtering
-        Idle
-        RemovingFilter
-        RemovingSort
-        AdvancedSorting
-        PlainSorting
-        Inserting
-    End Enum
-
-    ''' <summary>
-    ''' Records which operations shaped the visible list and in which order.
-    ''' AdvanceSortedThenFiltered means sorted first, then filtered; FilteredThenPlainSorted is the
-    ''' reverse. The order decides what each shadow list holds, and so how a sort or a filter is
-    ''' undone. ShutUpAndWork is set while an internal operation rebuilds the list, so nested calls
-    ''' to Filter, ApplySort, RemoveFilter and InsertItem skip their own transitions.
-    ''' </summary>
-    Private Enum creationStatus
-        'Stati possibili della lista
-        AdvanceSorted
-        AdvanceSortedThenFiltered
-        Filtered
-        FilteredThenAdvanceSorted
-        FilteredThenPlainSorted
-        None
-        PlainSorted
-        PlainSortedThenFiltered
-        ShutUpAndWork
-    End Enum
-
     '   Dichiarazioni variabili
     Private mblnSorted As Boolean = False
     Private mSortDirection As ListSortDirection = ListSortDirection.Ascending
