@@ -48,7 +48,7 @@ Friend Module GridKit
     ' Characters typed on the focused grid reach it as WM_CHAR messages.
     Friend Sub TypeKeys(g As Control, text As String)
         For Each ch As Char In text
-            GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {Message.Create(g.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+            CallPriv(g, "WndProc", Message.Create(g.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero))
         Next
     End Sub
 
