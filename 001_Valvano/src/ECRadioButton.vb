@@ -332,6 +332,11 @@ Public Class ECRadioButton
                 Else
                     EnumValue = CheckedOnEnumValue
                 End If
+                ' Mono's Binding does not hear the source's PropertyChanged, so the controls bound
+                ' to it, the other radios of the field too, read the source again here.
+                If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix AndAlso DataBindings("EnumValue") IsNot Nothing Then
+                    For Each objBind As Binding In DataBindings("EnumValue").BindingManagerBase.Bindings : objBind.ReadValue() : Next
+                End If
             Else
                 MyBase.OnClick(e)
             End If

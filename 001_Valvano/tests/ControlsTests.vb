@@ -61,19 +61,19 @@ Public Class ControlsTests
         Assert.Equal(-1, rb.EnumValue)
         Assert.Equal({"EnumValue", "EnumValue"}, lstProps.ToArray)
         Assert.False(rb.AutoCheck)
-        ' Two radios bound to one Version: a click on the second writes 2 back to the source.
+        ' Three radios bound to one Version: a click on the second writes 2 back to the source,
+        ' and the first, checked before, is unchecked at once.
         Dim objPrj As New ListsTests.Project
         Dim frm As New Form
-        Dim rb1 As New ECRadioButton With {.CheckStyle = ECRadioButton.eStyleCheck.ENumValue, .CheckedOnEnumValue = 1}
-        Dim rb2 As New ECRadioButton With {.CheckStyle = ECRadioButton.eStyleCheck.ENumValue, .CheckedOnEnumValue = 2, .Top = 30}
-        frm.Controls.AddRange({rb1, rb2})
-        rb1.DataBindingsAddEnumValue(objPrj, "Version")
-        rb2.DataBindingsAddEnumValue(objPrj, "Version")
+        Dim rbs As ECRadioButton() = Enumerable.Range(1, 3).Select(Function(i) New ECRadioButton With {.CheckStyle = ECRadioButton.eStyleCheck.ENumValue, .CheckedOnEnumValue = i, .Top = 30 * i}).ToArray
+        frm.Controls.AddRange(rbs)
+        For Each rbEach As ECRadioButton In rbs : rbEach.DataBindingsAddEnumValue(objPrj, "Version") : Next
         frm.Show()
         Try
-            rb2.PerformClick()
+            Assert.True(rbs(0).Checked)
+            rbs(1).PerformClick()
             Assert.Equal(2, objPrj.Version)
-            Assert.True(rb2.Checked)
+            Assert.Equal({False, True, False}, rbs.Select(Function(r) r.Checked).ToArray)
         Finally
             frm.Close()
         End Try
