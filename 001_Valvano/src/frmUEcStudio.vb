@@ -90,10 +90,12 @@ Friend Class frmUEcStudio
     ''' <summary>
     ''' A user close (such as Alt+F4) is treated as Annulla and cancelled, so the form is only
     ''' hidden and the caller can still read Updated. Mono also reports UserClosing when OK or
-    ''' Annulla hide the dialog; the form is then no longer visible.
+    ''' Annulla hide the dialog; the form is then no longer visible. Under Mono a cancelled close
+    ''' leaves the caller's window disabled, so there the close goes on with Updated False.
     ''' </summary>
     Private Sub frmUEcStudio_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If eventArgs.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
+            If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then mblnUpdate = False : Exit Sub
             cmdAnnulla_Click(cmdAnnulla, New System.EventArgs())
             eventArgs.Cancel = True
         End If

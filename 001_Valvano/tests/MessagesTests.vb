@@ -176,7 +176,11 @@ Public Class MessagesTests
                                        Find(Of TextBox)(f, "txtLavStudio").Text = "Studio Nuovo"
                                        Find(Of Button)(f, "cmdOK").PerformClick()
                                    End Sub).
-            Answer("frmUEcStudio", Sub(f) Find(Of Button)(f, "cmdAnnulla").PerformClick())
+            Answer("frmUEcStudio", Sub(f) Find(Of Button)(f, "cmdAnnulla").PerformClick()).
+            Answer("frmUEcStudio", Sub(f)
+                                       Find(Of TextBox)(f, "txtLavStudio").Text = "Altro"
+                                       f.Close()
+                                   End Sub)
             Dim frmCaller As New Form
             frmCaller.Show()
             Assert.True(DatiStudio("Utente", "Via Utente", "0123", True, strStudio, strIndir))
@@ -184,6 +188,10 @@ Public Class MessagesTests
             Assert.Equal({"|Inserire il nome dello studio." & vbCrLf}, ui.Texts)
             Assert.Equal("Studio Nuovo", strStudio)
             Assert.Equal("Via Vecchia", strIndir)
+            Assert.False(DatiStudio("Utente", "Via Utente", "0123", True, strStudio, strIndir))
+            Assert.True(frmCaller.Enabled)
+            Assert.Equal("Studio Nuovo", strStudio)
+            ' Closed by its window, as a window manager closes it: as Annulla.
             Assert.False(DatiStudio("Utente", "Via Utente", "0123", True, strStudio, strIndir))
             Assert.True(frmCaller.Enabled)
             Assert.Equal("Studio Nuovo", strStudio)
