@@ -169,6 +169,30 @@ Public Class GridCellsTests
         End Using
     End Sub
 
+    ' Escape in a text cell whose own text box has the caret (a second click puts it there) cancels
+    ' the edit, and the next text cell clicked takes typed keys.
+    <Fact>
+    Public Sub CellClickedAfterEscapeTakesTypedKeys()
+        Dim g As New UecDataGridViewGroupH With {.AllowUserToAddRows = False}
+        For i As Integer = 0 To 1
+            Dim c As New UecTextDataGridViewCell
+            c.SetText()
+            g.Columns.Add(TextColumn("c" & i, c))
+        Next
+        g.Rows.Add(1)
+        Using frm As Form = HostGrid(g)
+            ClickAt(g.PointToScreen(Centre(g, 0, 0)))
+            ClickAt(g.PointToScreen(Centre(g, 0, 0)))
+            PressKeys("type x")
+            PressKeys("key Escape")
+            Assert.False(g.IsCurrentCellInEditMode)
+            ClickAt(g.PointToScreen(Centre(g, 1, 0)))
+            PressKeys("type dopo")
+            g.EndEdit()
+            Assert.Equal("dopo", g(1, 0).Value)
+        End Using
+    End Sub
+
     ' The shared spin control is disposed with the first grid's form; the one put in its place must
     ' paint without failing (it used to be an editing control with no grid, whose TextChanged threw).
     <Fact>

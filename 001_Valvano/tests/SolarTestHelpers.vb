@@ -32,6 +32,12 @@ Public Module SolarTestHelpers
         Pump()
     End Sub
 
+    ''' <summary>Real keys to the focused window of the test's display (xdotool "type abc", "key Escape").</summary>
+    Public Sub PressKeys(args As String)
+        Diagnostics.Process.Start("xdotool", args).WaitForExit()
+        Pump()
+    End Sub
+
     Public Function Find(Of T As Control)(root As Control, name As String) As T
         Return CType(root.Controls.Find(name, True)(0), T)
     End Function

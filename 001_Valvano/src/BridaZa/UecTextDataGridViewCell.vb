@@ -99,6 +99,8 @@ Namespace BridaZa
             End If
             ' A drop-down still open would stay on screen once the editor is gone.
             If mobjUecTextControl IsNot Nothing Then mobjUecTextControl.DroppedDown = False
+            ' Under Mono the focus would stay in the text box of the editor taken away: the grid takes it.
+            If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix AndAlso mobjUecTextControl IsNot Nothing AndAlso mobjUecTextControl.ContainsFocus Then Me.DataGridView.Focus()
             ' The reference is released before the base detach, so no handler in this cell touches
             ' the control after the grid has taken it back.
             mobjUecTextControl = Nothing
