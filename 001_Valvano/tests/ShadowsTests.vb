@@ -18,21 +18,17 @@ Public Class ShadowsTests
     <Fact>
     Public Sub ShadowToolSetsTheSectorsItCovers()
         Dim c As New ctlEcShadows
-        Using frm = Host(c, 800, 560)
+        Dim shown As Form = Nothing
+        Using frm = Host(c, 800, 560), ui = New UiDriver().
+                Answer("dlgShadowTool", Sub(dlg)
+                                            shown = dlg
+                                            Find(Of uecText)(dlg, "txtH").Text = "10"
+                                            Find(Of uecText)(dlg, "txtD").Text = "10"
+                                            Find(Of uecText)(dlg, "txtL").Text = "20"
+                                            Find(Of uecText)(dlg, "txtAlfa").Text = "0"
+                                            Find(Of Button)(dlg, "cmdOk").PerformClick()
+                                        End Sub)
             c.Latitudine_gr = 45
-            Dim tmr As New Timer With {.Interval = 200}, shown As Form = Nothing
-            AddHandler tmr.Tick, Sub()
-                                     Dim dlg = Application.OpenForms.OfType(Of dlgShadowTool)().FirstOrDefault()
-                                     If dlg Is Nothing Then Return
-                                     tmr.Stop()
-                                     shown = dlg
-                                     Find(Of uecText)(dlg, "txtH").Text = "10"
-                                     Find(Of uecText)(dlg, "txtD").Text = "10"
-                                     Find(Of uecText)(dlg, "txtL").Text = "20"
-                                     Find(Of uecText)(dlg, "txtAlfa").Text = "0"
-                                     Find(Of Button)(dlg, "cmdOk").PerformClick()
-                                 End Sub
-            tmr.Start()
             c.ShadowTool()
             shown.Dispose()
             ' atan(10/10) = 45°; half of 20 m seen from 10 m spans ±45°, sectors 8 to 17.
