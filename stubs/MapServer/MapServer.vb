@@ -9,6 +9,8 @@
 Public Class Server
     Private mListener As TcpListener
     Private mLogin As String, mPassword As String
+    ' Mono's System.Drawing is not safe for drawing on several threads at once: maps are drawn one at a time.
+    Private Shared ReadOnly mDrawLock As New Object
     ''' <summary>Request lines received, newest last.</summary>
     Public ReadOnly Requests As New Collections.Generic.List(Of String)
 
@@ -78,7 +80,10 @@ Public Class Server
             End If
         End If
         Dim q As Specialized.NameValueCollection = Web.HttpUtility.ParseQueryString(If(strTarget.Contains("?"), strTarget.Substring(strTarget.IndexOf("?"c) + 1), ""))
-        Dim bytImg As Byte() = DrawMap(q)
+        Dim bytImg As Byte()
+        SyncLock mDrawLock
+            bytImg = DrawMap(q)
+        End SyncLock
         If Not strTarget.Split("?"c)(0).EndsWith("/staticmap") OrElse bytImg Is Nothing Then
             Answer(s, "400 Bad Request", "text/plain", Text.Encoding.ASCII.GetBytes("Bad request"))
         Else
