@@ -389,7 +389,7 @@ Public Class UecTextControl
                 Keys.A, Keys.B, Keys.C, Keys.D, Keys.E, Keys.F, _
                 Keys.G, Keys.H, Keys.I, Keys.J, Keys.K, Keys.L, _
                 Keys.M, Keys.N, Keys.O, Keys.P, Keys.Q, Keys.R, _
-                Keys.S, Keys.T, Keys.U, Keys.W, Keys.X, Keys.Y, Keys.Z, _
+                Keys.S, Keys.T, Keys.U, Keys.V, Keys.W, Keys.X, Keys.Y, Keys.Z, _
                 Keys.Separator, Keys.Decimal, Keys.OemPeriod, Keys.OemOpenBrackets
                 Return True
             Case Else
