@@ -569,6 +569,9 @@ Namespace BridaZa
                 End If
             Catch ex As Exception
 
+            Finally
+                oPen.Dispose()
+                oStringFormat.Dispose()
             End Try
         End Sub
 
@@ -959,7 +962,7 @@ Namespace BridaZa
 
         <Obsolete("Usare l'overload Friend senza parametro e", False)>
         Overloads Sub OnUpArrow(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
-            If e.RowIndex <= 0 Then
+            If e.RowIndex > 0 Then
                 Me.SetBeginEdit(e.RowIndex - 1, e.ColumnIndex)
             End If
         End Sub
@@ -980,7 +983,7 @@ Namespace BridaZa
 
         <Obsolete("Usare l'overload Friend senza parametro e", False)>
         Overloads Sub OnDownArrow(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
-            If e.RowIndex >= Me.Rows.Count - 1 Then
+            If e.RowIndex < Me.Rows.Count - 1 Then
                 Me.SetBeginEdit(e.RowIndex + 1, e.ColumnIndex)
             End If
         End Sub
