@@ -25,9 +25,10 @@ Friend Class ButtonCmd
         ' The button is always composed on a 20x20 bitmap drawn at the top-left corner, whatever
         ' the control's size.
         Dim mImage As Image = New Bitmap(20, 20, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+        Dim mComposed As Image = mImage
         Dim g As Graphics = Graphics.FromImage(mImage)
 
-        ButtonRenderer.DrawButton(g, e.ClipRectangle, meState)
+        ButtonRenderer.DrawButton(g, New Rectangle(0, 0, 20, 20), meState)
         ' The white frame covers the outermost pixel ring (0 to 19), and single white pixels are
         ' set just inside each corner.
         If CInt(EcBase.InstalledOS()) < 13 Then
@@ -46,6 +47,9 @@ Friend Class ButtonCmd
         If Not Me.Enabled Then mImage = EcBase.CreateGrayscaledBitmap(mImage)
 
         e.Graphics.DrawImage(mImage, 0, 0)
+        g.Dispose()
+        mImage.Dispose()
+        mComposed.Dispose()
     End Sub
 
     Protected Overrides Sub OnMouseEnter(ByVal e As System.EventArgs)
