@@ -1206,7 +1206,7 @@ Public Class CfgUser
             End If
             If objCfgUser.Utente.Length = 0 Then
                 objCfgUser.Utente = UserNull
-                IO.File.Delete(GetCfgPathFileName() & "_last")
+                IO.File.Delete(strFileCfg & "_last")
             End If
             ' Utente is padded to four digits and then prefixed with "A". For example, "12"
             ' becomes "0012" and then "A0012". Values of five or more characters stay unchanged.
