@@ -188,7 +188,7 @@ SqlFormatUpdateErr:
 
     If Not Command Is Nothing Then
       For Each udtField In mcolSql
-        If udtField.Name = vstrNomeCampo Then
+        If udtField.Name = vstrNomeCampo AndAlso udtField.Param IsNot Nothing Then
           ' Removes the parameter of every entry with that name.
           Command.Parameters.Remove(udtField.Param)
         End If
