@@ -272,16 +272,20 @@ Public Module DravoNiaObj
         If vstrPassword.Length > 0 Then
             strConnectionString += ";"
             ' Jet and ACE take the database password under the Jet OLEDB: prefix, and the SQL
-            ' Server Compact OLE DB provider takes it under SSCE:. Any other provider gets a plain
-            ' Database Password=. The match is on dotted parts, so Microsoft.ACE.OLEDB.12.0
-            ' qualifies.
+            ' Server Compact OLE DB provider takes it under SSCE:. The SQL Server providers take
+            ' Password=, and any other provider gets a plain Database Password=. The match is on
+            ' dotted parts, so Microsoft.ACE.OLEDB.12.0 qualifies.
             If vstrProvider.ToUpper.Contains(".JET.") Or _
                     vstrProvider.ToUpper.Contains(".ACE.") Then
-                strConnectionString += "Jet OLEDB:"
+                strConnectionString += "Jet OLEDB:Database Password=" & vstrPassword
             ElseIf vstrProvider.ToUpper.Contains(".SQLSERVER.CE.") Then
-                strConnectionString += "SSCE:"
+                strConnectionString += "SSCE:Database Password=" & vstrPassword
+            ElseIf vstrProvider.ToUpper.StartsWith("SQLOLEDB") Or _
+                    vstrProvider.ToUpper.StartsWith("SQLNCLI") Then
+                strConnectionString += "Password=" & vstrPassword
+            Else
+                strConnectionString += "Database Password=" & vstrPassword
             End If
-            strConnectionString += "Database Password=" & vstrPassword
         End If
 
         enumTmp = eDataErr.dravoNiaError
@@ -512,6 +516,7 @@ Public Module DravoNiaObj
 
             If File.Exists(pPath) Then
                 pProcess = New Process()
+                Using pProcess
                 pProcess.StartInfo.FileName = pPath
 
                 ' The argument order is database path, SQL, provider, password, each in double
@@ -562,6 +567,7 @@ Public Module DravoNiaObj
                     rstrMsg = "Timeout error"
                     Return eDataErr.dravoNiaError
                 End If
+                End Using
 
             Else
                 rstrMsg = "EcSql.exe file not found"
@@ -860,6 +866,7 @@ Public Module DravoNiaObj
 
 			If File.Exists(pPath) Then
 				pProcess = New Process()
+				Using pProcess
 				pProcess.StartInfo.FileName = pPath
 				pArgs = """" & vstrFilePath & """" & " " & _
 						"""" & vstrSql & """" & " " & _
@@ -890,6 +897,7 @@ Public Module DravoNiaObj
 					pProcess.Kill()
 					strErr = "Timeout error"
 				End If
+				End Using
 
 			Else
 				strErr = "EcSql.exe file not found"
@@ -1411,7 +1419,7 @@ Public Module DravoNiaObj
             Case VariantType.Single, VariantType.Double, VariantType.Currency, VariantType.Decimal
                 objValore = CDbl(NullDef(objValore, 0))
             Case VariantType.Date
-                objValore = CDate(NullDef(objValore, 0))
+                objValore = CDate(NullDef(objValore, Date.FromOADate(0)))
             Case VariantType.Null
                 objValore = Convert.DBNull
             Case VariantType.Boolean
@@ -1469,7 +1477,7 @@ Public Module DravoNiaObj
             Case VariantType.Single, VariantType.Double, VariantType.Currency, VariantType.Decimal
                 objValore = CDbl(NullDef(objValore, 0))
             Case VariantType.Date
-                objValore = CDate(NullDef(objValore, 0))
+                objValore = CDate(NullDef(objValore, Date.FromOADate(0)))
             Case VariantType.Null
                 objValore = Convert.DBNull
             Case VariantType.Boolean
@@ -1525,7 +1533,7 @@ Public Module DravoNiaObj
             Case VariantType.Single, VariantType.Double, VariantType.Currency, VariantType.Decimal
                 objValore = CDbl(NullDef(objValore, 0))
             Case VariantType.Date
-                objValore = CDate(NullDef(objValore, 0))
+                objValore = CDate(NullDef(objValore, Date.FromOADate(0)))
             Case VariantType.Null
                 objValore = Convert.DBNull
             Case VariantType.Boolean
@@ -1581,8 +1589,10 @@ Public Module DravoNiaObj
         ' The expected count is 0 because a schema change has no affected rows to compare.
         ColumnDbAdd = _
             EcSqlExec(vconDb, strSql, 0)
+        Exit Function
 
 L0:
+        ColumnDbAdd = EcErr(Err)
     End Function
 
     ''' <summary>
@@ -1621,8 +1631,10 @@ L0:
         End If
         ColumnDbUpd = _
             EcSqlExec(vconDb, strSql, 0)
+        Exit Function
 
 L0:
+        ColumnDbUpd = EcErr(Err)
     End Function
 
     ''' <summary>
