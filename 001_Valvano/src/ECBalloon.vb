@@ -271,7 +271,8 @@ Public Class ECBalloon
         Dim width As Integer
         Dim height As Integer
         Dim px0 As New Pen(Color.Black, 2)
-        Dim rect As Rectangle = e.ClipRectangle
+        Dim rctForm As Rectangle = mfrmBalloon.ClientRectangle
+        Dim rect As Rectangle = rctForm
         ' Leaves a 20 px band above and below for the tail tip. Example: a 112x112 form gives
         ' body (1,20)-(110,72).
         rect.Inflate(-1, -LATO_RECT_PUNTA)
@@ -297,12 +298,12 @@ Public Class ECBalloon
                 x = rect.Left + rect.Width - 1 - LATO_ARCO - LATO_RECT_PUNTA
                 y = rect.Top
                 st_x = rect.Left + rect.Width - 1
-                st_y = e.ClipRectangle.Top
+                st_y = rctForm.Top
 
                 dosi.AddLine(x, y, st_x, st_y)
 
                 x = rect.Left + rect.Width - 1
-                y = e.ClipRectangle.Top
+                y = rctForm.Top
                 st_x = rect.Left + rect.Width - 1 - LATO_ARCO
                 st_y = rect.Top
 
@@ -311,12 +312,12 @@ Public Class ECBalloon
                 x = rect.Left + LATO_ARCO
                 y = rect.Top
                 st_x = rect.Left
-                st_y = e.ClipRectangle.Top
+                st_y = rctForm.Top
 
                 dosi.AddLine(x, y, st_x, st_y)
 
                 x = rect.Left
-                y = e.ClipRectangle.Top
+                y = rctForm.Top
                 st_x = rect.Left + LATO_ARCO + LATO_RECT_PUNTA
                 st_y = rect.Top
 
@@ -373,12 +374,12 @@ Public Class ECBalloon
                 x = rect.Left + rect.Width - 1 - LATO_ARCO
                 y = rect.Top + rect.Height - 1
                 st_x = rect.Left + rect.Width - 1
-                st_y = e.ClipRectangle.Top + e.ClipRectangle.Height - 1
+                st_y = rctForm.Top + rctForm.Height - 1
 
                 dosi.AddLine(x, y, st_x, st_y)
 
                 x = rect.Left + rect.Width - 1
-                y = e.ClipRectangle.Top + e.ClipRectangle.Height - 1
+                y = rctForm.Top + rctForm.Height - 1
                 st_x = rect.Left + rect.Width - 1 - LATO_ARCO - LATO_RECT_PUNTA
                 st_y = rect.Top + rect.Height - 1
 
@@ -402,12 +403,12 @@ Public Class ECBalloon
                 x = rect.Left + LATO_ARCO + LATO_RECT_PUNTA
                 y = rect.Top + rect.Height - 1
                 st_x = rect.Left
-                st_y = e.ClipRectangle.Top + e.ClipRectangle.Height - 1
+                st_y = rctForm.Top + rctForm.Height - 1
 
                 dosi.AddLine(x, y, st_x, st_y)
 
                 x = rect.Left
-                y = e.ClipRectangle.Top + e.ClipRectangle.Height - 1
+                y = rctForm.Top + rctForm.Height - 1
                 st_x = rect.Left + LATO_ARCO
                 st_y = rect.Top + rect.Height - 1
 
@@ -439,7 +440,11 @@ Public Class ECBalloon
         ' Filling after the outline covers its inner half, so about 1 px of the 2 px pen stays
         ' visible.
         e.Graphics.DrawPath(px0, dosi)
-        e.Graphics.FillPath(New SolidBrush(BackColor), dosi)
+        Using brsBack As New SolidBrush(BackColor)
+            e.Graphics.FillPath(brsBack, dosi)
+        End Using
+        px0.Dispose()
+        dosi.Dispose()
 
         If mctlCurrUserCtrl Is Nothing AndAlso mimgCurrImage IsNot Nothing Then
             ' Offset 6 is half of IMG_MARGIN, which centres the content in the body.
@@ -456,6 +461,7 @@ Public Class ECBalloon
             mctlCurrUserCtrl.DrawToBitmap(bmp, rctTemp)
 
             e.Graphics.DrawImage(bmp, rect.Left + 6, rect.Top + 6)
+            bmp.Dispose()
         End If
     End Sub
 
@@ -464,7 +470,8 @@ Public Class ECBalloon
     ''' those of the rounded shape.
     ''' </summary>
     Private Sub drawSquareBallon(e As PaintEventArgs)
-        Dim rect As Rectangle = e.ClipRectangle
+        Dim rctForm As Rectangle = mfrmBalloon.ClientRectangle
+        Dim rect As Rectangle = rctForm
         rect.Inflate(-1, -LATO_RECT_PUNTA)
         Dim ptList As New List(Of Point)
 
@@ -473,11 +480,11 @@ Public Class ECBalloon
         If mblnDown Then
             If mblnLeft Then
                 ptList.Add(New Point(rect.Left + rect.Width - 1 - LATO_ARCO - LATO_RECT_PUNTA, rect.Top))
-                ptList.Add(New Point(rect.Left + rect.Width - 1, e.ClipRectangle.Top))
+                ptList.Add(New Point(rect.Left + rect.Width - 1, rctForm.Top))
                 ptList.Add(New Point(rect.Left + rect.Width - 1 - LATO_ARCO, rect.Top))
             Else
                 ptList.Add(New Point(rect.Left + LATO_ARCO, rect.Top))
-                ptList.Add(New Point(rect.Left, e.ClipRectangle.Top))
+                ptList.Add(New Point(rect.Left, rctForm.Top))
                 ptList.Add(New Point(rect.Left + LATO_ARCO + LATO_RECT_PUNTA, rect.Top))
             End If
         End If
@@ -487,11 +494,11 @@ Public Class ECBalloon
         If Not mblnDown Then
             If mblnLeft Then
                 ptList.Add(New Point(rect.Left + rect.Width - 1 - LATO_ARCO, rect.Top + rect.Height - 1))
-                ptList.Add(New Point(rect.Left + rect.Width - 1, e.ClipRectangle.Top + e.ClipRectangle.Height - 1))
+                ptList.Add(New Point(rect.Left + rect.Width - 1, rctForm.Top + rctForm.Height - 1))
                 ptList.Add(New Point(rect.Left + rect.Width - 1 - LATO_ARCO - LATO_RECT_PUNTA, rect.Top + rect.Height - 1))
             Else
                 ptList.Add(New Point(rect.Left + LATO_ARCO + LATO_RECT_PUNTA, rect.Top + rect.Height - 1))
-                ptList.Add(New Point(rect.Left, e.ClipRectangle.Top + e.ClipRectangle.Height - 1))
+                ptList.Add(New Point(rect.Left, rctForm.Top + rctForm.Height - 1))
                 ptList.Add(New Point(rect.Left + LATO_ARCO, rect.Top + rect.Height - 1))
             End If
         End If
@@ -507,7 +514,11 @@ Public Class ECBalloon
         e.Graphics.FillRectangle(Brushes.Fuchsia, e.ClipRectangle)
 
         e.Graphics.DrawPath(px0, gpr)
-        e.Graphics.FillPath(New SolidBrush(BackColor), gpr)
+        Using brsBack As New SolidBrush(BackColor)
+            e.Graphics.FillPath(brsBack, gpr)
+        End Using
+        px0.Dispose()
+        gpr.Dispose()
 
         If mctlCurrUserCtrl Is Nothing AndAlso mimgCurrImage IsNot Nothing Then
             e.Graphics.DrawImage(mimgCurrImage, rect.Left + 6, rect.Top + 6)
@@ -521,6 +532,7 @@ Public Class ECBalloon
             mctlCurrUserCtrl.DrawToBitmap(bmp, rctTemp)
 
             e.Graphics.DrawImage(bmp, rect.Left + 6, rect.Top + 6)
+            bmp.Dispose()
         End If
     End Sub
 
@@ -589,6 +601,7 @@ Public Class ECBalloon
         Next
 
         mlstCtrls.Clear()
+        HideBalloon()
     End Sub
 
     ''' <summary>
