@@ -76,6 +76,7 @@ Public Class ECLogManager
         ' current log level
 
         If ((logLevelLocal > LOG_LEVEL_VALUES.LOG_NEVER) And (logLevel <= logLevelLocal)) Then
+            SyncLock GetType(ECLogManager)
             Try
                 ' if we didn't open the file, open it for this instance only
                 If (swFile Is Nothing) Then
@@ -93,17 +94,20 @@ Public Class ECLogManager
                     Date.Now.ToLongTimeString(), Process.GetCurrentProcess.Id.ToString, _
                     Thread.CurrentThread.GetHashCode.ToString(), strLog))
 
-                ' close output to log file automatically
-                If (blnAutoOpen) Then
-                    closeFile()
-                End If
-
             Catch
 
                 ' if it all fails, return an error
                 retVal = -1
 
+            Finally
+
+                ' close output to log file automatically, also after a failed write
+                If (blnAutoOpen) Then
+                    closeFile()
+                End If
+
             End Try
+            End SyncLock
         End If
 
         ' assume everything is okay
@@ -215,7 +219,7 @@ Public Class ECLogManager
         ' is: name_yyyymmdd.extension
         ' build a wildcard string for searching
         Dim logFilesDirectoryInfo As DirectoryInfo = _
-            New DirectoryInfo(Path.GetDirectoryName(fileName))
+            New DirectoryInfo(Path.GetDirectoryName(Path.GetFullPath(fileName)))
 
         ' construct the filename searching
         Dim searchString As String = Path.GetFileNameWithoutExtension(fileName) & _
