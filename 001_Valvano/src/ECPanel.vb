@@ -102,7 +102,9 @@ Public Class ECPanel
             ' A pen is centred on its line, so the rectangle is inset by half the width to keep
             ' the stroke inside the panel. With a width of 4, it is drawn at (2,2) with size
             ' Width-4 by Height-4.
-            e.Graphics.DrawRectangle(New Pen(mcolDisplayBorderColor, BorderWidth), CInt(System.Math.Truncate(BorderWidth / 2)), CInt(System.Math.Truncate(BorderWidth / 2)), Me.Width - BorderWidth, Me.Height - BorderWidth)
+            Using penBorder As New Pen(mcolDisplayBorderColor, BorderWidth)
+                e.Graphics.DrawRectangle(penBorder, CInt(System.Math.Truncate(BorderWidth / 2)), CInt(System.Math.Truncate(BorderWidth / 2)), Me.Width - BorderWidth, Me.Height - BorderWidth)
+            End Using
         End If
     End Sub
 
@@ -132,6 +134,12 @@ Public Class ECPanel
         MyBase.OnControlAdded(e)
         AddHandler e.Control.MouseEnter, AddressOf ctrls_MouseEnter
         AddHandler e.Control.MouseLeave, AddressOf ctrls_MouseLeave
+    End Sub
+
+    Protected Overrides Sub OnControlRemoved(ByVal e As ControlEventArgs)
+        MyBase.OnControlRemoved(e)
+        RemoveHandler e.Control.MouseEnter, AddressOf ctrls_MouseEnter
+        RemoveHandler e.Control.MouseLeave, AddressOf ctrls_MouseLeave
     End Sub
 
     Private Sub ctrls_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
