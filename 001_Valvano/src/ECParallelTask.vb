@@ -16,6 +16,7 @@ Public Class ECParallelTask : Implements IDisposable
 
         Public Property TaskID As Integer = -1
         Public Property TaskError As Exception = Nothing
+        Public Property Notified As Boolean = False
 
         Public Sub Clear()
             _Action = Nothing
@@ -128,7 +129,7 @@ Public Class ECParallelTask : Implements IDisposable
 
                 datEndWait = Now
                 If intAvailableWait <> -1 Then
-                    intAvailableWait -= CInt(Math.Round((datEndWait - datStartWait).TotalMilliseconds(), 0))
+                    intAvailableWait = Math.Max(0, intAvailableWait - CInt(Math.Round((datEndWait - datStartWait).TotalMilliseconds(), 0)))
                 End If
             Else
                 blnRetVal = False
@@ -212,8 +213,9 @@ Public Class ECParallelTask : Implements IDisposable
         SyncLock SyncRoot
             If mlstTask.Count > 0 Then
                 For intCnt As Integer = mlstTask.Count - 1 To 0 Step -1
-                    If mlstTask(intCnt).Status = TaskStatus.Completed OrElse _
-                        mlstTask(intCnt).Status = TaskStatus.ErrorOccured Then
+                    If (mlstTask(intCnt).Status = TaskStatus.Completed OrElse _
+                        mlstTask(intCnt).Status = TaskStatus.ErrorOccured) AndAlso _
+                        mlstTask(intCnt).Notified Then
                         mlstTask(intCnt).Clear()
                         mlstTask.RemoveAt(intCnt)
                     End If
@@ -303,7 +305,7 @@ Public Class ECParallelTask : Implements IDisposable
 
                             datEndWait = Now
                             If intAvailableWait <> -1 Then
-                                intAvailableWait -= CInt(Math.Round((datEndWait - datStartWait).TotalMilliseconds(), 0))
+                                intAvailableWait = Math.Max(0, intAvailableWait - CInt(Math.Round((datEndWait - datStartWait).TotalMilliseconds(), 0)))
                             End If
 
                             If blnRetVal Then
@@ -414,6 +416,9 @@ Public Class ECParallelTask : Implements IDisposable
         Dim tskTask As TaskItem = GetTask(CType(sender, BackgroundWorker))
 
         If tskTask IsNot Nothing Then
+            SyncLock SyncRoot
+                tskTask.Notified = True
+            End SyncLock
             RaiseEvent TaskCompleted(tskTask.TaskID, e.Result, e.UserState)
         End If
     End Sub
