@@ -180,7 +180,7 @@ Public Class ECRadioButton
     ''' <summary>
     ''' Spessore del bordo
     ''' </summary>
-    <Description("Spessore del bordo"), Category("EcAspetto"), DefaultValue(0)> _
+    <Description("Spessore del bordo"), Category("EcAspetto"), DefaultValue(1)> _
     Public Property BorderWidth() As Integer
         Get
             Return mintBorderWidth
@@ -237,7 +237,7 @@ Public Class ECRadioButton
     ''' <summary>
     ''' Stato dell'evidenziazione automatica del bordo al passaggio del mouse
     ''' </summary>
-    <Description("Evidenziazione automatica del bordo al passaggio del mouse"), Category("EcAspetto"), DefaultValue(False)> _
+    <Description("Evidenziazione automatica del bordo al passaggio del mouse"), Category("EcAspetto"), DefaultValue(True)> _
     Public Property HighLightOnMouseHover() As Boolean
         Get
             Return mblnHighLightOnMouseHover
