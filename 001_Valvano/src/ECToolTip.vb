@@ -84,6 +84,7 @@ Public Class ECToolTip
         moLinear = New LinearGradientBrush(e.Bounds, Color.White, Color.LightGray, LinearGradientMode.Vertical)
         e.Graphics.FillPath(moLinear, loPath)
         e.Graphics.DrawPath(Pens.Gray, loPath)
+        moLinear.Dispose()
 
         ' Disegna l'icona
         If Not EcTootTipIcon Is Nothing Then
@@ -107,10 +108,13 @@ Public Class ECToolTip
                 ' The title starts at x = 34 (5 + 5 + 24) and is centred in a 29-pixel band,
                 ' so a 20-pixel-high title gets y = top + 9.5. Body text starts at y = 34,
                 ' below the icon.
-                e.Graphics.DrawString(ToolTipTitle, fTitleFont, New SolidBrush(EcTootTipTitleColor), e.Bounds.Left + cInnerBorders * 2 + cIconSize, e.Bounds.Top + cInnerBorders + (cInnerBorders + cIconSize - szTitleText.Height) / 2, sf)
+                Using brTitle As New SolidBrush(EcTootTipTitleColor)
+                    e.Graphics.DrawString(ToolTipTitle, fTitleFont, brTitle, e.Bounds.Left + cInnerBorders * 2 + cIconSize, e.Bounds.Top + cInnerBorders + (cInnerBorders + cIconSize - szTitleText.Height) / 2, sf)
+                End Using
                 e.Graphics.DrawString(e.ToolTipText, fTextFont, SystemBrushes.InfoText, e.Bounds.Left + cInnerBorders * 2 + cIconSize, e.Bounds.Top + cInnerBorders * 2 + cIconSize)
             Finally
                 fTextFont.Dispose()
+                fTitleFont.Dispose()
             End Try
         Finally
             sf.Dispose()
@@ -176,6 +180,7 @@ Public Class ECToolTip
 
         Finally
             fTextFont.Dispose()
+            fTitleFont.Dispose()
         End Try
     End Sub
 
