@@ -425,11 +425,12 @@ Public Class ECYouTubePlayer
 			vobjListener.Prefixes.Add(webServerURL)
 
 			vobjListener.Start()
-			' Polls closeListener every 300 ms. That check is the only way this loop ends.
+			' Polls closeListener every 300 ms. The loop also ends when a newer worker has replaced this one.
+			Dim vobjPending As IAsyncResult = Nothing
 			Do
-				vobjListener.BeginGetContext(New AsyncCallback(AddressOf ListenerCallBack), vobjListener)
+				If vobjPending Is Nothing OrElse vobjPending.IsCompleted Then vobjPending = vobjListener.BeginGetContext(New AsyncCallback(AddressOf ListenerCallBack), vobjListener)
 				Threading.Thread.Sleep(300)
-			Loop Until closeListener = True
+			Loop Until closeListener = True OrElse sender IsNot webServer
 
 			vobjListener.Stop()
 		End If
@@ -466,7 +467,11 @@ Public Class ECYouTubePlayer
 	End Sub
 
 	Private Sub webServer_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
-
+		If e.Error IsNot Nothing AndAlso sender Is webServer AndAlso mobjBrowser IsNot Nothing AndAlso Not mobjBrowser.IsDisposed Then
+			mobjLastError = e.Error
+			If mobjEventsTimer IsNot Nothing Then mobjEventsTimer.Enabled = False
+			mobjBrowser.DocumentText = GetHtmlError(eInitError.eGeneric)
+		End If
 	End Sub
 
 End Class
