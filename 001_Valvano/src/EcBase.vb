@@ -1097,17 +1097,18 @@ TheKeyIsntInCollection:
 	Public Function CreateGrayscaledBitmap(ByVal vobjImage As System.Drawing.Image) As System.Drawing.Bitmap
 		Dim BitmapTmp As New Bitmap(vobjImage.Width, vobjImage.Height)
 
-		Dim ia As New System.Drawing.Imaging.ImageAttributes()
+		Using ia As New System.Drawing.Imaging.ImageAttributes()
 		' With colorMatrix, every output color channel is 0.3R + 0.1G + 0.1B + 0.3A + 0.08 and
 		' alpha is unchanged. An opaque black pixel becomes 0.38 and opaque white 0.88, a light,
 		' low-contrast gray. The caller owns the returned bitmap.
 		ia.SetColorMatrix(New System.Drawing.Imaging.ColorMatrix(colorMatrix))
 
 		' Draw the original image with the attributes 
-		Dim g As Graphics = Graphics.FromImage(BitmapTmp)
+		Using g As Graphics = Graphics.FromImage(BitmapTmp)
 		g.DrawImage(vobjImage, New Rectangle(0, 0, vobjImage.Width, vobjImage.Height), _
 		0, 0, vobjImage.Width, vobjImage.Height, GraphicsUnit.Pixel, ia)
-		g.Dispose()
+		End Using
+		End Using
 		Return BitmapTmp
 	End Function
 #End Region
@@ -1486,10 +1487,10 @@ TheKeyIsntInCollection:
 			If vintYearMax = 0 Then vintYearMax = 2029
 		End If
 
-		' Two-digit years are windowed on vintYearMax. With 2029, 25 becomes 2025, while 29 and 45
-		' become 1929 and 1945. Years of 100 or more are kept as they are.
+		' Two-digit years are windowed on vintYearMax. With 2029, 25 and 29 become 2025 and 2029,
+		' while 45 becomes 1945. Years of 100 or more are kept as they are.
 		If rintYear < 100 Then
-			If rintYear < vintYearMax Mod 100 Then
+			If rintYear <= vintYearMax Mod 100 Then
 				rintYear += (vintYearMax \ 100) * 100
 			Else
 				rintYear += (vintYearMax \ 100 - 1) * 100
@@ -1963,6 +1964,7 @@ TheKeyIsntInCollection:
 		' CurrentDirectory is process-wide. It is moved to the source folder so the relative entry
 		' names resolve there, and set back after Save.
 		System.Environment.CurrentDirectory = vstrSourceDir
+		Try
 
 		' Compression
 		Dim vstrFiles As String() = System.IO.Directory.GetFiles(vstrSourceDir, "*.*", _
@@ -1990,7 +1992,9 @@ TheKeyIsntInCollection:
 		End Using
 
 
+		Finally
 		System.Environment.CurrentDirectory = strCurDir
+		End Try
 
 		' Checks the integrity of the zipfile
 		CheckZip(vstrDestZip, fxCustomCheckZip)
@@ -2129,6 +2133,8 @@ TheKeyIsntInCollection:
 				If vMinor < 10 Then
 					vInstalledOS = eInstalledOS.Win95
 				ElseIf vMinor < 90 Then
+					vInstalledOS = eInstalledOS.Win98
+				Else
 					vInstalledOS = eInstalledOS.WinME
 				End If
 			Case 2
@@ -2385,7 +2391,9 @@ TheKeyIsntInCollection:
 	Public Function XmlValidateObjFile(ByVal vobjClass As Object, _
 										ByVal vstrXsdFile As String) As String
 
-		Return XmlValidateObj(vobjClass, New System.Xml.XmlTextReader(New IO.StreamReader(vstrXsdFile)))
+		Using xr As New System.Xml.XmlTextReader(New IO.StreamReader(vstrXsdFile))
+			Return XmlValidateObj(vobjClass, xr)
+		End Using
 	End Function
 	Public Function XmlValidateDocText(ByVal vobjDoc As System.Xml.XmlDocument, _
 										ByVal vstrXsdText As String) As String
@@ -2393,7 +2401,9 @@ TheKeyIsntInCollection:
 	End Function
 	Public Function XmlValidateDocFile(ByVal vobjDoc As System.Xml.XmlDocument, _
 										ByVal vstrXsdFile As String) As String
-		Return XmlValidateDoc(vobjDoc, New System.Xml.XmlTextReader(New IO.StreamReader(vstrXsdFile)))
+		Using xr As New System.Xml.XmlTextReader(New IO.StreamReader(vstrXsdFile))
+			Return XmlValidateDoc(vobjDoc, xr)
+		End Using
 	End Function
 
 	Private Function XmlValidateObj(ByVal vobjClass As Object, _
