@@ -25,6 +25,7 @@ Imports System.ComponentModel
 #Region " Members "
 
 	Private mblnDisableChildrenIfUnchecked As Boolean = False
+	Private mblnHasTooltip As Boolean = False
 	Private WithEvents mCheckBox As CheckBox
 	Private WithEvents mToolTip As PictureBox
 
@@ -214,10 +215,11 @@ Imports System.ComponentModel
 <DefaultValue(False)> _
 	Public Property HasTooltip() As Boolean
 		Get
-			Return mToolTip.Visible
+			Return mblnHasTooltip
 		End Get
 		Set(ByVal Value As Boolean)
-			If (mToolTip.Visible <> Value) Then
+			If (mblnHasTooltip <> Value) Then
+				mblnHasTooltip = Value
 				mToolTip.Visible = Value
 				' Follows the check box, whose AutoSize width depends on its text.
 				mToolTip.Location = New Point(mCheckBox.Location.X + mCheckBox.Width, mCheckBox.Location.Y)
