@@ -122,6 +122,8 @@ Public Class EcDatePick
                 Exit Property
             End If
 
+            If Me.ShowCheckBox Then chkValid.Checked = True
+
             ' Dates outside the picker's range fall back to today; PropertyChanged is raised only
             ' here, so bound sources pick up the substituted value.
             If Value < dtmDate.MinDate Or Value > dtmDate.MaxDate Then

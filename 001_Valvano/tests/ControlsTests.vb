@@ -180,11 +180,11 @@ Public Class ControlsTests
         Dim dtp As DateTimePicker = dp.Controls(0).Controls.OfType(Of DateTimePicker).Single
         Assert.True(dp.NullDate)
         Assert.False(dtp.Enabled)
-        dp.Value = New Date(2020, 3, 4)
-        Assert.Equal(dtp.MinDate, dp.Value)
         ' Ticked and unticked from code: the picker follows and NullDateChanged is raised.
         Dim intNull As Integer
         AddHandler dp.NullDateChanged, Sub(s, e) intNull += 1
+        dp.Value = New Date(2020, 3, 4)
+        Assert.Equal(New Date(2020, 3, 4), dp.Value)
         dp.Checked = True
         Assert.True(dtp.Enabled)
         Assert.Equal(New Date(2020, 3, 4), dp.Value)
