@@ -104,6 +104,7 @@ Public Module EcDitte
                 arcOpenSingle = True
             Else
                 Message_("Errore in Apertura Archivio Utente " & vintArch, , "Archivio Componenti")
+                Call ChiudiArchivio(vintArch, 0)
             End If
         Else
             Message_("Errore in Apertura Archivio Valvano " & vintArch, , "Archivio Componenti")
