@@ -31,6 +31,8 @@ Public Class EcForm
 
         SplashOpen = 0
 
+        On Error Resume Next
+
         'Assegna informazioni da visualizzare in Splash
         frmEcSplash.SetCaption(vstrCodice, vstrDescr, vintMajor, vintMinor, vstrPathFileIMG, vstrCaptLic, vstrCaptVer)
 
@@ -41,7 +43,6 @@ Public Class EcForm
 
         '***************************************************************************
         '******* Routine da eseguire durante la visualizzazione della form *********
-        On Error Resume Next
 
         SplashOpen = Err.Number
 
