@@ -37,6 +37,7 @@ Public Module EcFormMod
 
         ' Nothing is read back from the about form after it closes.
         objForm.ShowDialog()
+        objForm.Dispose()
     End Sub
         
     ''' <summary>
