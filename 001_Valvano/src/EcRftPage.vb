@@ -302,10 +302,11 @@ Public Class EcRftPage
         ' Legge immagine da file
         Dim objImg As Drawing.Bitmap = Nothing
         If IO.File.Exists(vstrFile) Then
-            Dim FS As New FileStream(vstrFile, FileMode.Open, FileAccess.Read)
-            objImg = Image.FromStream(FS)
-            FS.Close()
-            FS.Dispose()
+            Using FS As New FileStream(vstrFile, FileMode.Open, FileAccess.Read)
+                Using objTmp As Image = Image.FromStream(FS)
+                    objImg = New Bitmap(objTmp)
+                End Using
+            End Using
         End If
         Return objImg
     End Function
@@ -320,15 +321,15 @@ Public Class EcRftPage
             Try
                 ' Copia dell'immagine in odo da non bloccare il file
                 Dim objImg As Bitmap = ImgClone(vobjImg)
-                Dim FS As New FileStream(vstrFile, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+                ' The argument is a property passed ByRef, so on return the property is given the
+                ' clone in place of the disposed image. A failure below is swallowed, and
+                ' SaveToIni still returns True.
+                vobjImg = objImg
+                Dim FS As New FileStream(vstrFile, FileMode.Create, FileAccess.ReadWrite)
                 objImg.Save(FS, Imaging.ImageFormat.Png)
                 FS.Flush()
                 FS.Close()
                 FS.Dispose()
-                ' The argument is a property passed ByRef, so on return the property is given the
-                ' clone in place of the disposed image. A failure above is swallowed, and
-                ' SaveToIni still returns True.
-                vobjImg = objImg
             Catch ex As Exception
 
             End Try
@@ -366,9 +367,11 @@ Public Class EcRftPage
         Dim objImg As Bitmap = Nothing
         Try
             If System.IO.File.Exists(vstrFilePath) Then
-                Dim FStream As New System.IO.FileStream(vstrFilePath, IO.FileMode.Open, IO.FileAccess.Read)
-                objImg = Image.FromStream(FStream)
-                FStream.Close()
+                Using FStream As New System.IO.FileStream(vstrFilePath, IO.FileMode.Open, IO.FileAccess.Read)
+                    Using objTmp As Image = Image.FromStream(FStream)
+                        objImg = New Bitmap(objTmp)
+                    End Using
+                End Using
             End If
         Catch ex As Exception
         End Try
