@@ -35,18 +35,19 @@ Public Module EcRtfLoad
                         Select Case TypeName(ob)
                             Case "Label"
                                 ' Key is the bottom edge and left edge, each padded to six digits,
-                                ' after the section name; e.g. Top 40, Height 15, Left 8 gives
-                                ' "000055-000008". Padding makes the text sort match the numeric
+                                ' after the section name, then a running count that keeps keys
+                                ' unique; e.g. Top 40, Height 15, Left 8 as the fourth item gives
+                                ' "000055-000008-000003". Padding makes the text sort match the numeric
                                 ' order, so controls come out bottom-to-top, then left-to-right
                                 ' within a frame.
-                                ctrl = Format(ob.Top + ob.Height, "000000") & "-" & Format(ob.Left, "000000")
+                                ctrl = Format(ob.Top + ob.Height, "000000") & "-" & Format(ob.Left, "000000") & "-" & Format(lstItem.Items.Count, "000000")
                                 cProg = Mid(obj.Name, 4)
                                 ' Collection.Add raises an error on a duplicate key. The handler
                                 ' reports it and carries on.
                                 objControls.Add(ob, cProg & ctrl)
                                 lstItem.Items.Add(cProg & ctrl)
                             Case "PictureBox"
-                                ctrl = Format(ob.Top + ob.Height, "000000") & "-" & Format(ob.Left, "000000")
+                                ctrl = Format(ob.Top + ob.Height, "000000") & "-" & Format(ob.Left, "000000") & "-" & Format(lstItem.Items.Count, "000000")
                                 cProg = Mid(obj.Name, 4)
                                 objControls.Add(ob, cProg & ctrl)
                                 lstItem.Items.Add(cProg & ctrl)
