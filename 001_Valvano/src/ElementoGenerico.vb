@@ -262,6 +262,7 @@ Public MustInherit Class ElementoGenerico
     Public Overridable Function Clone() As Object Implements System.ICloneable.Clone
         ' MemberwiseClone is shallow: children, lists and Parent are shared with the original.
         Dim obj As ElementoGenerico = CType(MemberwiseClone(), ElementoGenerico)
+        obj.PropertyChangedEvent = Nothing
 
         ' The Set* calls start from the original's state, so their guards apply. A Detached
         ' original gives a Detached clone, and with CloneState Modified an Added original gives an
