@@ -262,9 +262,9 @@ Public Class Item : Implements INotifyPropertyChanged : Implements ICloneable
             lstrVersions = Split(IniGet(vstrPathFile, "Nodes", "Versione"), ".")
             ' Each dotted part is assigned only if present, so "2.21" leaves the build at its
             ' prior value.
-            If lstrVersions.GetUpperBound(0) > -1 Then rintMajor = lstrVersions(0)
-            If lstrVersions.GetUpperBound(0) > 0 Then rintMinor = lstrVersions(1)
-            If lstrVersions.GetUpperBound(0) > 1 Then rintBuild = lstrVersions(2)
+            If lstrVersions.GetUpperBound(0) > -1 Then rintMajor = CInt(Val(lstrVersions(0)))
+            If lstrVersions.GetUpperBound(0) > 0 Then rintMinor = CInt(Val(lstrVersions(1)))
+            If lstrVersions.GetUpperBound(0) > 1 Then rintBuild = CInt(Val(lstrVersions(2)))
         Else
             With System.Diagnostics.FileVersionInfo.GetVersionInfo(vstrPathFile)
                 rintMajor = .FileMajorPart
@@ -426,7 +426,7 @@ Public Class Item : Implements INotifyPropertyChanged : Implements ICloneable
                     ' A new path under the install folder is stored in the "..." form, so it
                     ' follows the install path when that moves.
                     If vstrNewPath.StartsWith(lstrPathInst) Then
-                        lstrPathUs = PathUs.Replace("[EA]", "...")
+                        lstrPathUs = PathUs.Replace("[EA]", RemoveSlash("...\" & vstrNewPath.Substring(lstrPathInst.Length).TrimEnd("\"c)))
                     End If
                 End If
                 IniSet(lstrFileIni, "PERCORSI", If(IniUsKey = "", "ARCHIVIUT", IniUsKey), AddSlash(lstrPathUs))
