@@ -131,7 +131,12 @@ Public Class ProxyManager : Implements INotifyPropertyChanged
             Dim objHW As HttpWebRequest = CType(WebRequest.Create("http://www.google.com"), HttpWebRequest)
             objHW.Method = "GET"
             objHW.Proxy = GetProxy()
-            Dim objHR As HttpWebResponse = CType(objHW.GetResponse(), HttpWebResponse)
+            Dim objHR As HttpWebResponse = Nothing
+            Try
+                objHR = CType(objHW.GetResponse(), HttpWebResponse)
+            Catch wex As WebException When TypeOf wex.Response Is HttpWebResponse
+                objHR = CType(wex.Response, HttpWebResponse)
+            End Try
             ' Only 200 counts as success. Any other status still stores its description.
             If Not objHR.StatusCode = HttpStatusCode.OK Then
                 lblnRet = False
@@ -148,7 +153,7 @@ Public Class ProxyManager : Implements INotifyPropertyChanged
             End Select
             objHR.Close()
         Catch ex As Exception
-            ' Any exception, such as a network or HTTP failure, ends the test with its message and
+            ' Any other exception, such as a network failure, ends the test with its message and
             ' False.
             LastTestResult = ex.Message
             lblnRet = False

@@ -119,10 +119,10 @@ Public Class MapsTests
         Assert.Equal("GET http://www.google.com/ HTTP/1.1", LastRequest())
         pm.Password = "sbagliata"
         Assert.False(pm.TestProxy())
-        Assert.Contains("407", pm.LastTestResult)
+        Assert.Equal("Le credenziali di accesso specificate non sono valide!", pm.LastTestResult)
         pm.NeedCredentials = False
         Assert.False(pm.TestProxy())
-        Assert.Contains("407", pm.LastTestResult)
+        Assert.Equal("Il server proxy richiede le credenziali di accesso.", pm.LastTestResult)
     End Sub
 
     ' Coordinates text and metres per pixel, with the slip: a leading sign was dropped.
