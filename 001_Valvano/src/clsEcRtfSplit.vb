@@ -324,7 +324,7 @@ L2:
         If Err.Number = 70 Or Err.Number = 75 Or Err.Number = 57 Then
             Select Case MsgBox(EcBase.ECStringFormat(My.Resources.strEcRtfErr04, CStr(Err.Number), lstrFileName), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, mclsMsg.MsgTitle)
                 Case MsgBoxResult.Retry : Resume
-                Case Else : GoTo L1
+                Case Else : ReportKill() : llngRet = 0 : GoTo L1
             End Select
         End If
 L3:
@@ -709,9 +709,13 @@ L1:
         If vintHeight = 0 Then vintHeight = vobjPic.Height
 
         lobjBmp = New Bitmap(vintWidth, vintHeight, vintFmt)
-        vobjPic.DrawToBitmap(lobjBmp, New Rectangle(0, 0, lobjBmp.Width, lobjBmp.Height))
+        Try
+            vobjPic.DrawToBitmap(lobjBmp, New Rectangle(0, 0, lobjBmp.Width, lobjBmp.Height))
 
-        Return New EcRTF().RtfPicturePNG(lobjBmp, lobjBmp.Width, lobjBmp.Height)
+            Return New EcRTF().RtfPicturePNG(lobjBmp, lobjBmp.Width, lobjBmp.Height)
+        Finally
+            lobjBmp.Dispose()
+        End Try
     End Function
     ''' <summary>
     ''' The bitmap always has the control's own size; the requested width and height are only passed
@@ -725,9 +729,13 @@ L1:
         If vintHeight = 0 Then vintHeight = vobjPic.Height
 
         lobjBmp = New Bitmap(vobjPic.Width, vobjPic.Height, vintFmt)
-        vobjPic.DrawToBitmap(lobjBmp, New Rectangle(0, 0, lobjBmp.Width, lobjBmp.Height))
+        Try
+            vobjPic.DrawToBitmap(lobjBmp, New Rectangle(0, 0, lobjBmp.Width, lobjBmp.Height))
 
-        Return New EcRTF().RtfPicturePNG(lobjBmp, vintWidth, vintHeight)
+            Return New EcRTF().RtfPicturePNG(lobjBmp, vintWidth, vintHeight)
+        Finally
+            lobjBmp.Dispose()
+        End Try
     End Function
 
 
