@@ -201,7 +201,9 @@ Public Class ctlClassificazioneNazionale
         lngY = intFrecceWidth(3) + CInt((intFrecceWidth(4) - intFrecceWidth(3)) / 2)
 
         'disegno delimitatore da Epg
-        e.Graphics.DrawLine(New Pen(Color.Red, 4), intPaddingLeft, lngY, lngXPuntaEpg, lngY)
+        Using penLimite As New Pen(Color.Red, 4)
+            e.Graphics.DrawLine(penLimite, intPaddingLeft, lngY, lngXPuntaEpg, lngY)
+        End Using
 
         fntRegularText = New Font(Me.Font, FontStyle.Regular)
 
@@ -217,6 +219,9 @@ Public Class ctlClassificazioneNazionale
         e.Graphics.DrawString(strDescLimiteClasseG, fntRegularText, Brushes.Black, ptDraw.X, ptDraw.Y)
         ptDraw = New Point(lngXPuntaEpg, lngY)
         e.Graphics.DrawString(strUnitaLimiteClasseG, fntRegularText, Brushes.Black, ptDraw.X, ptDraw.Y)
+
+        fntBoldText.Dispose()
+        fntRegularText.Dispose()
 
 
     End Sub
@@ -324,13 +329,17 @@ Public Class ctlClassificazioneNazionale
         path.CloseFigure()
 
         g.DrawPath(Pens.Black, path)
-        g.FillPath(New SolidBrush(c), path)
+        Using brFreccia As New SolidBrush(c)
+            g.FillPath(brFreccia, path)
+        End Using
 
         Dim fntBoldText As New System.Drawing.Font(Me.Font, FontStyle.Bold)
         Dim intWidth As Integer = g.MeasureString(strClasse, fntBoldText).ToSize.Width
         Dim intHeight As Integer = g.MeasureString(strClasse, fntBoldText).ToSize.Height
 
         g.DrawString(strClasse, fntBoldText, Brushes.Black, ptTR.X - intWidth, r.Top + CInt(r.Height / 2) - CInt(intHeight / 2))
+        fntBoldText.Dispose()
+        path.Dispose()
 
         Return ptR.Y
     End Function
@@ -379,9 +388,13 @@ Public Class ctlClassificazioneNazionale
         path.CloseFigure()
 
         g.DrawPath(Pens.Black, path)
-        g.FillPath(New SolidBrush(Color.FromArgb(COLORE_EPg)), path)
+        Using brEPg As New SolidBrush(Color.FromArgb(COLORE_EPg))
+            g.FillPath(brEPg, path)
+        End Using
 
         g.DrawString(strUnitaEPg, fntRegularText, Brushes.Black, x + w, y + CInt(h / 2) - CInt(intHeight / 2))
+        fntRegularText.Dispose()
+        path.Dispose()
 
         Return ptTR.X
     End Function
