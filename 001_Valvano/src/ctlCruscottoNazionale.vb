@@ -194,6 +194,7 @@ Public Class ctlCruscottoNazionale
         Dim intLeft As Integer
         Dim intTop As Integer
         Dim astrTacche(6) As String
+        Dim intAngoloFreccia As Integer
 
         Dim strTitoloR1 As String = "PRESTAZIONE"
         Dim strTitoloR2 As String = "RAFFRESCAMENTO"
@@ -209,7 +210,14 @@ Public Class ctlCruscottoNazionale
         astrTacche(4) = "200"
         astrTacche(5) = "250"
         astrTacche(6) = ">300"
-        DrawCruscotto(g, intLeft, intTop, intWidth, astrTacche, -1, strTitoloR1, strTitoloR2, 0, Me.Residenziale)
+        If Me.PrestazioneRaff < 0 Then
+            intAngoloFreccia = -1
+        ElseIf Me.PrestazioneRaff <= 300 Then
+            intAngoloFreccia = CInt(Me.PrestazioneRaff / 300 * 180)
+        Else
+            intAngoloFreccia = 180
+        End If
+        DrawCruscotto(g, intLeft, intTop, intWidth, astrTacche, intAngoloFreccia, strTitoloR1, strTitoloR2, Me.PrestazioneRaff, Me.Residenziale)
     End Sub
 
     Private Sub DrawCruscottoACS(g As System.Drawing.Graphics)
@@ -259,7 +267,9 @@ Public Class ctlCruscottoNazionale
             Dim left2 As Integer = left1 + width1
             Dim top2 As Integer = top1 + CInt(height1 / 2)
             g.DrawString("2", font2, Brushes.Black, left2, top2)
+            font2.Dispose()
 
+            fontBase.Dispose()
             fontBase = New Font(Me.Font, FontStyle.Regular)
             Dim strValCO2 As String = String.Format("{0:0.00} kgCO", EmissioniCO2)
             ' width3 measures only the number and "kgCO", so it marks where "CO" ends for the
@@ -287,12 +297,14 @@ Public Class ctlCruscottoNazionale
             Dim left5 As Integer = left4 + width3 - CInt(fontBase.Size / 2)
             Dim top5 As Integer = top4 + CInt(height4 / 2)
             g.DrawString("2", font3, Brushes.Black, left5, top5)
+            font3.Dispose()
 
             'DrawRectangle
             Dim intMargine As Integer = CInt(Math.Max(width1, width4) / 100 * 5)
             ' The border keeps a margin of 5% of the widest line; a widest line of 200 px gives 10
             ' px.
             g.DrawRectangle(Pens.Black, Math.Min(left1, left4) - intMargine, top1 - intMargine, Math.Max(width1 + width2, width4) + 2 * intMargine, height1 + height4 + 2 * intMargine)
+            fontBase.Dispose()
         Catch ex As Exception
 
         End Try
@@ -317,6 +329,7 @@ Public Class ctlCruscottoNazionale
             Dim top2 As Integer = top1 + height1
             g.DrawString(strTestoCO2, fontBase, Brushes.Black, left2, top2)
 
+            fontBase.Dispose()
             fontBase = New Font(Me.Font, FontStyle.Regular)
             strTestoCO2 = String.Format("{0:0.00} kWh/mX·anno", PrestazioneMax)
             If Me.Residenziale Then
@@ -329,6 +342,7 @@ Public Class ctlCruscottoNazionale
             Dim left3 As Integer = left1 + CInt(width1 / 2) - CInt(width3 / 2)
             Dim top3 As Integer = top2 + height2
             g.DrawString(strTestoCO2, fontBase, Brushes.Black, left3, top3)
+            fontBase.Dispose()
 
             'DrawRectangle
             Dim intMargine As Integer = CInt(Math.Max(Math.Max(width1, width2), width3) / 100 * 5)
@@ -353,6 +367,7 @@ Public Class ctlCruscottoNazionale
             ' This border encloses only the value text, with 4 px on each side.
             g.DrawRectangle(Pens.Black, left1 - intMargine, top1 - intMargine, width1 + 2 * intMargine, height1 + 2 * intMargine)
 
+            fontBase.Dispose()
             fontBase = New Font(Me.Font, FontStyle.Regular)
             strTestoCO2 = "kWh/mX·anno"
             If Me.Residenziale Then
@@ -366,6 +381,7 @@ Public Class ctlCruscottoNazionale
             Dim left3 As Integer = left1 + width1 + 2 * intMargine
             Dim top3 As Integer = vrectRisc.Top
             g.DrawString(strTestoCO2, fontBase, Brushes.Black, left3, top3)
+            fontBase.Dispose()
 
         Catch ex As Exception
 
@@ -422,6 +438,8 @@ Public Class ctlCruscottoNazionale
             ' the right (zero).
             Dim linGradBrush As New LinearGradientBrush(New Point(rect.Left, rect.Bottom), New Point(rect.Right, rect.Bottom), color1, color2)
             g.FillPath(linGradBrush, pathCr)
+            linGradBrush.Dispose()
+            pathCr.Dispose()
 
             'calcolo i valori di dettaglio 
             intRaderIntr = CInt(intSpessCr / 8)
@@ -486,6 +504,8 @@ Public Class ctlCruscottoNazionale
             intLarghezzaStringa = g.MeasureString(vastrTaccheVal(6), fntFont).ToSize.Width
             iintAltezzaStringa = g.MeasureString(vastrTaccheVal(6), fntFont).ToSize.Height
             g.DrawString(vastrTaccheVal(6), fntFont, Brushes.Black, CInt(pip1.X), pip1.Y - CInt(iintAltezzaStringa / 2))
+            fntFont.Dispose()
+            fntFontFamily.Dispose()
 
 
             'Disegna lancetta (L)
@@ -503,6 +523,7 @@ Public Class ctlCruscottoNazionale
                 Dim intSpessFreccia As Integer = Math.Max(CInt(intSpessCr / 16), 1)
                 Dim blkPen As Pen = New Pen(Color.Black, intSpessFreccia)
                 g.DrawLine(blkPen, pointCentroCirc.X, pointCentroCirc.Y, pipFreccia.X, pipFreccia.Y)
+                blkPen.Dispose()
 
                 Dim intSpessLatoFrecciaBaseFreccia As Integer = intSpessFreccia * 4
                 ' (ya1, xa1) is the needle direction turned 90 degrees and scaled to half the base
@@ -520,6 +541,7 @@ Public Class ctlCruscottoNazionale
                 pathCr.AddLine(p3, p1)
                 pathCr.CloseFigure()
                 g.FillPath(Brushes.Black, pathCr)
+                pathCr.Dispose()
             End If
 
 
@@ -542,10 +564,12 @@ Public Class ctlCruscottoNazionale
                 strValore = strValore.Replace("X", "³")
             End If
 
+            fntTesto.Dispose()
             fntTesto = New Font(Me.Font, FontStyle.Regular)
             Dim intLarghezzaStr As Integer = g.MeasureString(strValore, fntTesto).ToSize.Width
             Dim intAltezzaStr As Integer = g.MeasureString(strValore, fntTesto).ToSize.Height
             g.DrawString(strValore, fntTesto, Brushes.Black, CInt(CInt(rect.Left + (rect.Width / 2)) - (intLarghezzaStr / 2)), rect.Bottom + CInt(rect.Height / 20 + iintAltezzaStringa + intAltezzaStringaR2))
+            fntTesto.Dispose()
 
         Catch ex As Exception
 
