@@ -31,7 +31,7 @@ Public Class ctlEcButton
         End Get
         Set(ByVal value As Image)
             mimgImage = value
-            If Not (mblnPressed) Then Invalidate()
+            If Not (mblnPressed) OrElse mimgImagePressed Is Nothing Then Invalidate()
         End Set
     End Property
 
@@ -112,7 +112,9 @@ Public Class ctlEcButton
 
             If Not (Enabled) Then
                 ' Grayscaled copies are made on every paint while the control is disabled.
-                imgBack = EcBase.CreateGrayscaledBitmap(imgBack)
+                Dim imgResource As Image = imgBack
+                imgBack = EcBase.CreateGrayscaledBitmap(imgResource)
+                imgResource.Dispose()
                 If imgFront IsNot Nothing Then
                     imgFront = EcBase.CreateGrayscaledBitmap(imgFront)
                 End If
@@ -122,6 +124,10 @@ Public Class ctlEcButton
             If imgFront IsNot Nothing Then
                 ' Images are drawn at their own size, not scaled.
                 e.Graphics.DrawImage(imgFront, 2, 2)
+            End If
+            imgBack.Dispose()
+            If Not (Enabled) AndAlso imgFront IsNot Nothing Then
+                imgFront.Dispose()
             End If
         Catch ex As Exception
 
