@@ -289,6 +289,7 @@ Public Class ctlEcLayers
               objGraph.DrawLine(objPen, Width - intIdx2 - 1, intIdx1, Width - intIdx2 - 10 - 1, intIdx1 + 10)
             Next
           Next
+          objPen.Dispose()
         Case "K1d"
           ' mattoni (pieni)
           objGraph.FillRectangle(Brushes.White, New Rectangle(0, 0, Width, Height))
@@ -722,6 +723,7 @@ Public Class ctlEcLayers
             End Select
 
             vobjGraph.DrawString(String.Format("{0}", intIdx + 1), objFont, Brushes.Black, sngFontPosX, sngFontPosY)
+            objFont.Dispose()
           End If
 
           Select Case meDrawMode
@@ -739,7 +741,9 @@ Public Class ctlEcLayers
           Dim objSize As Size = vobjGraph.MeasureString(NoLayerString, Font).ToSize
           Dim intPosX As Integer = CType((objRect.Width - objSize.Width) / 2, Integer)
           Dim intPosY As Integer = CType((objRect.Height - objSize.Height) / 2, Integer)
-          vobjGraph.DrawString(NoLayerString, Font, New SolidBrush(ForeColor), intPosX, intPosY)
+          Using objTextBrush As New SolidBrush(ForeColor)
+            vobjGraph.DrawString(NoLayerString, Font, objTextBrush, intPosX, intPosY)
+          End Using
         End If
       End If
 
@@ -814,7 +818,9 @@ Public Class ctlEcLayers
         End If
 
         '' costruisco il pennello
-        Dim objBrush As New TextureBrush(CType(IIf(Enabled, objBitmap, EcBase.CreateGrayscaledBitmap(objBitmap)), Bitmap))
+        Dim objGrayBitmap As Bitmap = Nothing
+        If Not Enabled Then objGrayBitmap = EcBase.CreateGrayscaledBitmap(objBitmap)
+        Dim objBrush As New TextureBrush(CType(IIf(Enabled, objBitmap, objGrayBitmap), Bitmap))
         objBrush.WrapMode = eBrushWrapMode
 
         '' qui lo muovo nel layer successivo
@@ -832,6 +838,9 @@ Public Class ctlEcLayers
 
         '' disegno il rettangolo
         vobjGraph.FillRectangle(objBrush, vobjRect)
+        objBrush.Dispose()
+        If objGrayBitmap IsNot Nothing Then objGrayBitmap.Dispose()
+        If TypeOf voPattern Is DrawedPattern Then objBitmap.Dispose()
 
       End If
     End If
