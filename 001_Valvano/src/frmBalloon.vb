@@ -1,6 +1,7 @@
 Public Class frmBalloon
 
     Public Sub New()
+        InitializeComponent()
         FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         StartPosition = FormStartPosition.Manual
         ShowInTaskbar = False
