@@ -139,6 +139,7 @@ Public Class frmJWPlayer
     Private Sub frmJWPlayer_Shown(ByVal sender As Object, _
                                   ByVal e As System.EventArgs) _
                                   Handles MyBase.Shown
+        Me.KeyPreview = True
         ' Imposta la Licenza del Player.
         objPlayer.VideoURL = Me.VideoURL
         objPlayer.Playlist = Me.Playlist
