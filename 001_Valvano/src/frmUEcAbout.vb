@@ -74,6 +74,7 @@ Friend Class frmUEcAbout
         Dim gradient As Drawing2D.LinearGradientBrush
         gradient = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, c.Height), Color.FromArgb(86, 125, 176), Color.FromArgb(182, 206, 236))
         g.FillRectangle(gradient, New Rectangle(0, 0, c.Width, c.Height))
+        gradient.Dispose()
 
         If Not IsNothing(vimgLogo) Then
             Try
