@@ -11,8 +11,8 @@ Friend Class frmUEcCombo
 	End Sub
 	
 	''' <summary>
-	''' Selects the item under the pointer before raising Click. Clicks on empty space raise
-	''' nothing.
+	''' Selects the item under the pointer before raising Click, unless one-click activation
+	''' already raises it. Clicks on empty space raise nothing.
 	''' </summary>
 	Private Sub lvwCombo_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lvwCombo.MouseClick
 		Dim hti As ListViewHitTestInfo
@@ -21,7 +21,9 @@ Friend Class frmUEcCombo
 		If Not hti.Item Is Nothing Then
             hti.Item.Selected = True
             hti.Item.Focused = True
-            Me.OnClick(New System.EventArgs)
+            If Me.lvwCombo.Activation <> System.Windows.Forms.ItemActivation.OneClick Then
+                Me.OnClick(New System.EventArgs)
+            End If
         End If
 	End Sub
 

@@ -210,6 +210,8 @@ Public Class MessagesTests
             frm.Show()
             Application.DoEvents()
             Dim ptItem As Point = lvw.Items(1).Bounds.Location + New Size(2, 2)
+            ' With one-click activation the list activates the item on the same click.
+            GetType(ListView).GetMethod("OnItemActivate", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lvw, {EventArgs.Empty})
             GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lvw, {New MouseEventArgs(MouseButtons.Left, 1, ptItem.X, ptItem.Y, 0)})
             Assert.Equal(1, intClicks)
             Assert.Equal("due", lvw.SelectedItems(0).Text)
