@@ -483,7 +483,7 @@ Public Module modEcIrraggiamento
 
         Dim sgnStep As Single = (sngValMax - sngTiltPanel) / intNum_ConsideredValues
 
-        For intI = CInt(0) To intNum_ConsideredValues + CInt(1)
+        For intI = CInt(0) To intNum_ConsideredValues
             sngA = intI * sgnStep
 
             sngHi = New Single(11) {} 'Mj
