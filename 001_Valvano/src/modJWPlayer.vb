@@ -128,6 +128,7 @@ Public Module modJWPlayer
 
         ' Visualizza in modo modale.
         mfrmJWPlayer.ShowDialog()
+        mfrmJWPlayer.Dispose()
 
     End Sub
     ' ***********************************************************************
@@ -202,6 +203,7 @@ Public Module modJWPlayer
                 mfrmJWPlayer.TopMost = False
                 mfrmJWPlayer.ShowInTaskbar = False
                 mfrmJWPlayer.ShowDialog()
+                mfrmJWPlayer.Dispose()
             ' Show returns immediately. The form is put in the taskbar so the user can find the
             ' independent window again.
             Case eJWPlayerShowMode.Normal
