@@ -72,6 +72,7 @@ Public Module modYTPlayer
                 ' ShowDialog blocks the caller until the window closes. The other two modes return
                 ' at once.
                 objfrmYTPlayer.ShowDialog()
+                objfrmYTPlayer.Dispose()
             Case eYTPlayerShowMode.Normal
                 objfrmYTPlayer.TopMost = False
                 objfrmYTPlayer.ShowInTaskbar = True
