@@ -360,7 +360,9 @@ Module modMain
                                 Optional ByVal vlngCol2B As Byte = 230)
 
         With vgraObj
-            .FillRectangle(New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, vctlObj.Width, vctlObj.Height), Color.FromArgb(vlngCol1R, vlngCol1G, vlngCol1B), Color.FromArgb(vlngCol2R, vlngCol2G, vlngCol2B), vintGradMode), New Rectangle(0, 0, vctlObj.Width, vctlObj.Height))
+            Using brush As New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, vctlObj.Width, vctlObj.Height), Color.FromArgb(vlngCol1R, vlngCol1G, vlngCol1B), Color.FromArgb(vlngCol2R, vlngCol2G, vlngCol2B), vintGradMode)
+                .FillRectangle(brush, New Rectangle(0, 0, vctlObj.Width, vctlObj.Height))
+            End Using
             If Not IsNothing(vimgLogo) Then
                 Try
                     .DrawImage(vimgLogo, vctlObj.Width - (vimgLogo.Width + 10), vctlObj.Height - (vimgLogo.Height + 10), vimgLogo.Width, vimgLogo.Height)
@@ -386,20 +388,24 @@ Module modMain
         ' shell\open\command default value gives the command line. A missing or empty key returns
         ' "".
         regkey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(vstrExt)
-        If regkey Is Nothing OrElse regkey.ValueCount = 0 Then Return ""
-        s = regkey.GetValue("").ToString
+        If regkey Is Nothing Then Return ""
+        If regkey.ValueCount = 0 Then regkey.Close() : Return ""
+        s = Convert.ToString(regkey.GetValue(""))
         regkey.Close()
+        If s = "" Then Return ""
 
         regkey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(s & "\shell\open\command")
-        If regkey Is Nothing OrElse regkey.ValueCount = 0 Then Return ""
-        s = regkey.GetValue("").ToString
+        If regkey Is Nothing Then Return ""
+        If regkey.ValueCount = 0 Then regkey.Close() : Return ""
+        s = Convert.ToString(regkey.GetValue(""))
         regkey.Close()
 
         ' remove trailing "%1"
         If s.StartsWith("""") Then s = Mid(s, 2)
         ' Keeps the text up to and including ".exe", e.g. "C:\App\x.exe" "%1" becomes C:\App\x.exe
         ' once the leading quote is removed.
-        s = Mid(s, 1, InStr(s, ".exe") + 3)
+        Dim i As Integer = InStr(s, ".exe", CompareMethod.Text)
+        If i > 0 Then s = Mid(s, 1, i + 3)
         Return (s)
     End Function
 
