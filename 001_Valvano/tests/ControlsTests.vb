@@ -38,6 +38,16 @@ Public Class ControlsTests
         btn.Checked = True
         Assert.Equal(1, intChanges)
         Assert.Equal(1, intClicks)
+        ' Pressed with no ImagePressed, the plain image is on show: a new one is painted at once.
+        Using frmBtn As Form = Host(btn, 20, 20)
+            btn.Image = Solid(Color.Red)
+            Pump()
+            Dim shot As New Bitmap(20, 20)
+            Using gr As Graphics = Graphics.FromImage(shot)
+                gr.CopyFromScreen(btn.PointToScreen(Point.Empty), Point.Empty, shot.Size)
+            End Using
+            Assert.True(Count(shot, New Rectangle(0, 0, 20, 20), Function(c) c.R > 200 AndAlso c.G < 50) > 100)
+        End Using
 
         Dim chk As New ctlEcCheckBox
         Dim blnVeto As Boolean = True, intChk As Integer
