@@ -157,6 +157,11 @@ Public Class ControlsTests
         Assert.False(pnl.HighLighted)
         CallPriv(child, "OnMouseEnter", EventArgs.Empty)
         Assert.True(pnl.HighLighted)
+        ' A child taken out of the panel no longer highlights it.
+        CallPriv(child, "OnMouseLeave", EventArgs.Empty)
+        pnl.Controls.Remove(child)
+        CallPriv(child, "OnMouseEnter", EventArgs.Empty)
+        Assert.False(pnl.HighLighted)
     End Sub
 
     ' J34, with the slip: with ShowCheckBox False the date stayed disabled
