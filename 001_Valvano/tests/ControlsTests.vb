@@ -147,6 +147,14 @@ Public Class ControlsTests
         Assert.True(txt.Enabled AndAlso lbl.Enabled)
         Assert.Equal(2, intChanged)
         Assert.Equal("Impianto", cg.Text)
+        ' A tip turned on and off again before the form shows stays hidden.
+        Using frm As New Form
+            frm.Controls.Add(cg)
+            cg.HasTooltip = True
+            cg.HasTooltip = False
+            frm.Show()
+            Assert.False(cg.ToolTipObject.Visible)
+        End Using
 
         Dim pnl As New ECPanel With {.HighLightOnMouseHover = True, .BorderWidth = 2}
         Dim child As New Label

@@ -83,7 +83,7 @@ Public Class SolarControlsTests
 
     <Fact>
     Public Sub DashboardNeedlesPointAtTheirValues()
-        Dim c As New ctlCruscottoNazionale With {.PrestazioneTot = 100, .PrestazioneRisc = 150}
+        Dim c As New ctlCruscottoNazionale With {.PrestazioneTot = 100, .PrestazioneRisc = 150, .PrestazioneRaff = 150}
         Using frm = Host(c, 800, 600)
             Dim bmp = Snap(c)
             ' Needle pixel at half the inner radius, angle measured from the right end of the arc.
@@ -99,6 +99,10 @@ Public Class SolarControlsTests
             Assert.False(needle(35, 3, 90))
             Assert.True(needle(24, 42, 90))
             Assert.False(needle(24, 42, 60))
+            ' Cooling: 150 is 90° too, on the gauge 24% wide at 69% whose right edge is 19% left of the
+            ' centre, so its centre is x 152, y 414 + 96, and half the inner radius is 34.
+            Dim cool = bmp.GetPixel(152, 414 + 96 - 34)
+            Assert.True(cool.R < 60 AndAlso cool.G < 60 AndAlso cool.B < 60)
         End Using
     End Sub
 End Class
