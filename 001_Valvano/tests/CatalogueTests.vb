@@ -66,6 +66,9 @@ Public Class CatalogueTests
         Assert.Equal("AB_03 CD_01", Keys(objCfg.LineKeys("L1")))
         ' Owned keyed module AB, highest major 2: "A" + "f".
         Assert.Equal("Af", objCfg.AppsAbil)
+        ' An installed file without a version reads as version 0, an older major.
+        IO.File.WriteAllText(mstrHome & "/prg/ab2.ini", "[Nodes]" & vbCrLf)
+        Assert.Equal(Item.eItemVer.NewerMaj, objCfg.ModItem(0).Version)
         CfgUser.Status = CfgUser.eGlobalState.Start
     End Sub
 
@@ -110,6 +113,8 @@ Public Class CatalogueTests
         objAB.IniSetPathUs(mstrHome & "\inst\")
         Assert.Equal("...\AB\", EcSystem.IniGet("ab.ini", "PERCORSI", "ARCHIVIUT"))
         Assert.Equal(mstrHome & "\inst\AB", objAB.IniGetPathUs)
+        objAB.IniSetPathUs(mstrHome & "\inst\sub")
+        Assert.Equal(mstrHome & "\inst\sub\AB", objAB.IniGetPathUs)
         objAB.IniSetPathUs(mstrHome & "\other")
         Assert.Equal(mstrHome & "\other\AB", objAB.IniGetPathUs)
         ' IniType 2 neither writes nor reads the INI.
