@@ -90,6 +90,7 @@ Public Class DataTests
         Assert.Equal("3", SqlField(con, "SELECT COUNT(*) FROM Comuni"))
         Assert.Equal(0.0, SqlField(con, "SELECT Abitanti FROM Comuni WHERE Id = 1", 0S, VariantType.Double))
         Assert.Equal("", SqlField(con, "SELECT Nome FROM Comuni WHERE Id = 9"))
+        Assert.Equal(Date.FromOADate(0), SqlField(con, "SELECT Nome FROM Comuni WHERE Id = 9", 0S, VariantType.Date))
         EcObjClose(con)
         Assert.Null(con)
     End Sub
@@ -257,6 +258,7 @@ Public Class DataTests
         Assert.Equal("", EcSqlExec(conOle, "UPDATE Comuni SET Provincia = 'FC', Note = 'x'", 2))
         Assert.Equal("VARCHAR(40)", SqlField(conLite, "SELECT type FROM pragma_table_info('Comuni') WHERE name = 'Provincia'"))
         Assert.NotEqual("", ColumnDbAdd(conOle, "Comuni", "Provincia", VariantType.String, 2))
+        Assert.NotEqual("", ColumnDbAdd(conOle, "Comuni", "Nato", VariantType.Date))
         Assert.Equal("", EcSqlExec(conOle, "CREATE TABLE Province (Sigla TEXT)", 0))
         Assert.Equal("", ColumnDbAdd(conOle, "Province", "Nome", VariantType.String, 40, True))
         Assert.Contains("NOT NULL", EcSqlExec(conOle, "INSERT INTO Province (Sigla) VALUES ('FC')", 1))
