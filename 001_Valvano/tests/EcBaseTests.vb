@@ -72,6 +72,9 @@ Public Class EcBaseTests
         Dim intD As Short = 31, intM As Short = 4, intY As Short = 25, intMax As Short = 2029
         CheckDate(intD, intM, intY, intMax)
         Assert.Equal({30S, 4S, 2025S}, {intD, intM, intY})
+        intY = 29
+        CheckDate(intD, intM, intY, intMax)
+        Assert.Equal(2029S, intY)
         intD = 0 : intM = 13 : intY = 45
         CheckDate(intD, intM, intY)
         Assert.Equal({1S, 12S, 1945S}, {intD, intM, intY})
