@@ -100,6 +100,19 @@ Public Class RtfDbTests
     End Sub
 
     <Fact>
+    Public Sub StackedLabelsInAFrameAreBothSaved()
+        Using k As New I8Kit
+            Dim dbRpt = OpenDb(k, "report.mdb", REPORT_TABLE)
+            Dim frm As New Form With {.Name = "rptPila"}
+            frm.Controls.Add(Frame("fraBody-", Lbl("lblSopra", "", 10), Lbl("lblSotto", "", 10)))
+            EcRtfLoad.LoadReport(frm, dbRpt)
+            Assert.Equal(1L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Name='lblSotto'", 0S, VariantType.Long))
+            Assert.Equal(1L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Name='lblSopra'", 0S, VariantType.Long))
+            Assert.Empty(k.Dialogs)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GridDesignGivesATableRowPerDataRow()
         Using k As New I8Kit
             Dim dbRpt = OpenDb(k, "report.mdb", REPORT_TABLE)
