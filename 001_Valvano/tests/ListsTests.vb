@@ -207,7 +207,11 @@ Public Class ListsTests
     Public Sub CloneAndCopyFrom()
         Dim objPrj As New Project With {.NomeStudio = "Studio", .Version = 3, .Main = New Room With {.Name = "Centrale"}}
         objPrj.SetUnchanged()
+        Dim objSenders As New List(Of Object)
+        AddHandler objPrj.PropertyChanged, Sub(s, e) objSenders.Add(s)
         Dim objClone As Project = objPrj.Clone()
+        objClone.NomeStudio = "Altro"
+        Assert.Empty(objSenders)
         Assert.True(objClone.IsClone)
         Assert.Equal(DataRowState.Added, objClone.State)
         Assert.Same(objPrj.Main, objClone.Main)
