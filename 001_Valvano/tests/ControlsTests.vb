@@ -264,7 +264,21 @@ Public Class ControlsTests
                 Application.DoEvents() : Threading.Thread.Sleep(10)
             Loop
             Assert.Equal(1.0, fb.Opacity, 2)
+            ' Repainting only the lower part still draws the body where the whole balloon has it.
+            Using bmp As New Bitmap(112, 112), g As Graphics = Graphics.FromImage(bmp)
+                CallPriv(fb, "OnPaint", New PaintEventArgs(g, New Rectangle(0, 50, 112, 62)))
+                Assert.Equal(Color.LightYellow.ToArgb, bmp.GetPixel(50, 60).ToArgb)
+            End Using
             CallPriv(btn, "OnMouseLeave", EventArgs.Empty)
+            dtEnd = Now.AddSeconds(5)
+            Do While Not fb.IsDisposed AndAlso Now < dtEnd
+                Application.DoEvents() : Threading.Thread.Sleep(10)
+            Loop
+            Assert.True(fb.IsDisposed)
+            ' Removing all balloons while one is shown fades it out as well.
+            CallPriv(btn, "OnMouseMove", MouseAt(10, 10))
+            fb = Application.OpenForms.OfType(Of frmBalloon).Single
+            bal.RemoveAllBalloons()
             dtEnd = Now.AddSeconds(5)
             Do While Not fb.IsDisposed AndAlso Now < dtEnd
                 Application.DoEvents() : Threading.Thread.Sleep(10)
