@@ -60,6 +60,8 @@ Public Class IrradiationTests
             Assert.True(Hm(b).Sum() <= best, "tilt " & b)
         Next
         Assert.InRange(opt, 25, 45)
+        ' A west wall at 70 N behind a 5° horizon leans as far as it can, but no further than upright.
+        Assert.Equal(90, modEcIrraggiamento.OptimalTiltPanel(70, 90, Enumerable.Repeat(5.0F, 26).ToArray(), Hhgm, Rifl))
     End Sub
 
     <Fact>
