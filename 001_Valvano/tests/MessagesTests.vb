@@ -62,6 +62,7 @@ Public Class MessagesTests
         Dim strDir As String = Path.Combine(Path.GetTempPath, "i7log" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(strDir)
         Dim strToday As String = Path.Combine(strDir, "app_" & Now.ToString("yyyyMMdd") & ".log")
+        Dim strCurDir As String = Environment.CurrentDirectory
         Try
             ECLogManager.fileName = Path.Combine(strDir, "app.log")
             ECLogManager.addLog("mai", ECLogManager.LOG_LEVEL_VALUES.LOG_ERROR)
@@ -77,9 +78,13 @@ Public Class MessagesTests
             Assert.Equal(0, ECLogManager.eraseOldLogFiles(0))
             Assert.False(File.Exists(strToday))
             Assert.True(File.Exists(Path.Combine(strDir, "altro.log")))
+            Environment.CurrentDirectory = strDir
+            ECLogManager.fileName = "app.log"
+            Assert.Equal(0, ECLogManager.eraseOldLogFiles(1))
         Finally
             ECLogManager.logLevel = ECLogManager.LOG_LEVEL_VALUES.LOG_NEVER
             ECLogManager.fileName = ""
+            Environment.CurrentDirectory = strCurDir
             Directory.Delete(strDir, True)
         End Try
     End Sub
