@@ -45,6 +45,14 @@ Public Class PlayersTests
             Assert.Equal(ECYouTubePlayer.eInitError.eCantUseHTML5, pl.Initialize())
             pl.VideoID = ""
             Assert.Equal(ECYouTubePlayer.eInitError.eNeedVideoUrl, pl.Initialize())
+            ' A port already in use is reported, not left to end in the timeout page.
+            Dim tlBusy As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            tlBusy.Start() : pl.LocalWebServerPort = CType(tlBusy.LocalEndpoint, Net.IPEndPoint).Port
+            pl.Initialize()
+            Dim dtEnd As Date = Now.AddSeconds(5)
+            Do While pl.GetLastError() Is Nothing AndAlso Now < dtEnd : Application.DoEvents() : Threading.Thread.Sleep(20) : Loop
+            tlBusy.Stop()
+            Assert.NotNull(pl.GetLastError())
         Finally
             frm.Close()
         End Try
