@@ -193,9 +193,9 @@ Public Class EcBussolaOrientSud
                 Case Else
                     mobjBmp = My.Resources.Bussola270
             End Select
-            ' Centres the 97x104 image. For a 200x150 clip, (200-97)/2 = 51.5 rounds to 52 and
+            ' Centres the 97x104 image. For a 200x150 control, (200-97)/2 = 51.5 rounds to 52 and
             ' (150-104)/2 = 23, giving the point (52, 23).
-            mobjImgRect.Location = New Point(CInt((e.ClipRectangle.Width - mobjImgRect.Width) / 2), CInt((e.ClipRectangle.Height - mobjImgRect.Height) / 2))
+            mobjImgRect.Location = New Point(CInt((Me.ClientRectangle.Width - mobjImgRect.Width) / 2), CInt((Me.ClientRectangle.Height - mobjImgRect.Height) / 2))
             e.Graphics.DrawImage(mobjBmp, mobjImgRect)
         Catch ex As Exception
 
