@@ -2,7 +2,7 @@ Imports Valvano
 
 ''' <summary>
 ''' A host program's use of the Valvano library: settings in an INI file, an expression, an
-''' interpolation and a small SQLite archive read and written through DravoNiaObj.
+''' interpolation and a small SQLite archive read and written through DaoObj.
 ''' </summary>
 Module Example
     Sub Main()
@@ -19,14 +19,14 @@ Module Example
         Console.WriteLine("Interpola(2.5, 2, 3, 10, 20) = " & Interpola(2.5, 2, 3, 10, 20))
 
         System.Data.SQLite.SQLiteConnection.CreateFile(strFile)
-        If EcDatabase(conDati, strFile, "", strMsg) <> DravoNiaObj.eDataErr.dravoNiaNormal Then
+        If EcDatabase(conDati, strFile, "", strMsg) <> DaoObj.eDataErr.daoNormal Then
             Console.WriteLine(strMsg)
             Return
         End If
         EcSqlExec(conDati, "CREATE TABLE Comuni (Comune TEXT, Provincia TEXT)", 0)
         EcSqlExec(conDati, "INSERT INTO Comuni VALUES (" & SqlFormatField("Forli'", VariantType.String) & ", 'FC')", 1)
         Console.WriteLine("Comuni: " & SqlField(conDati, "SELECT COUNT(*) FROM Comuni", 0S, VariantType.Integer))
-        If EcForwardOnly(rdrDati, "SELECT * FROM Comuni", conDati, strMsg) = DravoNiaObj.eDataErr.dravoNiaNormal Then
+        If EcForwardOnly(rdrDati, "SELECT * FROM Comuni", conDati, strMsg) = DaoObj.eDataErr.daoNormal Then
             While rdrDati.Read()
                 Console.WriteLine(rdrDati("Comune") & " (" & rdrDati("Provincia") & ")")
             End While

@@ -769,8 +769,8 @@ Public Module EcBase
 		Dim strField As String
 		Dim vaValue As Object
 
-		strField = "select coltype from gridcols where grid=" & DravoNiaObj.SqlFormatField(vstrGrid, VariantType.Empty) & _
-				   " and field=" & DravoNiaObj.SqlFormatField(vstrColName, VariantType.Empty)
+		strField = "select coltype from gridcols where grid=" & DaoObj.SqlFormatField(vstrGrid, VariantType.Empty) & _
+				   " and field=" & DaoObj.SqlFormatField(vstrColName, VariantType.Empty)
 
 		If (lvwGrid.Items.Count <= 0) Or (lvwGrid.Items.Count < vintRow + 1) Then
 			Return ""
@@ -795,7 +795,7 @@ Public Module EcBase
 		' The column type comes from gridcols. D converts with CDate; N converts with CInt, which
 		' rounds fractional text with halves going to even; anything else stays text. An empty
 		' list returns "" whatever the type.
-		Select Case DravoNiaObj.SqlField(robjConnection, strField, 0S, VariantType.String)
+		Select Case DaoObj.SqlField(robjConnection, strField, 0S, VariantType.String)
 			Case "D" : Return CDate(vaValue)
 			Case "N" : Return CInt(vaValue)
 			Case Else : Return CStr(vaValue)

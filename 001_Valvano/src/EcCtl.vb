@@ -118,16 +118,16 @@ Public Class EcCtl
       lvwGrid.Columns.Clear()
 
       ' setto costanti
-      intNVis = DravoNiaObj.SqlField(conCfg, _
+      intNVis = DaoObj.SqlField(conCfg, _
                                    String.Format("SELECT COUNT(*) FROM GridCols " & _
                                                  "WHERE Grid={0} AND Visible > 0", _
-                                                 DravoNiaObj.SqlFormatField(vstrGrid, VariantType.String)), _
+                                                 DaoObj.SqlFormatField(vstrGrid, VariantType.String)), _
                                    0S, VariantType.Integer)
 
       ' Only a zero return counts as opened. Anything else shows the error with the grid name and
       ' leaves the ListView without columns.
-      If DravoNiaObj.EcForwardOnly(rec, "SELECT * FROM GridCols " & _
-                            "WHERE Grid=" & DravoNiaObj.SqlFormatField(vstrGrid, VariantType.String) & " " & _
+      If DaoObj.EcForwardOnly(rec, "SELECT * FROM GridCols " & _
+                            "WHERE Grid=" & DaoObj.SqlFormatField(vstrGrid, VariantType.String) & " " & _
                             "ORDER BY [Order]", _
                        conCfg, strError) = 0 Then
 
@@ -183,7 +183,7 @@ Public Class EcCtl
       '-------------------
       ' CHIUDO 
       '-------------------  
-      DravoNiaObj.EcObjClose(rec)
+      DaoObj.EcObjClose(rec)
 
       LVSet = intNCols
 
@@ -299,7 +299,7 @@ Public Class EcCtl
       lvwGrid.Sorting = Windows.Forms.SortOrder.None
 
       ' se fornita, apro SQL
-      If DravoNiaObj.EcForwardOnly(rec, vstrSql, vconDati, "") = 0 Then
+      If DaoObj.EcForwardOnly(rec, vstrSql, vconDati, "") = 0 Then
 
         ' rec is typed DbDataReader, so LVAddRow binds to the Object overload. That overload takes
         ' the icon from vstrIcon only.
@@ -310,7 +310,7 @@ Public Class EcCtl
 
       End If
 
-      DravoNiaObj.EcObjClose(rec)
+      DaoObj.EcObjClose(rec)
 
       Exit Sub
 

@@ -99,10 +99,10 @@ L0:     If ErrorCls("Initialize", Err) Then Resume
         vstrRtn = ""
         If vstrSqlData = "" Then
             ' Single quotes are doubled so the key can sit inside the SQL literal.
-            vstrSqlData = DravoNiaObj.SqlField(mdbRpt, "SELECT Caption FROM Report WHERE Report='" & Replace(vstrKeyRpt, "'", "''") & "' AND Section='Data'", 0, VariantType.String)
+            vstrSqlData = DaoObj.SqlField(mdbRpt, "SELECT Caption FROM Report WHERE Report='" & Replace(vstrKeyRpt, "'", "''") & "' AND Section='Data'", 0, VariantType.String)
         End If
         If vstrSqlData <> "" Then
-            Call DravoNiaObj.EcForwardOnly(vrsData, vstrSqlData, dbDatiRpt, vstrErr)
+            Call DaoObj.EcForwardOnly(vrsData, vstrSqlData, dbDatiRpt, vstrErr)
             If vstrErr <> "" Then
                 Dim msgs As New EcMsg
                 msgs.Message(vstrErr, "x", "Valvano - Report")
@@ -147,7 +147,7 @@ L0:     If ErrorCls("Initialize", Err) Then Resume
         Next
         ' The outer braces keep this report's formatting from reaching the next fragment.
         vstrRtn = "{" & vstrPag & vstrRtn & ReportFooter(vstrKeyRpt, vrsData) & "}"
-        Call DravoNiaObj.EcObjClose(vrsData)
+        Call DaoObj.EcObjClose(vrsData)
         Report = vstrRtn
         Exit Function
 
@@ -166,7 +166,7 @@ L0:     If ErrorCls("Report", Err) Then Resume
         'closeDatabase: chiude il database del report
         '--------------------------------------------
         vstrRtn = "}"
-        If vblnCloseDb Then Call DravoNiaObj.EcObjClose(mdbRpt)
+        If vblnCloseDb Then Call DaoObj.EcObjClose(mdbRpt)
         mdbRpt = Nothing
         Terminate = vstrRtn
     End Function
@@ -194,11 +194,11 @@ L0:     If ErrorCls("Report", Err) Then Resume
         Dim vvntGridData() As tGridColumn
         On Error GoTo L1
         vstrRtn = ""
-        If DravoNiaObj.EcForwardOnly(vrsTable, "SELECT * FROM Report WHERE Report='" & Replace(vstrKeyRpt, "'", "''") & "' ORDER BY OrderBy", mdbRpt, vstrErr) <> 0 Then GoTo L0
+        If DaoObj.EcForwardOnly(vrsTable, "SELECT * FROM Report WHERE Report='" & Replace(vstrKeyRpt, "'", "''") & "' ORDER BY OrderBy", mdbRpt, vstrErr) <> 0 Then GoTo L0
         vrsTable.Read()
         If vrsTable("Type") <> "Data" Then GoTo L0
         If vstrSqlData = "" Then vstrSqlData = vrsTable("Caption")
-        DravoNiaObj.EcForwardOnly(vrsData, vstrSqlData, dbDatiRpt, vstrErr)
+        DaoObj.EcForwardOnly(vrsData, vstrSqlData, dbDatiRpt, vstrErr)
         ' Nothing is rendered when there are no rows and no forced items.
         If Not (vrsData.HasRows Or vintForceItem <> 0) Then GoTo L0
         vrsTable.Read()
@@ -381,8 +381,8 @@ L0:     If ErrorCls("Report", Err) Then Resume
         mblnPageAfter = False
         mblnPageInit = True
 ' Reached on success and on every early exit; both readers are closed here.
-L0:     Call DravoNiaObj.EcObjClose(vrsTable)
-        Call DravoNiaObj.EcObjClose(vrsData)
+L0:     Call DaoObj.EcObjClose(vrsTable)
+        Call DaoObj.EcObjClose(vrsData)
         TableParag = vstrRtn
         Exit Function
 
@@ -867,7 +867,7 @@ L0:     If ErrorCls("PaperProp", Err) Then Resume
         If vstrRtn <> "" Then
             ' SuperSub on the section's OrderBy 0 row chooses the first-page header. It only works
             ' together with \titlepg from Initialize.
-            If CInt(DravoNiaObj.SqlField(mdbRpt, "SELECT SuperSub FROM Report WHERE Report='" & Replace(vstrRpt, "'", "''") & "' AND OrderBy=0 AND Section='PagH-'", 0, VariantType.Integer)) = 0 Then
+            If CInt(DaoObj.SqlField(mdbRpt, "SELECT SuperSub FROM Report WHERE Report='" & Replace(vstrRpt, "'", "''") & "' AND OrderBy=0 AND Section='PagH-'", 0, VariantType.Integer)) = 0 Then
                 vstrRtn = "{\header " & vstrRtn & "}" & vbCrLf
             Else
                 vstrRtn = "{\headerf " & vstrRtn & "}" & vbCrLf
@@ -888,7 +888,7 @@ L0:     If ErrorCls("PageHeader", Err) Then Resume
 
         vstrRtn = Group(vstrRpt, "PagF-", recData)
         If vstrRtn <> "" Then
-            If CInt(DravoNiaObj.SqlField(mdbRpt, "SELECT SuperSub FROM Report WHERE Report='" & Replace(vstrRpt, "'", "''") & "' AND OrderBy=0 AND Section='PagF-'", 0, VariantType.String)) = 0 Then
+            If CInt(DaoObj.SqlField(mdbRpt, "SELECT SuperSub FROM Report WHERE Report='" & Replace(vstrRpt, "'", "''") & "' AND OrderBy=0 AND Section='PagF-'", 0, VariantType.String)) = 0 Then
                 vstrRtn = "{\footer " & vstrRtn & "}" & vbCrLf
             Else
                 vstrRtn = "{\footerf " & vstrRtn & "}" & vbCrLf
@@ -940,7 +940,7 @@ L0:     If ErrorCls("PageFooter", Err) Then Resume
         ' vstrSection only comes from the section names built in this class (PagH-, PagF-, RptH-,
         ' RptF-, GrpH0 to GrpF9, Body-). The Left(..., 3) tests below rely on those prefixes.
         Dim strQuery = "SELECT * FROM Report WHERE Report='" & Replace(vstrReport, "'", "''") & "' AND Section='" & vstrSection & "' ORDER BY OrderBy"
-        If DravoNiaObj.EcForwardOnly(vrsRpt, strQuery, mdbRpt, vstrErr) <> 0 Then GoTo L0
+        If DaoObj.EcForwardOnly(vrsRpt, strQuery, mdbRpt, vstrErr) <> 0 Then GoTo L0
 
         vrsRpt.Read()
         If vrsRpt.Item("OrderBy") = 0 Then
@@ -1027,7 +1027,7 @@ L0:     If ErrorCls("PageFooter", Err) Then Resume
                 If vblnPageAfter Then mblnPageAfter = True
             End If
         End If
-L0:     Call DravoNiaObj.EcObjClose(vrsRpt)
+L0:     Call DaoObj.EcObjClose(vrsRpt)
         Group = vstrRtn
         Exit Function
 

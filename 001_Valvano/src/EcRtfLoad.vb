@@ -14,12 +14,12 @@ Public Module EcRtfLoad
         Dim SqlRes As String
 
         Dim objControls As New Collection
-        Dim objLoad As New DravoNiaLoad
+        Dim objLoad As New DaoLoad
         Dim Msg As New EcMsg
         Dim lstItem As New ListBox
 
         'elimino precedente report
-        DravoNiaObj.EcSqlExec(dbRpt, "DELETE * FROM Report WHERE Report='" & Replace(frmRpt.Name, "'", "''") & "'")
+        DaoObj.EcSqlExec(dbRpt, "DELETE * FROM Report WHERE Report='" & Replace(frmRpt.Name, "'", "''") & "'")
         'raccolta dati
         For Each obj In frmRpt.Controls
             ' Only frames on the form are scanned, and only their direct Label and PictureBox
@@ -117,7 +117,7 @@ Public Module EcRtfLoad
                         .SqlLoad("SuperSub", ob.Anchor)
                 End Select
                 SqlRes = .SqlFormatInsert("Report")
-                Msg.Message(DravoNiaObj.EcSqlExec(dbRpt, SqlRes))
+                Msg.Message(DaoObj.EcSqlExec(dbRpt, SqlRes))
             Next
         End With
         ' The design form closes once saving is over, whether or not errors were reported.
@@ -140,11 +140,11 @@ Err_:
         Dim colimn As DataGridViewColumn
         Dim style As DataGridViewCellStyle
 
-        Dim objLoad As New DravoNiaLoad
+        Dim objLoad As New DaoLoad
         Dim Msg As New EcMsg
 
         'elimino precedente report
-        DravoNiaObj.EcSqlExec(dbRpt, "DELETE * FROM Report WHERE Report='" & Replace(frmRpt.Name, "'", "''") & "'")
+        DaoObj.EcSqlExec(dbRpt, "DELETE * FROM Report WHERE Report='" & Replace(frmRpt.Name, "'", "''") & "'")
         Dim SqlRes As String
         With objLoad
             .SqlLoadClear()
@@ -155,7 +155,7 @@ Err_:
             .SqlLoad("Name", "Data")
             .SqlLoad("Caption", "")
             SqlRes = .SqlFormatInsert("Report")
-            DravoNiaObj.EcSqlExec(dbRpt, SqlRes)
+            DaoObj.EcSqlExec(dbRpt, SqlRes)
             ' The title row is written only when a control named lblTitle exists.
             If IsKey(frmRpt.Controls, "lblTitle") Then
                 lbl = frmRpt.Controls("lblTitle")
@@ -184,7 +184,7 @@ Err_:
                 .SqlLoad("SuperSub", lbl.Cursor, VariantType.Integer)
                 .SqlLoad("Language", 0)
                 SqlRes = .SqlFormatInsert("Report")
-                DravoNiaObj.EcSqlExec(dbRpt, SqlRes)
+                DaoObj.EcSqlExec(dbRpt, SqlRes)
             End If
             ' The grid must be named grdRpt.
             grid = frmRpt.Controls("grdRpt")
@@ -210,7 +210,7 @@ Err_:
             End If
             .SqlLoad("SuperSub", grid.BorderStyle)
             SqlRes = .SqlFormatInsert("Report")
-            DravoNiaObj.EcSqlExec(dbRpt, SqlRes)
+            DaoObj.EcSqlExec(dbRpt, SqlRes)
             For i = 0 To grid.ColumnCount - 1
                 colimn = grid.Columns(i)
                 ' InheritedStyle gives the effective style, including values taken from grid
@@ -237,7 +237,7 @@ Err_:
                 .SqlLoad("BackColor", ColorTranslator.ToOle(style.BackColor))
                 .SqlLoad("Alignment", style.Alignment)
                 SqlRes = .SqlFormatInsert("Report")
-                DravoNiaObj.EcSqlExec(dbRpt, SqlRes)
+                DaoObj.EcSqlExec(dbRpt, SqlRes)
                 ' Mono's column InheritedStyle is the column's own style alone: the grid's fills what it lacks.
                 style = New DataGridViewCellStyle(grid.DefaultCellStyle) : style.ApplyStyle(colimn.InheritedStyle)
                 .SqlLoadClear()
@@ -260,7 +260,7 @@ Err_:
                 .SqlLoad("BackColor", ColorTranslator.ToOle(style.BackColor))
                 .SqlLoad("Alignment", style.Alignment)
                 SqlRes = .SqlFormatInsert("Report")
-                DravoNiaObj.EcSqlExec(dbRpt, SqlRes)
+                DaoObj.EcSqlExec(dbRpt, SqlRes)
             Next
         End With
         style = Nothing

@@ -10,7 +10,7 @@ Imports System.Data.SqlClient
 ''' a zero-valued None member instead.
 ''' </summary>
 <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1008")> _
-Public Enum eDravoNiaLoadSqlFormatType
+Public Enum eDaoLoadSqlFormatType
     eInsert
     eUpdate
 End Enum

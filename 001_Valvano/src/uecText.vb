@@ -1113,7 +1113,7 @@ Public Class uecText
                     Dim sError As String = String.Empty
                     Dim objRet As Object = Nothing
 
-                    If DravoNiaObj.EcForwardOnly(rs, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eDataErr.dravoNiaNormal Then
+                    If DaoObj.EcForwardOnly(rs, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eDataErr.daoNormal Then
                         Do While rs.Read
                             If Me.Text = rs(Me.mudtCbo.CfgCols(0).Field) Then
                                 objRet = rs(Me.mudtCbo.ValueMember)
@@ -1121,7 +1121,7 @@ Public Class uecText
                             End If
                         Loop
                     End If
-                    Call DravoNiaObj.EcObjClose(rs)
+                    Call DaoObj.EcObjClose(rs)
                     Return objRet
 
                 ElseIf Not Me.mudtCbo.ConConf Is Nothing AndAlso _
@@ -1138,16 +1138,16 @@ Public Class uecText
                     Dim sError As String = String.Empty
                     Dim objRet As Object = Nothing
 
-                    If DravoNiaObj.EcForwardOnly(rsCombo, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eDataErr.dravoNiaNormal Then
+                    If DaoObj.EcForwardOnly(rsCombo, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eDataErr.daoNormal Then
                         Dim rsConf As System.Data.Common.DbDataReader = Nothing
                         Dim sError2 As String = String.Empty
                         Dim strCol As String = String.Empty
-                        If DravoNiaObj.EcForwardOnly(rsConf, _
+                        If DaoObj.EcForwardOnly(rsConf, _
                                                 "SELECT * FROM GridCols " & _
                                                 "WHERE Grid='" & Replace(Me.mudtCbo.Grid, "'", "''") & "' " & _
                                                 "ORDER BY [Order]", _
                                                 Me.mudtCbo.ConConf, _
-                                                sError2) = eDataErr.dravoNiaNormal Then
+                                                sError2) = eDataErr.daoNormal Then
                             ' Only the first configuration row is read.
                             rsConf.Read()
                             strCol = rsConf("Field")
@@ -1156,7 +1156,7 @@ Public Class uecText
                                 strCol = rsConf("Alias")
                             End If
                         End If
-                        Call DravoNiaObj.EcObjClose(rsConf)
+                        Call DaoObj.EcObjClose(rsConf)
                         Do While rsCombo.Read
                             If Me.Text = rsCombo(strCol) Then
                                 objRet = rsCombo(Me.mudtCbo.ValueMember)
@@ -1164,7 +1164,7 @@ Public Class uecText
                             End If
                         Loop
                     End If
-                    Call DravoNiaObj.EcObjClose(rsCombo)
+                    Call DaoObj.EcObjClose(rsCombo)
                     Return objRet
                 End If
             End If
@@ -1206,9 +1206,9 @@ Public Class uecText
                 Dim rs As Data.Common.DbDataReader = Nothing
                 Dim sError As String = ""
                 'only one dataProvide
-                If DravoNiaObj.EcForwardOnly(rsConf, "SELECT * FROM GridCols " & _
+                If DaoObj.EcForwardOnly(rsConf, "SELECT * FROM GridCols " & _
                 "WHERE Grid='" & Replace(Me.mudtCbo.Grid, "'", "''") & "' " & _
-                "ORDER BY [Order]", Me.mudtCbo.ConConf, sError) = eDataErr.dravoNiaNormal Then
+                "ORDER BY [Order]", Me.mudtCbo.ConConf, sError) = eDataErr.daoNormal Then
 
                     If rsConf.Read() Then
                         'Stesso codice della getObjectValue ma in set
@@ -1229,9 +1229,9 @@ Public Class uecText
                         'EN : sFrom is the SELECT instruction supplied in use with the ComboInit method
                         If sFrom.Contains("WHERE ") Then
                             ' An existing WHERE gets the filter appended with AND.
-                            sFrom &= " AND " & Me.mudtCbo.ValueMember & "=" & DravoNiaObj.SqlFormatField(value, VariantType.Empty)
+                            sFrom &= " AND " & Me.mudtCbo.ValueMember & "=" & DaoObj.SqlFormatField(value, VariantType.Empty)
                         Else
-                            sFrom &= " WHERE " & Me.mudtCbo.ValueMember & "=" & DravoNiaObj.SqlFormatField(value, VariantType.Empty)
+                            sFrom &= " WHERE " & Me.mudtCbo.ValueMember & "=" & DaoObj.SqlFormatField(value, VariantType.Empty)
                         End If
 
 
@@ -1245,13 +1245,13 @@ Public Class uecText
 
                         sError = ""
                         ' When the query finds no row or fails, the text is cleared.
-                        If DravoNiaObj.EcForwardOnly(rs, sFrom, Me.mudtCbo.ConDati, sError) = eDataErr.dravoNiaNormal Then
+                        If DaoObj.EcForwardOnly(rs, sFrom, Me.mudtCbo.ConDati, sError) = eDataErr.daoNormal Then
                             If rs.Read Then
                                 Me.Text = rs(rsConf("Field").ToString)
                             Else
                                 Me.Text = ""
                             End If
-                            Call DravoNiaObj.EcObjClose(rs)
+                            Call DaoObj.EcObjClose(rs)
                         Else
                             Me.Text = ""
                         End If
@@ -1259,7 +1259,7 @@ Public Class uecText
                     End If
 
                 End If
-                Call DravoNiaObj.EcObjClose(rsConf)
+                Call DaoObj.EcObjClose(rsConf)
             End If
         End Set
     End Property
@@ -1652,7 +1652,7 @@ Public Class uecText
             Dim strErr As String = String.Empty
             Dim Sql As String = vstrSql
             Dim bound As tBound
-            If DravoNiaObj.EcForwardOnly(rs, Sql, Me.mudtCbo.ConDati, strErr) = eDataErr.dravoNiaNormal Then
+            If DaoObj.EcForwardOnly(rs, Sql, Me.mudtCbo.ConDati, strErr) = eDataErr.daoNormal Then
                 rs.Read()
                 For Each bound In Me.mudtCbo.Bound
                     bound.Ctrl.Text = rs(bound.ColName)
@@ -1663,7 +1663,7 @@ Public Class uecText
                 Next
 
             End If
-            Call DravoNiaObj.EcObjClose(rs)
+            Call DaoObj.EcObjClose(rs)
         End If
 
     End Sub

@@ -4,11 +4,11 @@ Imports System.Data.SqlServerCe
 Imports System.Globalization
 Imports System.Threading
 Imports Valvano
-Imports Valvano.DravoNiaObj
+Imports Valvano.DaoObj
 
 ''' <summary>
 ''' Data layer (jobs J14-J19) on temporary SQLite files: SQLite itself, and the SQL Server Compact,
-''' OLE DB, DAO and EcSql.exe stand-ins, each reached through DravoNiaObj, DravoNiaLoad and EcCtl.
+''' OLE DB, DAO and EcSql.exe stand-ins, each reached through DaoObj, DaoLoad and EcCtl.
 ''' </summary>
 Public Class DataTests
     Implements IDisposable
@@ -18,7 +18,7 @@ Public Class DataTests
 
     ' Valvano's own message texts (its My.Resources is Friend).
     Private Shared Function ResText(vstrName As String) As String
-        Return New Resources.ResourceManager("Valvano.Resources", GetType(DravoNiaObj).Assembly).GetString(vstrName)
+        Return New Resources.ResourceManager("Valvano.Resources", GetType(DaoObj).Assembly).GetString(vstrName)
     End Function
 
     Public Sub New()
@@ -53,7 +53,7 @@ Public Class DataTests
         Select Case vstrKind
             Case "SQLite" : con = New SQLiteConnection()
             Case "SqlCe" : con = New SqlCeConnection()
-            Case Else : con = DirectCast(Activator.CreateInstance(GetType(DravoNiaObj).Assembly.GetType("System.Data.OleDb.OleDbConnection")), DbConnection)
+            Case Else : con = DirectCast(Activator.CreateInstance(GetType(DaoObj).Assembly.GetType("System.Data.OleDb.OleDbConnection")), DbConnection)
         End Select
         mcolCnn.Add(con)
         Return con
@@ -62,7 +62,7 @@ Public Class DataTests
     Private Function OpenCnn(vstrKind As String, vstrFile As String) As DbConnection
         Dim con = NewCnn(vstrKind)
         Dim strMsg As String = ""
-        Assert.Equal(eDataErr.dravoNiaNormal, EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", vstrFile, "", "", strMsg))
+        Assert.Equal(eDataErr.daoNormal, EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", vstrFile, "", "", strMsg))
         Return con
     End Function
 
@@ -76,16 +76,16 @@ Public Class DataTests
         Assert.Equal("", EcSqlExec(con, "INSERT INTO Comuni (Id, Nome) VALUES (3, " & SqlFormatField("Sant'Agata") & ")", 1))
         Assert.Equal(ECStringFormat(ResText("strDataErr03"), "3", "2", "UPDATE Comuni SET Abitanti = 0"),
                      EcSqlExec(con, "UPDATE Comuni SET Abitanti = 0", 2))
-        Assert.Equal(eDataErr.dravoNiaNormal, EcForwardOnly(rdr, "SELECT Nome FROM Comuni WHERE Id = 3", con, strMsg))
+        Assert.Equal(eDataErr.daoNormal, EcForwardOnly(rdr, "SELECT Nome FROM Comuni WHERE Id = 3", con, strMsg))
         Assert.True(rdr.Read())
         Assert.Equal("Sant'Agata", rdr("Nome"))
         EcObjClose(rdr)
         Assert.Null(rdr)
         ' The SQL CE reader does not report an empty result (see eDataErr).
-        Assert.Equal(If(vstrKind = "SqlCe", eDataErr.dravoNiaNormal, eDataErr.dravoNiaEmpty),
+        Assert.Equal(If(vstrKind = "SqlCe", eDataErr.daoNormal, eDataErr.daoEmpty),
                      EcForwardOnly(rdr, "SELECT Nome FROM Comuni WHERE Id = 9", con, strMsg))
         EcObjClose(rdr)
-        Assert.Equal(eDataErr.dravoNiaError, EcForwardOnly(rdr, "SELECT * FROM Province", con, strMsg))
+        Assert.Equal(eDataErr.daoError, EcForwardOnly(rdr, "SELECT * FROM Province", con, strMsg))
         Assert.Contains("Province", strMsg)
         Assert.Equal("3", SqlField(con, "SELECT COUNT(*) FROM Comuni"))
         Assert.Equal(0.0, SqlField(con, "SELECT Abitanti FROM Comuni WHERE Id = 1", 0S, VariantType.Double))
@@ -103,21 +103,21 @@ Public Class DataTests
         Dim conOther As DbConnection = New SqlClient.SqlConnection()
         Dim strMissing = Path.Combine(mstrDir, "missing", "missing.db")
 
-        Assert.Equal(eDataErr.dravoNiaError, EcDatabase(conOther, "", strMissing, "", "", strMsg))
+        Assert.Equal(eDataErr.daoError, EcDatabase(conOther, "", strMissing, "", "", strMsg))
         Assert.Equal(String.Format(ResText("strDataErr01"), conOther.ToString), strMsg)
-        Assert.Equal(eDataErr.dravoNiaError, EcForwardOnly(rdr, "SELECT 1", conOther, strMsg))
+        Assert.Equal(eDataErr.daoError, EcForwardOnly(rdr, "SELECT 1", conOther, strMsg))
         Assert.Equal(String.Format(ResText("strDataErr01"), conOther.ToString), strMsg)
         Assert.Equal(String.Format(ResText("strDataErr01"), conOther.ToString), EcSqlExec(conOther, "DELETE FROM Comuni", 0))
-        Assert.Equal(eDataErr.dravoNiaError, EcDatabase(conNone, "", strMissing, "", "", strMsg))
+        Assert.Equal(eDataErr.daoError, EcDatabase(conNone, "", strMissing, "", "", strMsg))
         Assert.Equal(ResText("strDataErr02"), strMsg)
         Assert.Equal(ResText("strDataErr02"), EcSqlExec(conNone, "DELETE FROM Comuni", 0))
 
         For Each strKind In {"SQLite", "SqlCe", "OleDb"}
             Dim con = NewCnn(strKind)
             ' Init only sets the connection string; opening a file that is not there fails.
-            Assert.Equal(eDataErr.dravoNiaNormal, EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", strMissing, "", "pw", strMsg, True))
+            Assert.Equal(eDataErr.daoNormal, EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", strMissing, "", "pw", strMsg, True))
             Assert.Equal(ConnectionState.Closed, con.State)
-            Assert.Equal(eDataErr.dravoNiaError, EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", strMissing, "", "", strMsg))
+            Assert.Equal(eDataErr.daoError, EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", strMissing, "", "", strMsg))
             Assert.EndsWith(strMissing, strMsg)
         Next
     End Sub
@@ -132,12 +132,12 @@ Public Class DataTests
         mcolCnn.Add(conLite)
         mcolCnn.Add(conCe)
 
-        Assert.Equal(eDataErr.dravoNiaNormal, EcDatabase(conLite, strFile, "", strMsg))
-        Assert.Equal(eDataErr.dravoNiaNormal, EcDatabase(conCe, strFile, "", strMsg))
-        Assert.Equal(eDataErr.dravoNiaNormal, EcDatabase(conOle, strFile, "", "secret", strMsg))
+        Assert.Equal(eDataErr.daoNormal, EcDatabase(conLite, strFile, "", strMsg))
+        Assert.Equal(eDataErr.daoNormal, EcDatabase(conCe, strFile, "", strMsg))
+        Assert.Equal(eDataErr.daoNormal, EcDatabase(conOle, strFile, "", "secret", strMsg))
         Assert.Contains("Jet OLEDB:Database Password=secret", conOle.ConnectionString)
         Dim conAce As DbConnection = NewCnn("OleDb")
-        Assert.Equal(eDataErr.dravoNiaNormal, EcDatabase(conAce, "Microsoft.ACE.OLEDB.12.0", strFile, "", "", eConnectionType.ReadOnlyAccess, strMsg))
+        Assert.Equal(eDataErr.daoNormal, EcDatabase(conAce, "Microsoft.ACE.OLEDB.12.0", strFile, "", "", eConnectionType.ReadOnlyAccess, strMsg))
         Assert.Equal(ConnectionState.Open, conAce.State)
 
         Dim trLite = conLite.BeginTransaction()
@@ -232,7 +232,7 @@ Public Class DataTests
     <Fact>
     Public Sub J16_J19_ErrorsAreShownAndGiveNothing()
         Dim con = OpenCnn("SqlCe", NewDb())
-        Dim clsLoad As New DravoNiaLoad() With {.TableName = "Comuni"}
+        Dim clsLoad As New DaoLoad() With {.TableName = "Comuni"}
         Dim strSql As String = Nothing
         clsLoad.SqlLoad("Data", "domani", VariantType.Date)
         Using lvw As New ListView()
@@ -295,26 +295,26 @@ Public Class DataTests
 
         Assert.Equal("", EcSqlExec(strFile, "UPDATE Comuni SET Nome = ""Forlì"" || ' (FC)' WHERE Id = 1", intAff))
         Assert.Equal(1, intAff)
-        Assert.Equal(eDataErr.dravoNiaNormal, EcForwardOnly(dt, "SELECT Id, Nome FROM Comuni ORDER BY Id", strFile, strMsg))
+        Assert.Equal(eDataErr.daoNormal, EcForwardOnly(dt, "SELECT Id, Nome FROM Comuni ORDER BY Id", strFile, strMsg))
         Assert.Equal({"Forlì (FC)", "Cesena"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("Nome")).ToArray())
         Assert.Equal(GetType(Long), dt.Columns("Id").DataType)
-        Assert.Equal(eDataErr.dravoNiaEmpty, EcForwardOnly(dtr, "SELECT Id FROM Comuni WHERE Id = 9", strFile, strMsg))
+        Assert.Equal(eDataErr.daoEmpty, EcForwardOnly(dtr, "SELECT Id FROM Comuni WHERE Id = 9", strFile, strMsg))
         Assert.False(dtr.Read())
-        Assert.Equal(eDataErr.dravoNiaError, EcForwardOnly(dt, "SELECT * FROM Province", strFile, strMsg))
+        Assert.Equal(eDataErr.daoError, EcForwardOnly(dt, "SELECT * FROM Province", strFile, strMsg))
         Assert.StartsWith("EcSql.exe error: ERROR", strMsg)
         Assert.StartsWith("EcSql.exe error: ERROR", EcSqlExec(strFile, "DELETE FROM Province", intAff))
     End Sub
 
     <Fact>
     Public Sub J19_StatementBuilder()
-        Dim clsLoad As New DravoNiaLoad()
+        Dim clsLoad As New DaoLoad()
         clsLoad.TableName = "Comuni"
         clsLoad.SqlLoad("Id", 3, VariantType.Integer)
         clsLoad.SqlLoad("Nome", "Sant'Agata")
         Assert.Equal(3, clsLoad.SqlLoad("Abitanti", 2000.5, VariantType.Double))
         Assert.Equal("INSERT INTO Comuni ([Id]," & vbCrLf & "[Nome]," & vbCrLf & "[Abitanti]) VALUES ( 3," & vbCrLf &
                      "'Sant''Agata'," & vbCrLf & "2000.5000)", clsLoad.SqlFormat())
-        clsLoad.SqlFormatType = eDravoNiaLoadSqlFormatType.eUpdate
+        clsLoad.SqlFormatType = eDaoLoadSqlFormatType.eUpdate
         clsLoad.SqlUpdateWhere = " WHERE Id = 3"
         clsLoad.SqlChange("Id", 4, VariantType.Integer)
         Assert.Equal("UPDATE Comuni SET[Nome]='Sant''Agata'," & vbCrLf & "[Abitanti]=2000.5000," & vbCrLf & "[Id]= 4 WHERE Id = 3",
@@ -322,7 +322,7 @@ Public Class DataTests
 
         Dim con = OpenCnn("SqlCe", NewDb())
         Dim cmd As New SqlCeCommand()
-        Dim clsCe As New DravoNiaLoad() With {.Command = cmd, .TableName = "Comuni"}
+        Dim clsCe As New DaoLoad() With {.Command = cmd, .TableName = "Comuni"}
         clsCe.SqlLoad("Id", "3", VariantType.Integer)
         clsCe.SqlLoad("Nome", Nothing, VariantType.String)
         clsCe.SqlLoad("Abitanti", 1500.25, VariantType.Double)
@@ -331,7 +331,7 @@ Public Class DataTests
         Assert.Equal({SqlDbType.Int, SqlDbType.NVarChar, SqlDbType.Float}, cmd.Parameters.Cast(Of SqlCeParameter).Select(Function(p) p.SqlDbType).ToArray())
         Assert.Equal("", EcSqlExec(con, clsCe.SqlFormat(), 1, DirectCast(cmd, DbCommand)))
         Assert.Equal("|1500.25", SqlField(con, "SELECT Nome || '|' || Abitanti FROM Comuni WHERE Id = 3"))
-        clsCe.SqlFormatType = eDravoNiaLoadSqlFormatType.eUpdate
+        clsCe.SqlFormatType = eDaoLoadSqlFormatType.eUpdate
         clsCe.SqlUpdateWhere = " WHERE Id = 3"
         clsCe.SqlChange("Nome", "Bertinoro", VariantType.String)
         Assert.Equal("", EcSqlExec(con, clsCe.SqlFormat(), 1, DirectCast(cmd, DbCommand)))

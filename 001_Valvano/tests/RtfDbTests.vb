@@ -21,9 +21,9 @@ Public Class RtfDbTests
         IO.File.WriteAllBytes(strFile, New Byte() {})
         Dim con As Object = Activator.CreateInstance(GetType(EcRTF).Assembly.GetType("System.Data.OleDb.OleDbConnection"))
         Dim strMsg As String = ""
-        Assert.Equal(DravoNiaObj.eDataErr.dravoNiaNormal, DravoNiaObj.EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", strFile, "", "", strMsg))
+        Assert.Equal(DaoObj.eDataErr.daoNormal, DaoObj.EcDatabase(con, "Microsoft.ACE.OLEDB.12.0", strFile, "", "", strMsg))
         For Each strSql In astrSql
-            Assert.Equal("", DravoNiaObj.EcSqlExec(con, strSql))
+            Assert.Equal("", DaoObj.EcSqlExec(con, strSql))
         Next
         Return con
     End Function
@@ -68,8 +68,8 @@ Public Class RtfDbTests
             frm.Controls.Add(Lbl("lblFuori", "not in a frame", 10))
 
             EcRtfLoad.LoadReport(frm, dbRpt)
-            Assert.Equal(12L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Report='rptLavori'", 0S, VariantType.Long))
-            Assert.Equal(5L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Type='Frame' AND OrderBy=0", 0S, VariantType.Long))
+            Assert.Equal(12L, DaoObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Report='rptLavori'", 0S, VariantType.Long))
+            Assert.Equal(5L, DaoObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Type='Frame' AND OrderBy=0", 0S, VariantType.Long))
 
             Dim rtf As New EcRTF
             Dim intPics As Integer
@@ -106,8 +106,8 @@ Public Class RtfDbTests
             Dim frm As New Form With {.Name = "rptPila"}
             frm.Controls.Add(Frame("fraBody-", Lbl("lblSopra", "", 10), Lbl("lblSotto", "", 10)))
             EcRtfLoad.LoadReport(frm, dbRpt)
-            Assert.Equal(1L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Name='lblSotto'", 0S, VariantType.Long))
-            Assert.Equal(1L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Name='lblSopra'", 0S, VariantType.Long))
+            Assert.Equal(1L, DaoObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Name='lblSotto'", 0S, VariantType.Long))
+            Assert.Equal(1L, DaoObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Name='lblSopra'", 0S, VariantType.Long))
             Assert.Empty(k.Dialogs)
         End Using
     End Sub
@@ -130,7 +130,7 @@ Public Class RtfDbTests
             frm.Controls.Add(grd)
 
             EcRtfLoad.LoadTable(frm, dbRpt)
-            Assert.Equal(6L, DravoNiaObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Report='tabLavori'", 0S, VariantType.Long))
+            Assert.Equal(6L, DaoObj.SqlField(dbRpt, "SELECT COUNT(*) FROM Report WHERE Report='tabLavori'", 0S, VariantType.Long))
 
             Dim rtf As New EcRTF
             Dim s = rtf.Initialize(dbRpt) & rtf.TableParag("tabLavori", dbDati, "SELECT * FROM Righe", -5, True) & rtf.Terminate()

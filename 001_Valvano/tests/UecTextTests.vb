@@ -173,7 +173,7 @@ Public Class UecTextTests
     Public Sub ComboFromSqlWithGridColsAndCustomControl()
         Using k As New I8Kit
             Dim strFile = Path.Combine(k.Dir, "cfg.db")
-            Dim con = DravoNiaObj.NewSQLiteConnection()
+            Dim con = DaoObj.NewSQLiteConnection()
             con.ConnectionString = "Data Source=" & strFile
             con.Open()
             For Each strSql In {"CREATE TABLE GridCols (Grid TEXT, [Order] INTEGER, [Table] TEXT, Field TEXT, Alias TEXT, Width INTEGER, Visible INTEGER, Caption TEXT, ColType TEXT, ColFormat TEXT)",
@@ -181,7 +181,7 @@ Public Class UecTextTests
                                 "INSERT INTO GridCols VALUES ('cboMat', 2, 'Mat', 'Lambda', '', 60, 1, 'W/mK', 'N', '0.00')",
                                 "CREATE TABLE Mat (ID INTEGER, Nome TEXT, Lambda REAL)",
                                 "INSERT INTO Mat VALUES (7, 'Laterizio', 0.3)", "INSERT INTO Mat VALUES (8, 'Sughero', 0.045)"}
-                Assert.Equal("", DravoNiaObj.EcSqlExec(con, strSql, 0))
+                Assert.Equal("", DaoObj.EcSqlExec(con, strSql, 0))
             Next
             Dim uSql As New uecText With {.ControlType = uecText.eTxtType.ecTxtText, .CommandType = uecText.eCmdType.ecCmdCombo}
             uSql.ComboInit("cboMat", con, "SELECT * FROM Mat ORDER BY Nome", 5S, con, "ID")

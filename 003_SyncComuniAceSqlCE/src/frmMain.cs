@@ -302,9 +302,9 @@ namespace SyncComuniAceSqlCE
 			txtSource.Text = pathSource;
 			txtDest.Text = pathDest;
 			
-			// A return value other than dravoNiaError is taken as an open connection; cmdCopy stays
+			// A return value other than daoError is taken as an open connection; cmdCopy stays
 			// disabled on this path, so no copy can start without a source.
-			if (DravoNiaObj.EcDatabase(ref mobjSourceCnn, "Microsoft.ACE.OLEDB.12.0", pathSource, "", "<DB_PASSWORD>", ref mstrErr) ==  DravoNiaObj.eDataErr.dravoNiaError) {
+			if (DaoObj.EcDatabase(ref mobjSourceCnn, "Microsoft.ACE.OLEDB.12.0", pathSource, "", "<DB_PASSWORD>", ref mstrErr) ==  DaoObj.eDataErr.daoError) {
 				Interaction.MsgBox("Errore apertura archivio sorgente: " + mstrErr, Constants.vbOKOnly, null);
 				lblStatus.Text = "Errore apertura archivio sorgente";
 				txtSource.Select();
@@ -312,17 +312,17 @@ namespace SyncComuniAceSqlCE
 			}
 			
 			System.Data.OleDb.OleDbDataReader objRs = null;
-			DravoNiaObj.eDataErr db_ret = DravoNiaObj.EcForwardOnly(ref objRs, "SELECT * FROM Comuni", ref mobjSourceCnn, ref mstrErr);
-			// dravoNiaEmpty means the query returned no rows; only the default branch enables cmdCopy.
+			DaoObj.eDataErr db_ret = DaoObj.EcForwardOnly(ref objRs, "SELECT * FROM Comuni", ref mobjSourceCnn, ref mstrErr);
+			// daoEmpty means the query returned no rows; only the default branch enables cmdCopy.
 			switch ((int)db_ret) {
                 //errore
-                case (int)DravoNiaObj.eDataErr.dravoNiaError:
+                case (int)DaoObj.eDataErr.daoError:
                     Interaction.MsgBox("Errore lettura archivio sorgente: " + mstrErr, Constants.vbOKOnly, null);
 				    lblStatus.Text = "Errore lettura archivio sorgente";
 				    txtSource.Select();
 				    break;
                 //nessun campo
-                case (int)DravoNiaObj.eDataErr.dravoNiaEmpty:
+                case (int)DaoObj.eDataErr.daoEmpty:
                     lblStatus.Text = "Nessun dato presente nell'archivio sorgente";
 				    txtSource.Select();
 				    break;
@@ -346,7 +346,7 @@ namespace SyncComuniAceSqlCE
 						    // Column names are bracketed so names with spaces or reserved words
 						    // stay valid in the INSERT built later.
 						    sqlField += "[" + objRs.GetName(i) + "], ";
-						    sqlValue += DravoNiaObj.SqlFormatField(objRs[i]) + ", ";
+						    sqlValue += DaoObj.SqlFormatField(objRs[i]) + ", ";
 					    }
 					    // Trimming the trailing ", " leaves a comma-separated list; a row with no
 					    // columns gives empty strings and an INSERT with an empty column list.
@@ -374,14 +374,14 @@ namespace SyncComuniAceSqlCE
 			object objTemp = objRs;
 			// The reader is closed on every branch, including errors, because this runs after the
 			// switch; the connection itself stays open until the form closes.
-			DravoNiaObj.EcObjClose(ref objTemp);
+			DaoObj.EcObjClose(ref objTemp);
 		}
 		
 		private void frmMain_FormClosing(object sender, System.Windows.Forms.FormClosingEventArgs e)
 		{	
 			// The source connection opened in Load is released only here.
 			object objTemp = mobjSourceCnn;
-			DravoNiaObj.EcObjClose(ref objTemp);
+			DaoObj.EcObjClose(ref objTemp);
 		}
 		
 		
@@ -420,12 +420,12 @@ namespace SyncComuniAceSqlCE
 			// With nothing checked, the destination is never opened and only the status text
 			// changes.
 			if (lstComuni.CheckedItems.Count > 0) {
-				if (DravoNiaObj.EcDatabase(ref objDestCnn, "Microsoft.SQLSERVER.CE.OLEDB.4.0", txtDest.Text, "", "<DB_PASSWORD>", ref mstrErr) ==  DravoNiaObj.eDataErr.dravoNiaError) {
+				if (DaoObj.EcDatabase(ref objDestCnn, "Microsoft.SQLSERVER.CE.OLEDB.4.0", txtDest.Text, "", "<DB_PASSWORD>", ref mstrErr) ==  DaoObj.eDataErr.daoError) {
 					Interaction.MsgBox("Errore apertura archivio destinazione: " + mstrErr, Constants.vbOKOnly, null);
 					lblStatus.Text = "Errore apertura archivio destinazione";
 					txtDest.Select();
 					objTemp = objDestCnn;
-					DravoNiaObj.EcObjClose(ref objTemp);
+					DaoObj.EcObjClose(ref objTemp);
 					return;
 				}
 
@@ -436,7 +436,7 @@ namespace SyncComuniAceSqlCE
 					if (lstComuni.GetItemChecked(i)) {
 						// Comune plus Provincia together identify a municipality; the same name in
 						// another province counts as a different record.
-						cntRs = Conversions.ToInteger(DravoNiaObj.SqlField(objDestCnn, "SELECT COUNT(Comune) FROM Comuni WHERE Comune=" + DravoNiaObj.SqlFormatField(mlstComuni[i], Microsoft.VisualBasic.VariantType.String) + " AND Provincia = " + DravoNiaObj.SqlFormatField(mlstProvince[i], Microsoft.VisualBasic.VariantType.String), 0, Microsoft.VisualBasic.VariantType.Integer));
+						cntRs = Conversions.ToInteger(DaoObj.SqlField(objDestCnn, "SELECT COUNT(Comune) FROM Comuni WHERE Comune=" + DaoObj.SqlFormatField(mlstComuni[i], Microsoft.VisualBasic.VariantType.String) + " AND Provincia = " + DaoObj.SqlFormatField(mlstProvince[i], Microsoft.VisualBasic.VariantType.String), 0, Microsoft.VisualBasic.VariantType.Integer));
 						// One transaction per municipality, so a failure rolls back only the
 						// current one; municipalities already committed stay in the destination.
 						objTr = objDestCnn.BeginTransaction();
@@ -445,10 +445,10 @@ namespace SyncComuniAceSqlCE
 						if (cntRs > 0) {
 							if (Interaction.MsgBox("Attenzione: il comune di " + Conversions.ToString(lstComuni.Items[i]) + " è già presente nell'archivio destinazione. Si vuole sostituirlo?", MsgBoxStyle.YesNo, null) == MsgBoxResult.Yes) {
 								//faccio la delete...
-								strSql = "DELETE FROM [Comuni] WHERE Comune=" + DravoNiaObj.SqlFormatField(mlstComuni[i], Microsoft.VisualBasic.VariantType.String) + " AND Provincia = " + DravoNiaObj.SqlFormatField(mlstProvince[i], Microsoft.VisualBasic.VariantType.String);
+								strSql = "DELETE FROM [Comuni] WHERE Comune=" + DaoObj.SqlFormatField(mlstComuni[i], Microsoft.VisualBasic.VariantType.String) + " AND Provincia = " + DaoObj.SqlFormatField(mlstProvince[i], Microsoft.VisualBasic.VariantType.String);
 								// The DELETE and the following INSERT share objTr, so a replaced
 								// municipality is either fully swapped or left as it was.
-								this.mstrErr = DravoNiaObj.EcSqlExec(ref objDestCnn, strSql, 1, objTr);
+								this.mstrErr = DaoObj.EcSqlExec(ref objDestCnn, strSql, 1, objTr);
 								// A non-empty error string is the failure signal; processing stops
 								// at the first failure without visiting the remaining checked
 								// items.
@@ -457,7 +457,7 @@ namespace SyncComuniAceSqlCE
 									Interaction.MsgBox("Errore inserimento dati: " + this.mstrErr, Constants.vbOKOnly, null);
 									lblStatus.Text = "Errore inserimento dati";
 									objTemp = objDestCnn;
-									DravoNiaObj.EcObjClose(ref objTemp);
+									DaoObj.EcObjClose(ref objTemp);
 									return;
 								}
 								// Replacement confirmed: fall through to the same INSERT path as a
@@ -474,13 +474,13 @@ namespace SyncComuniAceSqlCE
 							// Field and value lists come from the source row at the same index, so
 							// the destination Comuni table must accept every source column name.
 							strSql = "INSERT INTO [Comuni] (" + mlstFields[i] + ") VALUES (" + mlstValues[i] + ")";
-							this.mstrErr = DravoNiaObj.EcSqlExec(ref objDestCnn, strSql, 1, objTr);
+							this.mstrErr = DaoObj.EcSqlExec(ref objDestCnn, strSql, 1, objTr);
 							if (this.mstrErr.Length > 0) {
 								objTr.Rollback();
 								Interaction.MsgBox("Errore inserimento dati: " + this.mstrErr, Constants.vbOKOnly, null);
 								lblStatus.Text = "Errore inserimento dati";
 								objTemp = objDestCnn;
-								DravoNiaObj.EcObjClose(ref objTemp);
+								DaoObj.EcObjClose(ref objTemp);
 								return;
 							}
 							// Commit only after the INSERT succeeds; on the skip path the
@@ -498,7 +498,7 @@ namespace SyncComuniAceSqlCE
 				}
 				//release
 				objTemp = objDestCnn;
-				DravoNiaObj.EcObjClose(ref objTemp);
+				DaoObj.EcObjClose(ref objTemp);
 			} else {
 				lblStatus.Text = "Attenzione: nessun comune selezionato!";
 			}

@@ -1,5 +1,5 @@
-' Stand-in for EcSql.exe, the maker's helper program that DravoNiaObj.EcForwardOnly and
-' DravoNiaObj.EcSqlExec start from the startup folder to run one SQL statement on a database file
+' Stand-in for EcSql.exe, the maker's helper program that DaoObj.EcForwardOnly and
+' DaoObj.EcSqlExec start from the startup folder to run one SQL statement on a database file
 ' out of process. Here the file is a SQLite database (System.Data.SQLite).
 ' Arguments: file, SQL (its double quotes come as %DBL_QTS%), provider, password; the provider and
 ' the password are read and left aside.
@@ -11,7 +11,7 @@
 '   a failure: "ERROR: " and the message (exit code 1).
 Module EcSql
 
-    ' DravoNiaObj starts this program as <startup folder>\EcSql.exe. Under Mono (MONO_IOMAP=all)
+    ' DaoObj starts this program as <startup folder>\EcSql.exe. Under Mono (MONO_IOMAP=all)
     ' that path still finds the file, but the folder above becomes the application base, so the
     ' assemblies beside this file are loaded from here.
     Function Main(ByVal args() As String) As Integer

@@ -272,7 +272,7 @@ Namespace BridaZa
                 End If
 
                 If strCmd.Length > 0 Then
-                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
+                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
                         Do While objDR.Read
                             ' The first row whose ValueMember equals the value supplies the text
                             ' of the first combo column.
@@ -304,13 +304,13 @@ Namespace BridaZa
                 End If
 
                 If strCmd.Length > 0 Then
-                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
+                    If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
                         Dim objCFGDR As DbDataReader = Nothing
                         Dim strCFGError As String = String.Empty
                         Dim strDBDicField As String = String.Empty
                         ' Quotes in the grid name are doubled, so the name stays inside the SQL
                         ' string literal.
-                        If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.dravoNiaNormal Then
+                        If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.daoNormal Then
                             objCFGDR.Read()
                             strDBDicField = objCFGDR("Field")
                             ' Appending "" turns a DBNull Alias into an empty string before the
@@ -622,7 +622,7 @@ Namespace BridaZa
                                     End If
 
                                     If strCmd.Length > 0 Then
-                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
+                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
                                             Do While objDR.Read
                                                 If value = objDR.Item(Me.ValueMember) AndAlso mlstCols IsNot Nothing AndAlso mlstCols.Count > 0 Then
                                                     objValueToShow = objDR.Item(CType(mlstCols(0), EcCtl.tCols).Field)
@@ -653,14 +653,14 @@ Namespace BridaZa
                                     End If
 
                                     If strCmd.Length > 0 Then
-                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
+                                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
                                             Dim objCFGDR As DbDataReader = Nothing
                                             Dim strCFGError As String = String.Empty
                                             Dim strDBDicField As String = String.Empty
                                             ' The display column is the Field of the first
                                             ' GridCols row for this grid, in Order sequence. A
                                             ' non-empty Alias replaces it.
-                                            If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.dravoNiaNormal Then
+                                            If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.daoNormal Then
                                                 objCFGDR.Read()
                                                 strDBDicField = objCFGDR("Field")
                                                 If objCFGDR("Alias") & "" <> "" Then
@@ -875,7 +875,7 @@ Namespace BridaZa
                     End If
 
                     If strCmd.Length > 0 Then
-                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
+                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
                             objDR.Read()
                             objValueType = objDR.Item(Me.ValueMember).GetType()
                         Else
@@ -903,7 +903,7 @@ Namespace BridaZa
                     End If
 
                     If strCmd.Length > 0 Then
-                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.dravoNiaNormal Then
+                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
                             objDR.Read()
                             objValueType = objDR.Item(Me.ValueMember).GetType()
                         Else

@@ -9,7 +9,7 @@ Imports System.Data.SQLite
 Imports System.Windows.Forms
 Imports DAO = Microsoft.Office.Interop.Access.Dao
 
-Public Module DravoNiaObj
+Public Module DaoObj
 
 	''' <summary>
 	''' Crea un campo in una Tabella Dao
@@ -119,7 +119,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrPassword">Password</param>
 	''' <param name="rstrMsg">Messaggio di Errore</param>
 	''' <param name="vblnInitOnly">Inizializza soltanto connection string (senza apertura file) </param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks>Provider OLEDB obsoleto (Rimpiazzato da ACE)
     ''' Microsoft.Jet.OLEDB.4.0
     ''' Microsoft.Jet.OLEDB.3.51
@@ -145,12 +145,12 @@ Public Module DravoNiaObj
                     Return EcDatabaseInternalSQLITE(rconDati, vstrDataSource, vstrPassword, rstrMsg, vblnInitOnly)
                 Else
                     rstrMsg = String.Format(My.Resources.strDataErr01, rconDati.ToString)
-                    Return eDataErr.dravoNiaError
+                    Return eDataErr.daoError
                 End If
             End If
         Else
             rstrMsg = My.Resources.strDataErr02
-            Return eDataErr.dravoNiaError
+            Return eDataErr.daoError
         End If
 
     End Function
@@ -165,7 +165,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrUser">User IDl</param>
     ''' <param name="vstrPassword">Password</param>
     ''' <param name="rstrMsg">Messaggio di Errore</param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks>Provider OLEDB obsoleto (Rimpiazzato da ACE)
     ''' Microsoft.Jet.OLEDB.4.0
     ''' Microsoft.Jet.OLEDB.3.51
@@ -189,7 +189,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrUser">Utente</param>
     ''' <param name="vstrPassword">Password</param>
     ''' <param name="rstrMsg">Messaggio di Errore</param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks></remarks>
     Public Function EcDatabase(ByRef rconDati As OleDbConnection, _
         ByVal vstrSource As String, _
@@ -221,7 +221,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrUser">User IDl</param>
     ''' <param name="vstrPassword">Password</param>
     ''' <param name="rstrMsg">Messaggio di Errore</param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks></remarks>
     Public Function EcDatabase(ByRef rconDati As OleDbConnection, _
         ByVal vstrProvider As String, _
@@ -245,7 +245,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrPassword">Password</param>
     ''' <param name="rstrMsg">Messaggio di Errore</param>
     ''' <param name="vblnInitOnly">Inizializza soltanto connection string (senza apertura file) </param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks></remarks>
     Public Function EcDatabase(ByRef rconDati As OleDbConnection, _
         ByVal vstrProvider As String, _
@@ -288,21 +288,21 @@ Public Module DravoNiaObj
             End If
         End If
 
-        enumTmp = eDataErr.dravoNiaError
+        enumTmp = eDataErr.daoError
         rstrMsg = ""
 
         Try
             ' ADO.NET does not allow the connection string to change while the connection is open,
-            ' so the connection must be closed first. The failure comes back as dravoNiaError.
+            ' so the connection must be closed first. The failure comes back as daoError.
             rconDati.ConnectionString = strConnectionString
 
-            ' With vblnInitOnly only the connection string is set. dravoNiaNormal then says nothing
+            ' With vblnInitOnly only the connection string is set. daoNormal then says nothing
             ' about whether the file can be opened.
             If Not vblnInitOnly Then
                 rconDati.Open()
             End If
 
-            enumTmp = eDataErr.dravoNiaNormal
+            enumTmp = eDataErr.daoNormal
         Catch ex As Exception
             rstrMsg = EcErr(Err)
             ' The data source is added to the message only when EcErr returned text.
@@ -323,7 +323,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrPassword">Password</param>
     ''' <param name="rstrMsg">Messaggio di Errore</param>
     ''' <param name="vblnInitOnly">Inizializza soltanto connection string (senza apertura file) </param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks></remarks>
     Public Function EcDatabase(ByRef rconDati As SqlCeConnection, _
         ByVal vstrDataSource As String, _
@@ -341,7 +341,7 @@ Public Module DravoNiaObj
             strConnectionString += ";Password=" & vstrPassword
         End If
 
-        enumTmp = eDataErr.dravoNiaError
+        enumTmp = eDataErr.daoError
         rstrMsg = ""
 
         Try
@@ -351,7 +351,7 @@ Public Module DravoNiaObj
                 rconDati.Open()
             End If
 
-            enumTmp = eDataErr.dravoNiaNormal
+            enumTmp = eDataErr.daoNormal
         Catch ex As Exception
             rstrMsg = EcErr(Err)
             If rstrMsg <> "" Then
@@ -370,7 +370,7 @@ Public Module DravoNiaObj
 	''' <param name="vstrDataSource">Sorgente dati (se solitario file di database)</param>
 	''' <param name="vstrPassword">Password</param>
 	''' <param name="rstrMsg">Messaggio di Errore</param>
-	''' <returns>dravoNiaNormal o dravoNiaError</returns>
+	''' <returns>daoNormal o daoError</returns>
 	''' <remarks></remarks>
     Public Function EcDatabase(ByRef rconDati As SqlCeConnection, _
         ByVal vstrDataSource As String, _
@@ -391,7 +391,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrPassword">Password</param>
     ''' <param name="rstrMsg">Error Message</param>
     ''' <param name="vblnInitOnly">Initialize only (no file opening) </param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks></remarks>
     Public Function EcDatabase(ByRef rconDati As SQLiteConnection, _
         ByVal vstrDataSource As String, _
@@ -401,7 +401,7 @@ Public Module DravoNiaObj
         Dim strConnectionString As String
         Dim enumTmp As eDataErr
 
-        enumTmp = eDataErr.dravoNiaError
+        enumTmp = eDataErr.daoError
 
         strConnectionString = String.Empty
 
@@ -422,13 +422,13 @@ Public Module DravoNiaObj
                 rconDati.Open()
             End If
 
-            enumTmp = eDataErr.dravoNiaNormal
+            enumTmp = eDataErr.daoNormal
 
         Catch ex As Exception
             ' The SQLite variant builds its message from the exception and uses CR+LF before the
             ' data source. The OLE DB and SqlCe variants use a single CR.
             rstrMsg = ex.Message & vbCrLf & vstrDataSource
-            enumTmp = eDataErr.dravoNiaError
+            enumTmp = eDataErr.daoError
         End Try
 
         EcDatabase = enumTmp
@@ -441,7 +441,7 @@ Public Module DravoNiaObj
     ''' <param name="vstrDataSource">Data Source</param>
     ''' <param name="vstrPassword">Password</param>
     ''' <param name="rstrMsg">Error Message</param>
-    ''' <returns>dravoNiaNormal o dravoNiaError</returns>
+    ''' <returns>daoNormal o daoError</returns>
     ''' <remarks></remarks>
     Public Function EcDatabase(ByRef rconDati As SQLiteConnection, _
         ByVal vstrDataSource As String, _
@@ -474,9 +474,9 @@ Public Module DravoNiaObj
         dtDati = Nothing
         enumTmp = EcForwardOnly(dtDati, vstrSql, vstrFilePath, _
             rstrMsg, vstrPassword, vstrProvider)
-        ' rdrDato is set for both dravoNiaNormal and dravoNiaEmpty. On error it keeps whatever value
+        ' rdrDato is set for both daoNormal and daoEmpty. On error it keeps whatever value
         ' it had.
-        If enumTmp <> eDataErr.dravoNiaError Then
+        If enumTmp <> eDataErr.daoError Then
             rdrDato = dtDati.CreateDataReader
         End If
 
@@ -540,7 +540,7 @@ Public Module DravoNiaObj
                     strResult = pProcess.StandardOutput.ReadToEnd
                     If strResult.StartsWith("ERROR") Then
                         rstrMsg = "EcSql.exe error: " & strResult
-                        Return eDataErr.dravoNiaError
+                        Return eDataErr.daoError
                     Else
                         Dim pSplit() As String
                         ' The first path holds the XML schema and the second holds the data.
@@ -554,29 +554,29 @@ Public Module DravoNiaObj
                         File.Delete(pSplit(0))
                         File.Delete(pSplit(1))
 
-                        ' A query that ran but returned no rows gives dravoNiaEmpty and still an
+                        ' A query that ran but returned no rows gives daoEmpty and still an
                         ' empty, typed table.
                         If rdtDato.Rows.Count > 0 Then
-                            Return eDataErr.dravoNiaNormal
+                            Return eDataErr.daoNormal
                         Else
-                            Return eDataErr.dravoNiaEmpty
+                            Return eDataErr.daoEmpty
                         End If
                     End If
                 Else
                     pProcess.Kill()
                     rstrMsg = "Timeout error"
-                    Return eDataErr.dravoNiaError
+                    Return eDataErr.daoError
                 End If
                 End Using
 
             Else
                 rstrMsg = "EcSql.exe file not found"
-                Return eDataErr.dravoNiaError
+                Return eDataErr.daoError
             End If
 
         Catch ex As Exception
             rstrMsg = ex.Message
-            Return eDataErr.dravoNiaError
+            Return eDataErr.daoError
         End Try
 
     End Function
@@ -588,7 +588,7 @@ Public Module DravoNiaObj
         ByVal vobjTr As DbTransaction) As eDataErr
         Dim enumTmp As eDataErr
 
-        enumTmp = eDataErr.dravoNiaNormal
+        enumTmp = eDataErr.daoNormal
 
         If Not robjConnection Is Nothing Then
             If TypeOf robjConnection Is OleDbConnection Then
@@ -600,12 +600,12 @@ Public Module DravoNiaObj
                     enumTmp = EcForwardOnlyInternalSQLITE(robjDataReader, vstrSql, robjConnection, rstrMsg, vobjTr)
                 Else
                     rstrMsg = String.Format(My.Resources.strDataErr01, robjConnection.ToString)
-                    enumTmp = eDataErr.dravoNiaError
+                    enumTmp = eDataErr.daoError
                 End If
             End If
         Else
             rstrMsg = My.Resources.strDataErr02
-            enumTmp = eDataErr.dravoNiaError
+            enumTmp = eDataErr.daoError
         End If
 
         Return enumTmp
@@ -617,7 +617,7 @@ Public Module DravoNiaObj
         ByRef rstrMsg As String) As eDataErr
         Dim enumTmp As eDataErr
 
-        enumTmp = eDataErr.dravoNiaNormal
+        enumTmp = eDataErr.daoNormal
 
         If Not robjConnection Is Nothing Then
             If TypeOf robjConnection Is OleDbConnection Then
@@ -629,12 +629,12 @@ Public Module DravoNiaObj
                     enumTmp = EcForwardOnlyInternalSQLITE(robjDataReader, vstrSql, robjConnection, rstrMsg)
                 Else
                     rstrMsg = String.Format(My.Resources.strDataErr01, robjConnection.ToString)
-                    enumTmp = eDataErr.dravoNiaError
+                    enumTmp = eDataErr.daoError
                 End If
             End If
         Else
             rstrMsg = My.Resources.strDataErr02
-            enumTmp = eDataErr.dravoNiaError
+            enumTmp = eDataErr.daoError
         End If
 
         Return enumTmp
@@ -687,7 +687,7 @@ Public Module DravoNiaObj
             cmdSelect = New OleDbCommand(vstrSql, rconDati, vobjTr)
         End If
 
-        enumTmp = eDataErr.dravoNiaError
+        enumTmp = eDataErr.daoError
         rstrMsg = ""
 
         On Error Resume Next
@@ -699,9 +699,9 @@ Public Module DravoNiaObj
 
         If rstrMsg = "" Then
             If rdaoDato.HasRows Then
-                enumTmp = eDataErr.dravoNiaNormal
+                enumTmp = eDataErr.daoNormal
             Else
-                enumTmp = eDataErr.dravoNiaEmpty
+                enumTmp = eDataErr.daoEmpty
             End If
         Else
             rstrMsg = rstrMsg & vbCr & vstrSql
@@ -754,7 +754,7 @@ Public Module DravoNiaObj
             cmdSelect = New SqlCeCommand(vstrSql, rconDati, vobjTr)
         End If
 
-        enumTmp = eDataErr.dravoNiaError
+        enumTmp = eDataErr.daoError
         rstrMsg = ""
 
         On Error Resume Next
@@ -763,9 +763,9 @@ Public Module DravoNiaObj
         On Error GoTo 0
 
         If rstrMsg = "" Then
-            ' Success always gives dravoNiaNormal here, even when the query returns no rows. Callers
+            ' Success always gives daoNormal here, even when the query returns no rows. Callers
             ' must call Read to find out whether rows exist.
-            enumTmp = eDataErr.dravoNiaNormal
+            enumTmp = eDataErr.daoNormal
         Else
             rstrMsg = rstrMsg & vbCr & vstrSql
         End If
@@ -810,10 +810,10 @@ Public Module DravoNiaObj
         Dim enumTmp As eDataErr
         Dim cmdSelect As SQLiteCommand
 
-        enumTmp = eDataErr.dravoNiaError
+        enumTmp = eDataErr.daoError
 
         ' Unlike the OLE DB and SqlCe variants, building the command is inside the Try as well.
-        ' Any failure returns dravoNiaError with the SQL appended.
+        ' Any failure returns daoError with the SQL appended.
         Try
             rstrMsg = ""
 
@@ -826,9 +826,9 @@ Public Module DravoNiaObj
             rdaoDato = cmdSelect.ExecuteReader
 
             If rdaoDato.HasRows Then
-                enumTmp = eDataErr.dravoNiaNormal
+                enumTmp = eDataErr.daoNormal
             Else
-                enumTmp = eDataErr.dravoNiaEmpty
+                enumTmp = eDataErr.daoEmpty
             End If
 
         Catch ex As Exception
@@ -1397,8 +1397,8 @@ Public Module DravoNiaObj
         objValore = Convert.DBNull
 
         rstTmp = Nothing
-        ' Only dravoNiaNormal leads to Read. An empty result keeps DBNull before conversion.
-        If EcForwardOnly(rstTmp, vstrSql, vconData, strError, vobjTr) = eDataErr.dravoNiaNormal Then
+        ' Only daoNormal leads to Read. An empty result keeps DBNull before conversion.
+        If EcForwardOnly(rstTmp, vstrSql, vconData, strError, vobjTr) = eDataErr.daoNormal Then
             If rstTmp.Read Then
                 objValore = rstTmp.Item(CInt(vintField))
             End If
@@ -1459,9 +1459,9 @@ Public Module DravoNiaObj
         objValore = Convert.DBNull
 
         rstTmp = Nothing
-        ' The SqlCe variant of EcForwardOnly never reports dravoNiaEmpty, so here Read alone decides
+        ' The SqlCe variant of EcForwardOnly never reports daoEmpty, so here Read alone decides
         ' whether a row exists.
-        If EcForwardOnly(rstTmp, vstrSql, vconData, strError, vobjTr) = eDataErr.dravoNiaNormal Then
+        If EcForwardOnly(rstTmp, vstrSql, vconData, strError, vobjTr) = eDataErr.daoNormal Then
             If rstTmp.Read Then
                 objValore = rstTmp.Item(CInt(vintField))
             End If
@@ -1517,7 +1517,7 @@ Public Module DravoNiaObj
         objValore = Convert.DBNull
 
         rstTmp = Nothing
-        If EcForwardOnly(rstTmp, vstrSql, vconData, strError, vobjTr) = eDataErr.dravoNiaNormal Then
+        If EcForwardOnly(rstTmp, vstrSql, vconData, strError, vobjTr) = eDataErr.daoNormal Then
             If rstTmp.Read Then
                 objValore = rstTmp.Item(CInt(vintField))
             End If
@@ -1795,7 +1795,7 @@ L0:
         ' The grid name has its quotes doubled to stay inside the SQL literal. Order is bracketed
         ' because it is an SQL keyword.
         If EcForwardOnly(rstTmp, "SELECT * FROM GridCols" & _
-                " WHERE Grid='" & Replace(vstrGrid, "'", "''") & "' ORDER BY [Order]", vconCfg, strMsg) = eDataErr.dravoNiaNormal Then
+                " WHERE Grid='" & Replace(vstrGrid, "'", "''") & "' ORDER BY [Order]", vconCfg, strMsg) = eDataErr.daoNormal Then
             strSql = ""
             While rstTmp.Read
                 strSql += ","
@@ -2028,14 +2028,14 @@ L0:
 	End Enum
 
 	''' <summary>
-	''' dravoNiaNormal means success, with rows where a provider reports them. dravoNiaEmpty means the
-	''' query ran but found no rows; the SqlCe reader never reports it. dravoNiaError means the
+	''' daoNormal means success, with rows where a provider reports them. daoEmpty means the
+	''' query ran but found no rows; the SqlCe reader never reports it. daoError means the
 	''' message parameter holds the reason.
 	''' </summary>
 	Public Enum eDataErr
-        dravoNiaNormal
-        dravoNiaEmpty
-        dravoNiaError
+        daoNormal
+        daoEmpty
+        daoError
 	End Enum
 
 

@@ -3,14 +3,14 @@ Imports System.Data.SqlClient
 Imports System.Data.OleDb
 Imports System.Data.Common
 
-' Classe DravoNiaLoad
+' Classe DaoLoad
 ' Caricamento oggetti dati
 
 ''' <summary>
 ''' Collects field/value pairs and builds INSERT or UPDATE text from them. With a SQL CE command,
 ''' values become typed parameters; otherwise they are literals from SqlFormatField.
 ''' </summary>
-Public Class DravoNiaLoad
+Public Class DaoLoad
   ' MEMBRI
   ' Dichiarazioni tipi
   Private Structure tField
@@ -35,7 +35,7 @@ Public Class DravoNiaLoad
 
   ' Proprietà pubbliche
   Public Property Command() As DbCommand = Nothing
-  Public Property SqlFormatType() As eDravoNiaLoadSqlFormatType = eDravoNiaLoadSqlFormatType.eInsert
+  Public Property SqlFormatType() As eDaoLoadSqlFormatType = eDaoLoadSqlFormatType.eInsert
   Public Property TableName() As String = ""
   ' Setta la Where per Sql update
   Public Property SqlUpdateWhere() As String = ""
@@ -114,7 +114,7 @@ Public Class DravoNiaLoad
         strValori = strValori & "," & vbCrLf & udtField.Param.ParameterName
       Else
         strValori = strValori & "," & vbCrLf & _
-                    DravoNiaObj.SqlFormatField(udtField.Value, udtField.Type)
+                    DaoObj.SqlFormatField(udtField.Value, udtField.Type)
       End If
     Next udtField
     ' Mid from position 4 drops the leading comma and CrLf, so ",CrLf[A],CrLf[B]" becomes
@@ -148,7 +148,7 @@ SqlFormatInsertErr:
         strCampi = strCampi & "," & vbCrLf & "[" & udtField.Name & "]=" & udtField.Param.ParameterName
       Else
         strCampi = strCampi & "," & vbCrLf & "[" & udtField.Name & "]=" & _
-                   DravoNiaObj.SqlFormatField(udtField.Value, udtField.Type)
+                   DaoObj.SqlFormatField(udtField.Value, udtField.Type)
       End If
     Next udtField
     ' No space follows SET. The bracketed name keeps the text valid, as in "UPDATE T SET[A]=@A".
@@ -173,7 +173,7 @@ SqlFormatUpdateErr:
     If SqlFormatType = 0 _
      Then
       Return SqlFormatInsert(TableName)
-    ElseIf SqlFormatType = eDravoNiaLoadSqlFormatType.eUpdate Then
+    ElseIf SqlFormatType = eDaoLoadSqlFormatType.eUpdate Then
       ' SqlUpdateWhere is appended as is, so it must carry its own leading space and WHERE
       ' keyword.
       Return SqlFormatUpdate(TableName) & SqlUpdateWhere
@@ -205,7 +205,7 @@ SqlFormatUpdateErr:
     If Not Command Is Nothing Then
       ' Only a SQL CE native command gets parameters. Otherwise Param stays Nothing and the value
       ' goes in as a literal.
-      If DravoNiaObj.IsSqlCeNativeCommand(Command) Then
+      If DaoObj.IsSqlCeNativeCommand(Command) Then
         ' SQL CE i tipi decimal non sempre funzionano
         pclsNewParam = AddSqlCeParam(vudtField)
       End If
