@@ -1,7 +1,7 @@
 Imports System.Data.SQLite
 Imports System.Globalization
 Imports System.Threading
-Imports Valvano.BridaZa
+Imports Valvano.UecGrid
 
 ' J31: the grid's cells. Formats are checked in the invariant culture (period as separator).
 Public Class Combo

@@ -1,5 +1,5 @@
 Imports System.Reflection
-Imports Valvano.BridaZa
+Imports Valvano.UecGrid
 
 ' Helpers for the grid tests (J29-J31): a shown form, the grid drawn to a bitmap, pixel counts
 ' and the grid's protected mouse/drag handlers called as the window system would.

@@ -735,18 +735,18 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized string.
         '''</summary>
-        Friend ReadOnly Property strBridaZaErr01() As String
+        Friend ReadOnly Property strUecGridErr01() As String
             Get
-                Return ResourceManager.GetString("strBridaZaErr01", resourceCulture)
+                Return ResourceManager.GetString("strUecGridErr01", resourceCulture)
             End Get
         End Property
         
         '''<summary>
         '''  Looks up a localized string.
         '''</summary>
-        Friend ReadOnly Property strBridaZaErr02() As String
+        Friend ReadOnly Property strUecGridErr02() As String
             Get
-                Return ResourceManager.GetString("strBridaZaErr02", resourceCulture)
+                Return ResourceManager.GetString("strUecGridErr02", resourceCulture)
             End Get
         End Property
         

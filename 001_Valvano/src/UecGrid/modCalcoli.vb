@@ -1,4 +1,4 @@
-Namespace BridaZa
+Namespace UecGrid
   Module modCalcoli
     ''' <summary>
     ''' Places an editing control inside a cell: 1 pixel in from each side, with a width never below

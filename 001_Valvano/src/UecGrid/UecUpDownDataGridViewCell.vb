@@ -4,7 +4,7 @@ Imports System.Drawing
 Imports System.ComponentModel
 Imports Valvano.EcModules
 
-Namespace BridaZa
+Namespace UecGrid
 ''' <summary>
 ''' This is the editing control hosted by the grid while a UecUpDownDataGridViewCell is edited. It
 ''' reports changes to the grid and forwards key messages to its text box.

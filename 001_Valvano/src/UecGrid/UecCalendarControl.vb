@@ -3,7 +3,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.ComponentModel
 
-Namespace BridaZa
+Namespace UecGrid
   ''' <summary>
   ''' Date picker used as a grid cell editor. It exchanges the value with the cell as a short date
   ''' string in the current culture.

@@ -1,7 +1,7 @@
 Option Explicit On
 Imports System.ComponentModel
 Imports Valvano.Tool
-Namespace BridaZa
+Namespace UecGrid
 Public Class UecDataGridViewRowMovedEventArgs
     Private mintOldIndex As Integer = 0
     Private mintNewIndex As Integer = 0

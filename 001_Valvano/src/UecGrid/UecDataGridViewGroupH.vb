@@ -1,10 +1,10 @@
 Imports System.ComponentModel
-Imports Valvano.BridaZa
+Imports Valvano.UecGrid
 Imports System.IO
 Imports System.Text
 Imports System.Windows.Forms.VisualStyles
 
-Namespace BridaZa
+Namespace UecGrid
   ''' <summary>
   ''' Grid that draws a group band across the top of the column header area, one caption spanning
   ''' several consecutive columns, and adds that band to copied HTML, CSV and text.

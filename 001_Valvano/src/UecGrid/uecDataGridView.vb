@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 
-Namespace BridaZa
+Namespace UecGrid
     Public Class UecDataGridView
         Inherits DataGridView
 
@@ -733,7 +733,7 @@ Namespace BridaZa
                             ' rethrown as UecDroppedDataConversionException.
                             RaiseEvent ExternalDragDrop(Me, New UecDataGridViewExternalDropEventArgs(mintDragDropTargetIndex, drgevent.Data.GetData(dropP(0))))
                         Catch ex As Exception
-                            Throw New UecDroppedDataConversionException(My.Resources.strBridaZaErr01, drgevent.Data, drgevent.Effect)
+                            Throw New UecDroppedDataConversionException(My.Resources.strUecGridErr01, drgevent.Data, drgevent.Effect)
                         End Try
                         Try
                             If Not Me.IsCurrentCellInEditMode Then

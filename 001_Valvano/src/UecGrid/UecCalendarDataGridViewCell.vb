@@ -1,6 +1,6 @@
 Imports System.Drawing.Design
 
-Namespace BridaZa
+Namespace UecGrid
 
   Public Class UecCalendarDataGridViewCell
     Inherits DataGridViewTextBoxCell

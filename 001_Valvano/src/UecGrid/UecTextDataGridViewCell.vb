@@ -5,7 +5,7 @@ Imports ElmeTia.ColorFunc
 Imports ElmeTia.DGVFunc
 Imports ElmeTia.DataDicFunc
 
-Namespace BridaZa
+Namespace UecGrid
     ''' <summary>
     ''' A text box cell for text, decimal and integer values. It can also act as a combo whose items
     ''' come from a DataTable, an object list, a table query or a GridCols configuration. When not
