@@ -122,8 +122,8 @@ Public Module IrradiazioneSolareUNI10349_2016
             Dim Hdh_Hbh As Double = Hdh(i) + Hbh(i)
 
             ' With β = 90° the diffuse factor is 0.5 and the reflected term 0.2·0.5 = 0.1.
-            Dim Ht_opusiubila As Double = (1 - Hdh(i) / Hdh_Hbh) * Rb + (Hdh(i) / Hdh_Hbh) * (1 + Math.Cos(β * Math.PI / 180)) / 2 + rho * (1 - Math.Cos(β * Math.PI / 180)) / 2
-            Ht(i) = Ht_opusiubila * Hdh_Hbh
+            Dim Ht_su_Hh As Double = (1 - Hdh(i) / Hdh_Hbh) * Rb + (Hdh(i) / Hdh_Hbh) * (1 + Math.Cos(β * Math.PI / 180)) / 2 + rho * (1 - Math.Cos(β * Math.PI / 180)) / 2
+            Ht(i) = Ht_su_Hh * Hdh_Hbh
         Next
         Return Ht
     End Function
