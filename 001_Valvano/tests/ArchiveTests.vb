@@ -1,7 +1,7 @@
 Imports Valvano
 
 ''' <summary>
-''' J20: the catalogue archive (EcDitte) through the EcArch20 stand-in, whose functions all answer
+''' The catalogue archive (EcDitte) through the EcArch20 stand-in, whose functions all answer
 ''' that no archive is available (arcERROR), and arcGet, plain code over the caption/data arrays.
 ''' </summary>
 Public Class ArchiveTests

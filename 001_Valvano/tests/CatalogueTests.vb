@@ -1,7 +1,7 @@
 Imports Valvano
 
 ''' <summary>
-''' J24: the product catalogue. Ec.Cfg.ecx cannot be decrypted here (KeyCrypt holds no key), so the
+''' The product catalogue. Ec.Cfg.ecx cannot be decrypted here (KeyCrypt holds no key), so the
 ''' tests start behind that check with a CfgUser built from JSON, as ReadUserCfg would deserialize
 ''' it, and exercise its own rules; program, archive and setup paths live in a temp folder.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Valvano
 
-' J32-J36: the library's own controls, driven through their protected input handlers (as the
+' The library's own controls, driven through their protected input handlers (as the
 ' window would call them) and checked on their state, events and drawing.
 Public Class ControlsTests
 
@@ -22,7 +22,6 @@ Public Class ControlsTests
         Return c.R = c.G AndAlso c.G = c.B AndAlso c.R <= 128
     End Function
 
-    ' J32
     <Fact>
     Public Sub ButtonsAndTogglesRaiseTheirEvents()
         Dim btn As New ctlEcButton With {.Size = New Size(20, 20)}
@@ -102,7 +101,7 @@ Public Class ControlsTests
         Assert.Equal(2, intX)
     End Sub
 
-    ' J33, with the slip: ShowCollapseBtn was stored and never read
+    ' Covers the slip where ShowCollapseBtn was stored and never read
     <Fact>
     Public Sub GroupBoxShowsAndUsesTheCollapseButtonOnlyWhenAsked()
         Dim gb As New EcGroupBox With {.Size = New Size(100, 80), .CollapsedHeight = 15}
@@ -130,7 +129,6 @@ Public Class ControlsTests
         Assert.Equal("CEC", String.Concat(lstEv))
     End Sub
 
-    ' J33
     <Fact>
     Public Sub CheckableGroupBoxAndPanelFollowTheirState()
         Dim cg As New EcCheckableGroupBox With {.DisableChildrenIfUnchecked = True, .Text = "Impianto"}
@@ -172,7 +170,7 @@ Public Class ControlsTests
         Assert.False(pnl.HighLighted)
     End Sub
 
-    ' J34, with the slip: with ShowCheckBox False the date stayed disabled
+    ' Covers the slip where, with ShowCheckBox False, the date stayed disabled
     <Fact>
     Public Sub InputsTakeTheirValues()
         Dim num As New ctlEcNumericUpDown With {.DecimalPlaces = 2}
@@ -225,7 +223,6 @@ Public Class ControlsTests
         Assert.Equal({"Value"}, lstProps.ToArray)
     End Sub
 
-    ' J35
     <Fact>
     Public Sub TipsAndBalloonsShowWhatTheyAreGiven()
         Dim tt As New ECToolTip With {.ToolTipTitle = "Titolo"}
@@ -289,7 +286,6 @@ Public Class ControlsTests
         End Try
     End Sub
 
-    ' J36
     <Fact>
     Public Sub LayersAreDrawnToScaleAndInOrder()
         Dim lay As New ctlEcLayers With {.Size = New Size(525, 125), .ShowBorderLayers = False}

@@ -7,7 +7,7 @@ Imports Valvano
 Imports Valvano.DaoObj
 
 ''' <summary>
-''' Data layer (jobs J14-J19) on temporary SQLite files: SQLite itself, and the SQL Server Compact,
+''' Data layer on temporary SQLite files: SQLite itself, and the SQL Server Compact,
 ''' OLE DB, DAO and EcSql.exe stand-ins, each reached through DaoObj, DaoLoad and EcCtl.
 ''' </summary>
 Public Class DataTests
@@ -67,7 +67,7 @@ Public Class DataTests
     End Function
 
     <Theory, InlineData("SQLite"), InlineData("SqlCe"), InlineData("OleDb")>
-    Public Sub J14_OpenQueryExecuteOnEachProvider(vstrKind As String)
+    Public Sub OpenQueryExecuteOnEachProvider(vstrKind As String)
         Dim con = OpenCnn(vstrKind, NewDb())
         Dim rdr As DbDataReader = Nothing
         Dim strMsg As String = ""
@@ -96,7 +96,7 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub J14_ConnectionErrors()
+    Public Sub ConnectionErrors()
         Dim strMsg As String = ""
         Dim rdr As DbDataReader = Nothing
         Dim conNone As DbConnection = Nothing
@@ -123,7 +123,7 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub J14_TypedOverloadsAndTransactions()
+    Public Sub TypedOverloadsAndTransactions()
         Dim strFile = NewDb()
         Dim strMsg As String = ""
         Dim conLite As New SQLiteConnection()
@@ -152,7 +152,7 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub J15_SqlAndCsvFormatting()
+    Public Sub SqlAndCsvFormatting()
         Dim ciOld = Thread.CurrentThread.CurrentCulture
         Try
             Thread.CurrentThread.CurrentCulture = New CultureInfo("it-IT")
@@ -180,7 +180,7 @@ Public Class DataTests
         "('Comuni', 1, '', 'Nome', 'Comune', 120, 1, 'Comune', 'T', NULL), ('Comuni', 3, '', 'Id', NULL, 30, 0, 'Id', 'I', NULL)"
 
     <Fact>
-    Public Sub J16_GridLayoutFromGridCols()
+    Public Sub GridLayoutFromGridCols()
         Dim strFile = NewDb(GridSql)
         Dim conOle As Object = OpenCnn("OleDb", strFile)
         Dim conCe As Object = OpenCnn("SqlCe", strFile)
@@ -211,7 +211,7 @@ Public Class DataTests
     ' The hidden sort column of a date column keeps text order in time order (24-hour clock), and
     ' a row key of vintKeys parts joins the first cells of the visible columns.
     <Fact>
-    Public Sub J16_DateSortColumnAndRowKey()
+    Public Sub DateSortColumnAndRowKey()
         Dim clsCtl As New EcCtl()
         Dim dt As New DataTable()
         dt.Columns.Add("Nome")
@@ -230,7 +230,7 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub J16_J19_ErrorsAreShownAndGiveNothing()
+    Public Sub ErrorsAreShownAndGiveNothing()
         Dim con = OpenCnn("SqlCe", NewDb())
         Dim clsLoad As New DaoLoad() With {.TableName = "Comuni"}
         Dim strSql As String = Nothing
@@ -247,7 +247,7 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub J17_SchemaChanges()
+    Public Sub SchemaChanges()
         Dim strFile = NewDb()
         Dim conOle As Object = OpenCnn("OleDb", strFile)
         Dim conLite = OpenCnn("SQLite", strFile)
@@ -285,7 +285,7 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub J18_OutOfProcessQueries()
+    Public Sub OutOfProcessQueries()
         Dim strFile = NewDb()
         Dim dt As DataTable = Nothing
         Dim dtr As DataTableReader = Nothing
@@ -306,7 +306,7 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub J19_StatementBuilder()
+    Public Sub StatementBuilder()
         Dim clsLoad As New DaoLoad()
         clsLoad.TableName = "Comuni"
         clsLoad.SqlLoad("Id", 3, VariantType.Integer)

@@ -3,7 +3,7 @@ Imports System.Globalization
 Imports System.Threading
 Imports Valvano.UecGrid
 
-' J31: the grid's cells. Formats are checked in the invariant culture (period as separator).
+' The grid's cells. Formats are checked in the invariant culture (period as separator).
 Public Class Combo
     Public Property ID As Long
     Public Property Nome As String

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Valvano.UecGrid
 
-' Helpers for the grid tests (J29-J31): a shown form, the grid drawn to a bitmap, pixel counts
+' Helpers for the grid tests: a shown form, the grid drawn to a bitmap, pixel counts
 ' and the grid's protected mouse/drag handlers called as the window system would.
 Friend Module GridKit
     Friend Function HostGrid(ctl As Control, Optional show As Boolean = True) As Form

@@ -1,7 +1,7 @@
 Imports Valvano
 
 ''' <summary>
-''' J23: every EcHwk entry point answers "no key" through the EcCmd stand-in, which always refuses
+''' Every EcHwk entry point answers "no key" through the EcCmd stand-in, which always refuses
 ''' (-1, "Protezione non presente"). Where the code shows the key's error in a message box, the box
 ''' is closed and its text checked.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports Valvano
 
-' J21 data items, J22 EcBindingList / EcList (each list test runs on both), SortComparer and
+' Data items, EcBindingList / EcList (each list test runs on both), SortComparer and
 ' StringNaturalComparer.
 Public Class ListsTests
 

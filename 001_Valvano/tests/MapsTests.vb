@@ -23,7 +23,7 @@ Public Class MapServerFixture
     End Sub
 End Class
 
-' J37 (UecMaps) and the proxy test of J25.
+' UecMaps and ProxyManager's proxy test.
 Public Class MapsTests
     Implements IClassFixture(Of MapServerFixture)
     Private ReadOnly mFx As MapServerFixture
@@ -109,7 +109,7 @@ Public Class MapsTests
         Assert.False(ar.DownloadStartResult)
     End Sub
 
-    ' J25 through the local proxy: 200 with the right credentials, 407 without.
+    ' Through the local proxy: 200 with the right credentials, 407 without.
     <Fact>
     Public Sub ProxyTestGoesThroughTheLocalProxy()
         Dim pm As New ProxyManager With {.Type = ProxyManager.eProxyType.eUserProxy, .Address = "127.0.0.1", .Port = mFx.Srv.Port,

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Reflection
 Imports Valvano
 
-' J10 messages, J11 log files, J12 background tasks and messenger, J13 dialogs.
+' Messages, log files, background tasks and messenger, dialogs.
 Public Class MessagesTests
 
     <Fact>

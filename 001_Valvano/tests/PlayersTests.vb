@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Valvano
 
-' J38: the video players. Their WebBrowser is inert under Mono (its Version reads 4.0, so both
+' The video players. Their WebBrowser is inert under Mono (its Version reads 4.0, so both
 ' players stop at their browser check); what their own code does is tested here.
 Public Class PlayersTests
 

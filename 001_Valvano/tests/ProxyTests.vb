@@ -1,7 +1,7 @@
 Imports System.Net
 Imports Valvano
 
-''' <summary>J25: ProxyManager's [Options] keys of Ec-Menu and the proxy GetProxy builds.</summary>
+''' <summary>ProxyManager's [Options] keys of Ec-Menu and the proxy GetProxy builds.</summary>
 Public Class ProxyTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports Valvano
 
-' J27: database RTF reports. The design forms go into table Report through EcRtfLoad, and EcRTF
+' Database RTF reports. The design forms go into table Report through EcRtfLoad, and EcRTF
 ' turns them and a data query into RTF. Both databases are SQLite files opened through the
 ' code's own OLE DB path (the OleDb stand-in).
 Public Class RtfDbTests

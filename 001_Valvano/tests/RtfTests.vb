@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.Threading
 Imports Valvano
 
-' J26: template RTF reports (clsEcRtfSplit / clsRTF) and the page settings of EcRftPage.
+' Template RTF reports (clsEcRtfSplit / clsRTF) and the page settings of EcRftPage.
 Public Class RtfTests
 
     ' A host report class, as programs derive it, reaching the protected report steps.

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>Shared helpers of the calculation and solar-chart tests (issue 11).</summary>
+''' <summary>Shared helpers of the calculation and solar-chart tests.</summary>
 Public Module SolarTestHelpers
     Private Const cFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 

@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports Valvano
 
-' J5 INI settings, J6 paths, files and properties by name. The user's application-data folder
+' INI settings, paths, files and properties by name. The user's application-data folder
 ' (where bare INI names resolve) points at a temporary folder for each test.
 Public Class SystemTests
     Implements IDisposable

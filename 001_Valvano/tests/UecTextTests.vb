@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Valvano
 
-' J28: the uecText input control on a shown form (Xvfb): typed entry, the "..." command, the
+' The uecText input control on a shown form (Xvfb): typed entry, the "..." command, the
 ' padlock, and its combo lists from a DataTable, an object list, SQL with GridCols (SQLite) and a
 ' custom control.
 Public Class UecTextTests

@@ -1,6 +1,6 @@
 Imports Valvano
 
-' J8 zip archives, J9 XML serialization and schema validation.
+' Zip archives, XML serialization and schema validation.
 Public Class ZipXmlTests
     Implements IDisposable
 
