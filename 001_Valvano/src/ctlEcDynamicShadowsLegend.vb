@@ -37,7 +37,7 @@ Public Class ctlEcDynamicShadowsLegend
 #End Region
 
 #Region "Proprietà"
-    <Browsable(True), Category("EcDati"), DefaultValue(CType(cintLATITUDE_DEG, Integer)), Description("La latitudine del diagramma solare(formato decimale compreso tra [-90.0, 90.0]).")> _
+    <Browsable(True), Category("EcDati"), DefaultValue(cintLATITUDE_DEG), Description("La latitudine del diagramma solare(formato decimale compreso tra [-90.0, 90.0]).")> _
     Public Property Latitude() As Single
         Get
             Return EcShadow.mdlEcShadow.AngleSess2Dec(Me.Latitude_deg, Me.Latitude_mm)
@@ -60,7 +60,7 @@ Public Class ctlEcDynamicShadowsLegend
         End Set
     End Property
 
-    <Browsable(True), Category("EcDati"), DefaultValue(CType(cintLATITUDE_DEG, Integer)), Description("Gradi della latitudine del diagramma solare (formato sessagesimale compreso tra [-89, 89]).")> _
+    <Browsable(True), Category("EcDati"), DefaultValue(cintLATITUDE_DEG), Description("Gradi della latitudine del diagramma solare (formato sessagesimale compreso tra [-89, 89]).")> _
     Public Property Latitude_deg() As Integer
         Get
             Return Me.mintLatitudeDeg
@@ -76,7 +76,7 @@ Public Class ctlEcDynamicShadowsLegend
         End Set
     End Property
 
-    <Browsable(True), Category("EcDati"), DefaultValue(CType(cintLATITUDE_MM, Integer)), Description("Minuti primi della latitudine del diagramma solare(formato sessagesimale compreso tra [0, 60]).")> _
+    <Browsable(True), Category("EcDati"), DefaultValue(cintLATITUDE_MM), Description("Minuti primi della latitudine del diagramma solare(formato sessagesimale compreso tra [0, 60]).")> _
     Public Property Latitude_mm() As Integer
         Get
             Return Me.mintLatitudeMins

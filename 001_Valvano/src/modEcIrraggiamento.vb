@@ -11,7 +11,7 @@ Public Module modEcIrraggiamento
     ' ' Specifies the type of measure being used to calculate daily and monthly average radiation general.
     ' ' the value 0 specifies G0, defines that are used, instead, daily and monthly average horizontal extraterrestrial radiation.
     ' ' @see G0 ; RadiationType
-    Private Gref As Integer = CInt(1)
+    Private Gref As Integer = 1
 
     ''
     ' Specifies the type of measure being used to calculate daily and monthly average radiation general.
@@ -99,13 +99,13 @@ Public Module modEcIrraggiamento
             Case 0
                 sngW0 = -SunRiseHourAngle(vsngDecl, vsngLat)
             Case 1
-                sngW0 = CSng(180)
+                sngW0 = 180
         End Select
 
         sngCosWa = sng_T - sng_U
-        sngB = CSng(2) * sng_V
+        sngB = 2 * sng_V
         sngC = sng_T + sng_U
-        sngWa = CSng(System.Math.Pow(sngB, 2) - CSng(4) * sngCosWa * sngC)
+        sngWa = CSng(System.Math.Pow(sngB, 2) - 4 * sngCosWa * sngC)
 
         If sngWa < 0 Then
             Select Case sngCosWa
@@ -121,8 +121,8 @@ Public Module modEcIrraggiamento
         If sng_T = 0 Then
 
             If sng_V = 0 Then
-                sngWp1 = CSng(90)
-                sngWp2 = sngWp1 - CSng(180)
+                sngWp1 = 90
+                sngWp2 = sngWp1 - 180
             Else
                 sngWp1 = Rad_to_Deg(CSng(System.Math.Atan(-sng_U / sng_V)))
                 sngWp2 = sngWp1 + CSng(IIf(sngWp1 > 0, -180, 180))
@@ -134,8 +134,8 @@ Public Module modEcIrraggiamento
             sngWp1 = 0
             sngWp2 = 0
         Else
-            sngWp1 = CSng(2) * Rad_to_Deg(CSng(System.Math.Atan((-sngB - System.Math.Sqrt(sngWa)) / (CSng(2) * sngCosWa))))
-            sngWp2 = CSng(2) * Rad_to_Deg(CSng(System.Math.Atan((-sngB + System.Math.Sqrt(sngWa)) / (CSng(2) * sngCosWa))))
+            sngWp1 = 2 * Rad_to_Deg(CSng(System.Math.Atan((-sngB - System.Math.Sqrt(sngWa)) / (2 * sngCosWa))))
+            sngWp2 = 2 * Rad_to_Deg(CSng(System.Math.Atan((-sngB + System.Math.Sqrt(sngWa)) / (2 * sngCosWa))))
         End If
 
         If (sng_V * CosDeg(sngWp1) <= sng_U * SinDeg(sngWp1)) Then
@@ -166,10 +166,10 @@ Public Module modEcIrraggiamento
     ' <returns>1 if the sunpath is completely outside the hour coordinates, 0 if it is partially inside
     ' or -1 if it isn't inside</returns>
     Public Function SunPathStatus(ByVal vsngDecl As Single, ByVal vsngLat As Single) As Integer
-        If Math.Abs(vsngDecl + vsngLat) <= CSng(90) And _
-           Math.Abs(vsngDecl - vsngLat) <= CSng(90) Then
+        If Math.Abs(vsngDecl + vsngLat) <= 90 And _
+           Math.Abs(vsngDecl - vsngLat) <= 90 Then
             Return (0)
-        ElseIf Math.Abs(vsngDecl + vsngLat) > CSng(90) Then
+        ElseIf Math.Abs(vsngDecl + vsngLat) > 90 Then
             Return (1)
         Else
             Return (-1)
@@ -260,7 +260,7 @@ Public Module modEcIrraggiamento
                        ByRef sng_T As Single, ByRef sng_U As Single, ByRef sng_V As Single, _
                        ByRef sngStart As Single, ByRef sngEnd As Single, ByVal vsngBeta As Single, ByVal vsngGamma As Single, ByRef rsngAlfa As Single()) As Single
 
-        Dim sngIrr_Totale As Single = CSng(0) ' irradiation
+        Dim sngIrr_Totale As Single = 0 ' irradiation
         Dim intI, intFrom, intTo As Integer
 
         Dim sngStep As Single ' lunghezza del passo
@@ -277,7 +277,7 @@ Public Module modEcIrraggiamento
         Dim lBlnTrovato As Boolean
 
 
-        sngIrr_Totale = CSng(0)
+        sngIrr_Totale = 0
 
         For intI = intFrom To intTo
 
@@ -353,7 +353,7 @@ Public Module modEcIrraggiamento
     ' <returns>The corresponding azimuth angle </returns>
     Private Function AlfaToW(ByVal vsngAlfa As Single, ByVal vsngDecl As Single, ByVal vsngLat As Single) As Single
 
-        AlfaToW = CSng(0)
+        AlfaToW = 0
         On Error Resume Next
         AlfaToW = Rad_to_Deg(CSng(System.Math.Acos((SinDeg(vsngAlfa) - _
                    SinDeg(vsngLat) * SinDeg(vsngDecl)) / (CosDeg(vsngLat) * CosDeg(vsngDecl)))))
@@ -389,17 +389,17 @@ Public Module modEcIrraggiamento
         Dim sngTerm1 As Single
 
         Select Case vsngLat
-            Case CSng(-90)
-                rsngW = CSng(180) - vsngAzim
+            Case -90
+                rsngW = 180 - vsngAzim
                 Return (True)
 
-            Case CSng(90)
+            Case 90
                 rsngW = vsngAzim
                 Return (True)
 
         End Select
 
-        If vsngLat = CSng(0) And vsngDecl = CSng(0) Then
+        If vsngLat = 0 And vsngDecl = 0 Then
             Return (False)
         End If
 
@@ -407,30 +407,30 @@ Public Module modEcIrraggiamento
         sngSinWi = CosDeg(vsngAzim) * CosDeg(vsngDecl)
         sngSinWil = SinDeg(vsngAzim) * CosDeg(vsngDecl) * SinDeg(vsngLat)
         sngSum_a = sngTerm1 + sngSinWil
-        sngSum_b = CSng(2) * sngSinWi
+        sngSum_b = 2 * sngSinWi
         sngTheta1 = sngTerm1 - sngSinWil
 
-        If sngSum_a = CSng(0) Then
-            rsngW = CSng(0)
+        If sngSum_a = 0 Then
+            rsngW = 0
             Return (True)
         End If
 
-        sngD = CSng(System.Math.Pow(sngSum_b, 2) - CSng(4) * sngSum_a * sngTheta1)
+        sngD = CSng(System.Math.Pow(sngSum_b, 2) - 4 * sngSum_a * sngTheta1)
         If sngD < 0 Then
             Return (False)
         Else
-            If sngSum_a = CSng(0) Then
-                sngWtrov = CSng(0)
-                sngWstrov = CSng(0)
+            If sngSum_a = 0 Then
+                sngWtrov = 0
+                sngWstrov = 0
             Else
-                sngWtrov = CSng(2) * Rad_to_Deg(CSng(System.Math.Atan((-sngSum_b - System.Math.Sqrt(sngD)) / (CSng(2) * sngSum_a))))
-                sngWstrov = CSng(2) * Rad_to_Deg(CSng(System.Math.Atan((-sngSum_b + System.Math.Sqrt(sngD)) / (CSng(2) * sngSum_a))))
+                sngWtrov = 2 * Rad_to_Deg(CSng(System.Math.Atan((-sngSum_b - System.Math.Sqrt(sngD)) / (2 * sngSum_a))))
+                sngWstrov = 2 * Rad_to_Deg(CSng(System.Math.Atan((-sngSum_b + System.Math.Sqrt(sngD)) / (2 * sngSum_a))))
             End If
 
-            If vsngLat >= CSng(0) Then
+            If vsngLat >= 0 Then
 
                 'northern hemisphere        
-                If sngSinWi * CosDeg(sngWtrov) + sngSinWil * SinDeg(sngWtrov) > CSng(0) Then
+                If sngSinWi * CosDeg(sngWtrov) + sngSinWil * SinDeg(sngWtrov) > 0 Then
                     rsngW = sngWtrov
                 Else
                     rsngW = sngWstrov
@@ -438,7 +438,7 @@ Public Module modEcIrraggiamento
             Else
 
                 'emisfero australe     
-                If sngSinWi * CosDeg(sngWtrov) + sngSinWil * SinDeg(sngWtrov) > CSng(0) Then
+                If sngSinWi * CosDeg(sngWtrov) + sngSinWil * SinDeg(sngWtrov) > 0 Then
                     rsngW = sngWstrov
                 Else
                     rsngW = sngWtrov
@@ -472,18 +472,18 @@ Public Module modEcIrraggiamento
         Dim sngIrradArray As Single()
 
 
-        sngStart = CSng(-130)
-        sngEnd = CSng(130)
-        sngTiltPanel = CSng(0)
-        sngValMax = CSng(90)
-        intNum_ConsideredValues = CInt(180)
+        sngStart = -130
+        sngEnd = 130
+        sngTiltPanel = 0
+        sngValMax = 90
+        intNum_ConsideredValues = 180
 
 
-        sngIrr = CSng(0)
+        sngIrr = 0
 
         Dim sgnStep As Single = (sngValMax - sngTiltPanel) / intNum_ConsideredValues
 
-        For intI = CInt(0) To intNum_ConsideredValues
+        For intI = 0 To intNum_ConsideredValues
             sngA = intI * sgnStep
 
             sngHi = New Single(11) {} 'Mj
@@ -526,8 +526,8 @@ Public Module modEcIrraggiamento
 
         ' inizializza variabili
         Calcola_Hm = New Single(11) {} 'Mj
-        sngStart = CSng(-130)
-        sngEnd = CSng(130)
+        sngStart = -130
+        sngEnd = 130
         Calcola_Hm = New Single(11) {} 'Mj
         MeanMonthlyIrrad(vsngLat, sngBeta, vsngGamma, sngStart, sngEnd, rsngAlfa, Hhgm, rsngRifl, Calcola_Hm)
 
@@ -555,7 +555,7 @@ Public Module modEcIrraggiamento
             Case 0
                 sngEl = CSng(-SunRiseHourAngle(vsngDecl, vsngLat))
             Case 1
-                sngEl = CSng(180)
+                sngEl = 180
             Case Else
                 Return Nothing
         End Select
@@ -591,7 +591,7 @@ Public Module modEcIrraggiamento
         Dim intI As Integer
         Dim sngDecl, sngYear, sngDay As Single
 
-        sngYear = CSng(2001) '<- Per non avere problemi con l'anno bisestile
+        sngYear = 2001 '<- Per non avere problemi con l'anno bisestile
 
         For intI = 1 To 12
 
@@ -635,21 +635,21 @@ Public Module modEcIrraggiamento
 
         sngRg = CSng(Hho(vdatDay, vsngDecl, vsngLat))
 
-        If sngRg > CSng(0) Then
+        If sngRg > 0 Then
             sngKT = vsngH_OR / sngRg
             sngScatteringRatio = ScatteringRatio(sngKT)
             sngRb = CSng(Rb(vsngDecl, vsngLat, vsngBeta, vsngGamma, sngstart, sngend, rsngAlfa))
 
-            sngDirect = (CSng(1) - sngScatteringRatio) * sngRb
-            sngRd = sngScatteringRatio * (CSng(1) + CosDeg(vsngBeta)) / CSng(2) + vsngRifl * _
-                  (CSng(1) - CosDeg(vsngBeta)) / CSng(2)
+            sngDirect = (1 - sngScatteringRatio) * sngRb
+            sngRd = sngScatteringRatio * (1 + CosDeg(vsngBeta)) / 2 + vsngRifl * _
+                  (1 - CosDeg(vsngBeta)) / 2
 
             DailyIrrad = CSng((sngDirect + sngRd) * sngKT * sngRg)
 
 
         Else
 
-            Return (CSng(0))
+            Return (0)
 
         End If
 
@@ -683,11 +683,11 @@ Public Module modEcIrraggiamento
 
         If sngNotShadowedDirectIrrad = 0 Then
 
-            Return CSng(0)
+            Return 0
 
         End If
 
-        Return CSng(sngDirectIrrad) / sngNotShadowedDirectIrrad
+        Return sngDirectIrrad / sngNotShadowedDirectIrrad
 
     End Function
 
@@ -740,18 +740,18 @@ Public Module modEcIrraggiamento
     Public Function MonthRefDay(ByVal vintMonth As Integer) As Integer
 
         Select Case vintMonth
-            Case CInt(1) : Return (17)
-            Case CInt(2) : Return (16)
-            Case CInt(3) : Return (16)
-            Case CInt(4) : Return (15)
-            Case CInt(5) : Return (15)
-            Case CInt(6) : Return (11)
-            Case CInt(7) : Return (17)
-            Case CInt(8) : Return (16)
-            Case CInt(9) : Return (15)
-            Case CInt(10) : Return (15)
-            Case CInt(11) : Return (14)
-            Case CInt(12) : Return (10)
+            Case 1 : Return (17)
+            Case 2 : Return (16)
+            Case 3 : Return (16)
+            Case 4 : Return (15)
+            Case 5 : Return (15)
+            Case 6 : Return (11)
+            Case 7 : Return (17)
+            Case 8 : Return (16)
+            Case 9 : Return (15)
+            Case 10 : Return (15)
+            Case 11 : Return (14)
+            Case 12 : Return (10)
         End Select
 
     End Function
@@ -774,10 +774,10 @@ Public Module modEcIrraggiamento
     ' @return Cos (vsngAngle)
     Public Function CosDeg(ByVal vsngAngle As Single) As Single
         Select Case vsngAngle
-            Case CSng(0) : Return (CSng(1))
-            Case CSng(90) : Return (CSng(0))
-            Case CSng(180), CSng(-180) : Return (CSng(-1))
-            Case CSng(-90), CSng(270) : Return (CSng(0))
+            Case 0 : Return (1)
+            Case 90 : Return (0)
+            Case 180, -180 : Return (-1)
+            Case -90, 270 : Return (0)
             Case Else : Return (CSng(System.Math.Cos(vsngAngle * System.Math.PI / 180)))
         End Select
     End Function
@@ -787,10 +787,10 @@ Public Module modEcIrraggiamento
     ' @return Sin (vsngAngle)
     Public Function SinDeg(ByVal vsngAngle As Single) As Single
         Select Case vsngAngle
-            Case CSng(0) : Return (CSng(0))
-            Case CSng(90) : Return (CSng(1))
-            Case CSng(180), CSng(-180) : Return (CSng(0))
-            Case CSng(-90), CSng(270) : Return (CSng(-1))
+            Case 0 : Return (0)
+            Case 90 : Return (1)
+            Case 180, -180 : Return (0)
+            Case -90, 270 : Return (-1)
             Case Else : Return (CSng(System.Math.Sin(vsngAngle * Math.PI / 180)))
         End Select
     End Function
@@ -800,7 +800,7 @@ Public Module modEcIrraggiamento
     ' @return Tan (vsngAngle)
     Public Function TanDeg(ByVal vsngAngle As Single) As Single
         Select Case vsngAngle
-            Case CSng(0), CSng(180), CSng(-180) : Return (CSng(0))
+            Case 0, 180, -180 : Return (0)
             Case Else
                 Return (CSng(System.Math.Tan(vsngAngle * Math.PI / 180)))
         End Select
@@ -845,7 +845,7 @@ Public Module modEcIrraggiamento
     ' <param name="vsngHourRange">The hour range in radiant</param>
     ' <returns>The same hour range expressed in hours</returns>
     Public Function HourRangeRad_to_TimeRangeH(ByVal vsngHourRange As Single) As Single
-        Return (vsngHourRange * CSng(12) / Math.PI)
+        Return (vsngHourRange * 12 / Math.PI)
     End Function
 
     ' <summary>
@@ -861,7 +861,7 @@ Public Module modEcIrraggiamento
 
         vlngStart = LBound(rsngArray)
         vlngEnd = UBound(rsngArray)
-        sngSum = CSng(0)
+        sngSum = 0
 
         For intI = vlngStart To vlngEnd
             sngSum += rsngArray(intI)
@@ -896,6 +896,6 @@ Public Module modEcIrraggiamento
     ' ' Returns True if the specified year is a leap year.
     ' ' ParamName = "vintYear" The year to be tested.
     Public Function IsLeapYear(ByVal vintYear As Integer) As Boolean
-        Return (DateAndTime.Day(DateSerial(vintYear, 2, 29)) = CInt(29))
+        Return (DateAndTime.Day(DateSerial(vintYear, 2, 29)) = 29)
     End Function
 End Module

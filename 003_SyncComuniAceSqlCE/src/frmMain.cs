@@ -314,15 +314,15 @@ namespace SyncComuniAceSqlCE
 			System.Data.OleDb.OleDbDataReader objRs = null;
 			DaoObj.eDataErr db_ret = DaoObj.EcForwardOnly(ref objRs, "SELECT * FROM Comuni", ref mobjSourceCnn, ref mstrErr);
 			// daoEmpty means the query returned no rows; only the default branch enables cmdCopy.
-			switch ((int)db_ret) {
+			switch (db_ret) {
                 //errore
-                case (int)DaoObj.eDataErr.daoError:
+                case DaoObj.eDataErr.daoError:
                     Interaction.MsgBox("Errore lettura archivio sorgente: " + mstrErr, Constants.vbOKOnly, null);
 				    lblStatus.Text = "Errore lettura archivio sorgente";
 				    txtSource.Select();
 				    break;
                 //nessun campo
-                case (int)DaoObj.eDataErr.daoEmpty:
+                case DaoObj.eDataErr.daoEmpty:
                     lblStatus.Text = "Nessun dato presente nell'archivio sorgente";
 				    txtSource.Select();
 				    break;

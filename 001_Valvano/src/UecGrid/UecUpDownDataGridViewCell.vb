@@ -400,7 +400,7 @@ Public Class UecUpDownDataGridViewCell
 	''' </summary>
 	Public Overrides ReadOnly Property DefaultNewRowValue() As Object
 		Get
-            Dim dec As Decimal = CDec(0)
+            Dim dec As Decimal = 0
             Return dec.ToString("f" & mintDecimals)
 		End Get
 	End Property
