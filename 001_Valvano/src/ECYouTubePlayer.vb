@@ -93,8 +93,8 @@ Public Class ECYouTubePlayer
 	''' </summary>
 	<System.ComponentModel.Description("Porta su cui il web server interno di servizio sta in ascolto. Da cambiare solo in caso di problemi con la porta")> _
 	<System.ComponentModel.Category("ECProperties")> _
-	<System.ComponentModel.DefaultValue(8082)> _
-	Public Property LocalWebServerPort() As Integer = 8082
+	<System.ComponentModel.DefaultValue(DEFAULT_LOCAL_WEB_SERVER_PORT)> _
+	Public Property LocalWebServerPort() As Integer = DEFAULT_LOCAL_WEB_SERVER_PORT
 
 	''' <summary>
 	''' Versione del browser

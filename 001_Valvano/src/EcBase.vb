@@ -491,7 +491,7 @@ Public Module EcBase
 	Public Function IsInteger(ByVal vvntTmp As Double) As Boolean
 		' Accepts whole values in -32767..32767 only: 3 and -32767 are True, while 3.5 and 40000
 		' are False.
-		If Int(vvntTmp) = vvntTmp And vvntTmp >= -32767 And vvntTmp <= 32767 Then
+		If Int(vvntTmp) = vvntTmp And vvntTmp >= -MaxInt And vvntTmp <= MaxInt Then
 			IsInteger = True
 		Else
 			IsInteger = False

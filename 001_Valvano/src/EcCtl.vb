@@ -129,7 +129,7 @@ Public Class EcCtl
       If DaoObj.EcForwardOnly(rec, "SELECT * FROM GridCols " & _
                             "WHERE Grid=" & DaoObj.SqlFormatField(vstrGrid, VariantType.String) & " " & _
                             "ORDER BY [Order]", _
-                       conCfg, strError) = 0 Then
+                       conCfg, strError) = eDataErr.daoNormal Then
 
         Do While rec.Read
           ' larghezza colonna: si adatta se una sola colonna viene mostrata e se e' definita
@@ -299,7 +299,7 @@ Public Class EcCtl
       lvwGrid.Sorting = Windows.Forms.SortOrder.None
 
       ' se fornita, apro SQL
-      If DaoObj.EcForwardOnly(rec, vstrSql, vconDati, "") = 0 Then
+      If DaoObj.EcForwardOnly(rec, vstrSql, vconDati, "") = eDataErr.daoNormal Then
 
         ' rec is typed DbDataReader, so LVAddRow binds to the Object overload. That overload takes
         ' the icon from vstrIcon only.

@@ -94,17 +94,17 @@ Public Module EcDitte
         arcOpenSingle = False
 
         'apro archivio Valvano
-        intRet = ApriArchivio(vintArch, 0)
-        If intRet = 0 Then
+        intRet = ApriArchivio(vintArch, eArcType.arcEC)
+        If intRet = eArcRet.arcSUCCESS Then
 
             'apro archivio UserCode
-            intRet = ApriArchivio(vintArch, 1)
+            intRet = ApriArchivio(vintArch, eArcType.arcUS)
 
-            If intRet = 0 Then
+            If intRet = eArcRet.arcSUCCESS Then
                 arcOpenSingle = True
             Else
                 Message_("Errore in Apertura Archivio Utente " & vintArch, , "Archivio Componenti")
-                Call ChiudiArchivio(vintArch, 0)
+                Call ChiudiArchivio(vintArch, eArcType.arcEC)
             End If
         Else
             Message_("Errore in Apertura Archivio Valvano " & vintArch, , "Archivio Componenti")
@@ -120,10 +120,10 @@ Public Module EcDitte
         Dim intRet As Integer
 
         arcCloseSingle = False
-        intRet = ChiudiArchivio(vintArch, 0)
-        If intRet = 0 Then
-            intRet = ChiudiArchivio(vintArch, 1)
-            If intRet = 0 Then
+        intRet = ChiudiArchivio(vintArch, eArcType.arcEC)
+        If intRet = eArcRet.arcSUCCESS Then
+            intRet = ChiudiArchivio(vintArch, eArcType.arcUS)
+            If intRet = eArcRet.arcSUCCESS Then
                 arcCloseSingle = True
             Else
                 Message_("Errore in Chiusura Archivio Utente " & vintArch, , "Archivio Componenti")
@@ -175,7 +175,7 @@ Public Module EcDitte
         Dim parentHandle As Integer = 0
 
         ' vblnValvano becomes level 0 or 1, and blnMultiSel goes through as an Integer flag.
-        intRet = SelezioneSQL(parentHandle, lngPrecCode, eArchivio, IIf(vblnValvano, 0, 1), blnMultiSel, GrupCaptions, GrupDati, ItemCaptions, ItemDati, strSQLWhereG, strSQLOrderG, strSQLWhereI, strSQLOrderI)
+        intRet = SelezioneSQL(parentHandle, lngPrecCode, eArchivio, IIf(vblnValvano, eArcType.arcEC, eArcType.arcUS), blnMultiSel, GrupCaptions, GrupDati, ItemCaptions, ItemDati, strSQLWhereG, strSQLOrderG, strSQLWhereI, strSQLOrderI)
         arcSel = intRet
 
     End Function
@@ -189,8 +189,8 @@ Public Module EcDitte
         Dim lngTmp As Integer
 
         'Apertura Archivio vblnValvano
-        intRet = ApriArchivio(vintArch, IIf(vblnValvano, 0, 1))
-        If intRet = 0 Then
+        intRet = ApriArchivio(vintArch, IIf(vblnValvano, eArcType.arcEC, eArcType.arcUS))
+        If intRet = eArcRet.arcSUCCESS Then
             'Visualizzazione Record
             If vblnValvano Then
 
@@ -201,10 +201,10 @@ Public Module EcDitte
                 lngTmp = arcUpd(0, vintArch)
             End If
 
-            intRet = ChiudiArchivio(vintArch, IIf(vblnValvano, 0, 1))
+            intRet = ChiudiArchivio(vintArch, IIf(vblnValvano, eArcType.arcEC, eArcType.arcUS))
             ' Only a return of 1 (arcERROR) counts as a close failure here, while the open above
             ' accepts 0 only.
-            If intRet = 1 Then
+            If intRet = eArcRet.arcERROR Then
                 Message_("Errore in Chiusura Archivio", , "Archivio Componenti")
             End If
         Else
@@ -228,7 +228,7 @@ Public Module EcDitte
 
         ' False maps to level 1, the user archive, and True maps to level 0. The same mapping runs
         ' through every call in this module and matches eArcType.
-        intEditLevel = IIf(vblnValvano, 0, 1)
+        intEditLevel = IIf(vblnValvano, eArcType.arcEC, eArcType.arcUS)
         ' The filter's return value is not checked; only the read result reaches the caller.
         Call arcFilterTbl(eArchivio, eTabella, intEditLevel, strTmp, strOrderX)
         arcRecKey = arcRec(eArchivio, eTabella, intEditLevel, -1, rvntCaption, rvntDati)
@@ -242,7 +242,7 @@ Public Module EcDitte
     Public Function arcRecAny(ByVal eArchivio As Integer, ByVal eTabella As Integer, ByVal vblnValvano As Boolean, ByVal vstrFilter As String, ByVal vstrOrder As String, ByRef rvntCaption As Object, ByRef rvntDati As Object) As Integer
         Dim intEditLevel As Integer
 
-        intEditLevel = IIf(vblnValvano, 0, 1)
+        intEditLevel = IIf(vblnValvano, eArcType.arcEC, eArcType.arcUS)
         Call arcFilterTbl(eArchivio, eTabella, intEditLevel, vstrFilter, vstrOrder)
         arcRecAny = arcRec(eArchivio, eTabella, intEditLevel, -1, rvntCaption, rvntDati)
 
@@ -259,7 +259,7 @@ Public Module EcDitte
         Dim rvntRet As Object = Nothing
         Dim intEditLevel As Integer
 
-        intEditLevel = IIf(vblnValvano, 0, 1)
+        intEditLevel = IIf(vblnValvano, eArcType.arcEC, eArcType.arcUS)
         Call arcFilterTbl(eArchivio, eTabella, intEditLevel, vstrFilter, vstrOrder)
 
         ' A relative move of -10000 rewinds the filtered table before reading. The loop then

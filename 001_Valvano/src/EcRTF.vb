@@ -194,7 +194,7 @@ L0:     If ErrorCls("Report", Err) Then Resume
         Dim vvntGridData() As tGridColumn
         On Error GoTo L1
         vstrRtn = ""
-        If DaoObj.EcForwardOnly(vrsTable, "SELECT * FROM Report WHERE Report='" & Replace(vstrKeyRpt, "'", "''") & "' ORDER BY OrderBy", mdbRpt, vstrErr) <> 0 Then GoTo L0
+        If DaoObj.EcForwardOnly(vrsTable, "SELECT * FROM Report WHERE Report='" & Replace(vstrKeyRpt, "'", "''") & "' ORDER BY OrderBy", mdbRpt, vstrErr) <> eDataErr.daoNormal Then GoTo L0
         vrsTable.Read()
         If vrsTable("Type") <> "Data" Then GoTo L0
         If vstrSqlData = "" Then vstrSqlData = vrsTable("Caption")
@@ -940,7 +940,7 @@ L0:     If ErrorCls("PageFooter", Err) Then Resume
         ' vstrSection only comes from the section names built in this class (PagH-, PagF-, RptH-,
         ' RptF-, GrpH0 to GrpF9, Body-). The Left(..., 3) tests below rely on those prefixes.
         Dim strQuery = "SELECT * FROM Report WHERE Report='" & Replace(vstrReport, "'", "''") & "' AND Section='" & vstrSection & "' ORDER BY OrderBy"
-        If DaoObj.EcForwardOnly(vrsRpt, strQuery, mdbRpt, vstrErr) <> 0 Then GoTo L0
+        If DaoObj.EcForwardOnly(vrsRpt, strQuery, mdbRpt, vstrErr) <> eDataErr.daoNormal Then GoTo L0
 
         vrsRpt.Read()
         If vrsRpt.Item("OrderBy") = 0 Then

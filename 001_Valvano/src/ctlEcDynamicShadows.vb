@@ -363,7 +363,7 @@ Public Class ctlEcDynamicShadows
     <Browsable(True)> _
     <Category("EcDati")> _
     <Description("La latitudine del diagramma solare(formato decimale compreso tra [-90.0, 90.0]).")> _
-    <DefaultValue(45)> _
+    <DefaultValue(cintLATITUDE_DEG)> _
     Public Property Latitude() As Single
         Get
             Return mdlEcShadow.AngleSess2Dec(Me.Latitude_deg, Me.Latitude_mm)

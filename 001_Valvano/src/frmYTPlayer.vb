@@ -18,7 +18,7 @@ Public Class frmYTPlayer
 	''' <summary>
 	''' Porta su cui il web server interno di servizio sta in ascolto.
 	''' </summary>
-	Public Property LocalWebServerPort() As Integer = 8082
+	Public Property LocalWebServerPort() As Integer = DEFAULT_LOCAL_WEB_SERVER_PORT
 
 	''' <summary>
 	''' Avvia automaticamente la riproduzione dopo l'inizializzazione

@@ -169,7 +169,7 @@ Public Module modCalcoliPompeCaloreUNITS_11300
         ' ReDim discards any previous contents of the caller's array, which is passed ByRef, and
         ' gives the three slots POMPA_CAL_COP_GUE_IDX, POMPA_CAL_PU_IDX and
         ' POMPA_CAL_PU_ALTRI_IDX.
-        ReDim radblCopGuePu(intNumCol - 1, intNumRig - 1, 2)
+        ReDim radblCopGuePu(intNumCol - 1, intNumRig - 1, POMPA_CAL_PU_ALTRI_IDX)
         For i = 0 To radblCopGuePu.GetUpperBound(0)
             For j = 0 To radblCopGuePu.GetUpperBound(1)
                 radblCopGuePu(i, j, POMPA_CAL_COP_GUE_IDX) = 0
