@@ -91,7 +91,7 @@ Friend Module LicenceKit
 
     ''' <summary>New empty folder that also serves as the application-data folder (INI files).</summary>
     Public Function NewHome() As String
-        Dim strDir = IO.Path.Combine(IO.Path.GetTempPath, "i6_" & Guid.NewGuid.ToString("N"))
+        Dim strDir = IO.Path.Combine(IO.Path.GetTempPath, "licence-" & Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(strDir)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", strDir)
         Return strDir

@@ -6,7 +6,7 @@ Imports Valvano
 Public Class MapServerFixture
     Implements IDisposable
     Public ReadOnly Srv As New MapServer.Server(0, "utente", "segreta")
-    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "i10maps" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "maps-" & Guid.NewGuid.ToString("N"))
 
     ''' <summary>Points the settings at a temp folder and writes Ec-Menu [Options] through the code.</summary>
     Public Sub Settings(ByVal strMapPath As String)

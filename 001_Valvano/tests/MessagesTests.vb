@@ -59,7 +59,7 @@ Public Class MessagesTests
 
     <Fact>
     Public Sub LogManagerWritesTheDailyFileAndErasesOldOnes()
-        Dim strDir As String = Path.Combine(Path.GetTempPath, "i7log" & Guid.NewGuid.ToString("N"))
+        Dim strDir As String = Path.Combine(Path.GetTempPath, "log-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(strDir)
         Dim strToday As String = Path.Combine(strDir, "app_" & Now.ToString("yyyyMMdd") & ".log")
         Dim strCurDir As String = Environment.CurrentDirectory
@@ -146,7 +146,7 @@ Public Class MessagesTests
 
     <Fact>
     Public Sub AboutShowsProductLicenseeAndVersionsAndOpensTheLink()
-        Dim strDir As String = Path.Combine(Path.GetTempPath, "i7web" & Guid.NewGuid.ToString("N"))
+        Dim strDir As String = Path.Combine(Path.GetTempPath, "web-" & Guid.NewGuid.ToString("N"))
         Dim strWeb As String = Path.Combine(strDir, "web.sh")
         Directory.CreateDirectory(strDir)
         File.WriteAllText(strWeb, "#!/bin/sh" & vbLf & "touch """ & strDir & "/aperto""" & vbLf)

@@ -16,7 +16,7 @@ Public Class RtfDbTests
 
     ' Valvano's OleDbConnection (the stand-in) shares its name with Mono's, so it is made
     ' from Valvano's assembly and handed on late-bound.
-    Private Shared Function OpenDb(k As I8Kit, strName As String, ParamArray astrSql() As String) As Object
+    Private Shared Function OpenDb(k As AppDataKit, strName As String, ParamArray astrSql() As String) As Object
         Dim strFile = Path.Combine(k.Dir, strName)
         IO.File.WriteAllBytes(strFile, New Byte() {})
         Dim con As Object = Activator.CreateInstance(GetType(EcRTF).Assembly.GetType("System.Data.OleDb.OleDbConnection"))
@@ -28,7 +28,7 @@ Public Class RtfDbTests
         Return con
     End Function
 
-    Private Shared Function Dati(k As I8Kit) As Object
+    Private Shared Function Dati(k As AppDataKit) As Object
         Return OpenDb(k, "dati.mdb", "CREATE TABLE Righe (Gruppo TEXT, Descr TEXT, Importo REAL)",
                       "INSERT INTO Righe VALUES ('Nord', 'Caldaia', 1200.5)",
                       "INSERT INTO Righe VALUES ('Nord', 'Radiatore', 80)",
@@ -51,7 +51,7 @@ Public Class RtfDbTests
 
     <Fact>
     Public Sub DesignFormRowsGiveOneBodyPerDataRowWithGroupsAndPictures()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim dbRpt = OpenDb(k, "report.mdb", REPORT_TABLE)
             Dim dbDati = Dati(k)
             Dim frm As New Form With {.Name = "rptLavori"}
@@ -101,7 +101,7 @@ Public Class RtfDbTests
 
     <Fact>
     Public Sub StackedLabelsInAFrameAreBothSaved()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim dbRpt = OpenDb(k, "report.mdb", REPORT_TABLE)
             Dim frm As New Form With {.Name = "rptPila"}
             frm.Controls.Add(Frame("fraBody-", Lbl("lblSopra", "", 10), Lbl("lblSotto", "", 10)))
@@ -114,7 +114,7 @@ Public Class RtfDbTests
 
     <Fact>
     Public Sub GridDesignGivesATableRowPerDataRow()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim dbRpt = OpenDb(k, "report.mdb", REPORT_TABLE)
             Dim dbDati = Dati(k)
             Dim frm As New Form With {.Name = "tabLavori"}
@@ -149,7 +149,7 @@ Public Class RtfDbTests
 
     <Fact>
     Public Sub ErrorInALayoutRowAsksAbortRetryIgnore()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim dbRpt = OpenDb(k, "report.mdb", REPORT_TABLE,
                                "INSERT INTO Report (Report, Section, OrderBy, Type, Name) VALUES ('Rotto', 'Body-', 0, 'Frame', 'fraBody-')",
                                "INSERT INTO Report (Report, Section, OrderBy, Type, Name, FontSize) VALUES ('Rotto', 'Body-', 1, 'Label', 'lblX', NULL)")

@@ -28,7 +28,7 @@ Public Class RtfTests
 
     <Fact>
     Public Sub TemplateReportFillsPlaceholdersAndSavesTheJobRtf()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             IO.File.WriteAllText(Path.Combine(k.Dir, "Fattura.rpt"),
                 "{\rtf1\ansi \'abtx.Nome\'bb: \'abF2.Righe(1).Importo\'bb \'abtx.AD.EcPageUserName\'bb/\'abtx.AD.EcPageOnlyFileName\'bb\par")
             Dim r As New Fattura
@@ -58,7 +58,7 @@ Public Class RtfTests
 
     <Fact>
     Public Sub PageSettingsFromEcMenuGiveMarginsHeaderFooterAndOrientation()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             IO.Directory.CreateDirectory(Path.Combine(k.AppData, "Valvano"))
             Dim pg As New EcRftPage With {.MarginLeft = 20, .Head1Left = "&N", .Head1Right = "&f",
                 .Head2Left = "", .Head2Right = "&I", .Foot1Left = "&d", .Foot1Right = EcRftPage.ConvEnum2Tag(EcRftPage.ePageTag.PageTotal)}
@@ -110,9 +110,9 @@ End Class
 ' Shared by the RTF and uecText tests: a temp folder as application data (INI files, images),
 ' the Italian culture of the product, and a watch that answers any message box the code shows
 ' (Ignore where offered, else closes it) and keeps its text.
-Friend Class I8Kit
+Friend Class AppDataKit
     Implements IDisposable
-    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "i8-" & Guid.NewGuid.ToString("N").Substring(0, 8))
+    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "appdata-" & Guid.NewGuid.ToString("N").Substring(0, 8))
     Public ReadOnly AppData As String
     Public ReadOnly Dialogs As New List(Of String)
     Private ReadOnly mobjCulture As CultureInfo = Thread.CurrentThread.CurrentCulture

@@ -7,7 +7,7 @@ Public Class SystemTests
     Implements IDisposable
 
     Private ReadOnly mstrOldXdg As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-    Private ReadOnly mstrTmp As String = Path.Combine(Path.GetTempPath, "i7sys" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly mstrTmp As String = Path.Combine(Path.GetTempPath, "sys-" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
         Directory.CreateDirectory(mstrTmp)

@@ -25,7 +25,7 @@ Public Class UecTextTests
 
     <Fact>
     Public Sub EntryIsFilteredClampedAndFormattedOnLeave()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim uL As New uecText With {.ControlType = uecText.eTxtType.ecTxtLong, .MinValue = 1, .MaxValue = 100}
             Dim uD As New uecText With {.ControlType = uecText.eTxtType.ecTxtDecimal, .MinValue = -10, .MaxValue = 10}
             Dim uT As New uecText With {.ControlType = uecText.eTxtType.ecTxtText}
@@ -71,7 +71,7 @@ Public Class UecTextTests
 
     <Fact>
     Public Sub CommandButtonF4AltDownAndPadlock()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim uC As New uecText With {.ControlType = uecText.eTxtType.ecTxtText, .CommandType = uecText.eCmdType.ecCmdCommand}
             Dim uP As New uecText With {.ControlType = uecText.eTxtType.ecTxtText, .CommandType = uecText.eCmdType.ecCmdPadLock, .ReadOnly = True}
             Using frm = Host(uC, uP)
@@ -108,7 +108,7 @@ Public Class UecTextTests
 
     <Fact>
     Public Sub ButtonDoesNotStayHotWithoutVisualStyles()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim u As New uecText With {.CommandType = uecText.eCmdType.ecCmdCommand}
             Using frm = Host(u)
                 Dim cmd = Inner(u, "cmdText")
@@ -125,7 +125,7 @@ Public Class UecTextTests
 
     <Fact>
     Public Sub CombosFromTableListAndFirstLetterSearch()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim cols(0) As EcCtl.tCols
             cols(0).Field = "Nome" : cols(0).Visible = 1 : cols(0).Width = 100 : cols(0).ColType = "T"
             Dim t As New DataTable
@@ -171,7 +171,7 @@ Public Class UecTextTests
 
     <Fact>
     Public Sub ComboFromSqlWithGridColsAndCustomControl()
-        Using k As New I8Kit
+        Using k As New AppDataKit
             Dim strFile = Path.Combine(k.Dir, "cfg.db")
             Dim con = DaoObj.NewSQLiteConnection()
             con.ConnectionString = "Data Source=" & strFile

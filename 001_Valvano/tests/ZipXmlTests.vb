@@ -4,7 +4,7 @@ Imports Valvano
 Public Class ZipXmlTests
     Implements IDisposable
 
-    Private ReadOnly mstrTmp As String = Path.Combine(Path.GetTempPath, "i7zip" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly mstrTmp As String = Path.Combine(Path.GetTempPath, "zip-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly mstrSrc As String = Path.Combine(mstrTmp, "dati")
     Private ReadOnly mstrOut As String = Path.Combine(mstrTmp, "out")
 
