@@ -298,7 +298,7 @@ Public Class EcRftPage
     End Function
 
     '---------------------------------------------------------------------
-    Private Function LoadImage(ByVal vstrFile As String) As Drawing.Bitmap
+    Private Shared Function LoadImage(ByVal vstrFile As String) As Drawing.Bitmap
         ' Legge immagine da file
         Dim objImg As Drawing.Bitmap = Nothing
         If IO.File.Exists(vstrFile) Then
@@ -366,13 +366,7 @@ Public Class EcRftPage
         ' Carica immagine
         Dim objImg As Bitmap = Nothing
         Try
-            If System.IO.File.Exists(vstrFilePath) Then
-                Using FStream As New System.IO.FileStream(vstrFilePath, IO.FileMode.Open, IO.FileAccess.Read)
-                    Using objTmp As Image = Image.FromStream(FStream)
-                        objImg = New Bitmap(objTmp)
-                    End Using
-                End Using
-            End If
+            objImg = LoadImage(vstrFilePath)
         Catch ex As Exception
         End Try
 
