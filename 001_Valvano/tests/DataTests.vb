@@ -277,7 +277,7 @@ Public Class DataTests
     Private Shared Sub PlaceEcSql()
         For Each strName In {"EcSql.exe", "EcSql.exe.config", "System.Data.SQLite.dll", "System.Data.SQLite.dll.config"}
             Dim strTo = Path.Combine(Application.StartupPath, strName)
-            Dim strFrom = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strName)
+            Dim strFrom = Path.Combine(Path.GetDirectoryName(GetType(DataTests).Assembly.Location), strName)
             If Not File.Exists(strTo) OrElse File.GetLastWriteTimeUtc(strTo) < File.GetLastWriteTimeUtc(strFrom) Then
                 File.Copy(strFrom, strTo, True)
             End If
