@@ -197,6 +197,7 @@ Public Class EcBussolaOrientSud
             ' (150-104)/2 = 23, giving the point (52, 23).
             mobjImgRect.Location = New Point(CInt((Me.ClientRectangle.Width - mobjImgRect.Width) / 2), CInt((Me.ClientRectangle.Height - mobjImgRect.Height) / 2))
             e.Graphics.DrawImage(mobjBmp, mobjImgRect)
+            mobjBmp.Dispose()
         Catch ex As Exception
 
         End Try
