@@ -153,10 +153,13 @@ Public Class ctlEcShadows
             'Calcolo ampiezza ostacolo in gradi sessagesimali
             Dim dblTheta As Double = Atan2(dblL / 2, dblD) * (180 / Math.PI)
             'Calcolo indici ostacoli finestra
-            Dim intIdx1 As Integer = Math.Round((125 + lngAlfa - dblTheta) / 10, 0)
+            ' Sectors count from the axis origin set in initGraph; south of the equator that axis
+            ' runs 50..310 over azimuths in [0, 360).
+            If msngLat <= 0 Then lngAlfa = FormatAngle360(lngAlfa)
+            Dim intIdx1 As Integer = Math.Round((lngAlfa - msngX0 - csngStepX / 2 - dblTheta) / 10, 0)
             If intIdx1 < 0 Then intIdx1 = 0
             If intIdx1 > 25 Then intIdx1 = 25
-            Dim intIdx2 As Integer = Math.Round((125 + lngAlfa + dblTheta) / 10, 0)
+            Dim intIdx2 As Integer = Math.Round((lngAlfa - msngX0 - csngStepX / 2 + dblTheta) / 10, 0)
             If intIdx2 < 0 Then intIdx2 = 0
             If intIdx2 > 25 Then intIdx2 = 25
             'Imposto ostacoli

@@ -19,15 +19,16 @@ Public Class ShadowsTests
     Public Sub ShadowToolSetsTheSectorsItCovers()
         Dim c As New ctlEcShadows
         Dim shown As Form = Nothing
-        Using frm = Host(c, 800, 560), ui = New UiDriver().
-                Answer("dlgShadowTool", Sub(dlg)
-                                            shown = dlg
-                                            Find(Of uecText)(dlg, "txtH").Text = "10"
-                                            Find(Of uecText)(dlg, "txtD").Text = "10"
-                                            Find(Of uecText)(dlg, "txtL").Text = "20"
-                                            Find(Of uecText)(dlg, "txtAlfa").Text = "0"
-                                            Find(Of Button)(dlg, "cmdOk").PerformClick()
-                                        End Sub)
+        Dim alfa As String = "0"
+        Dim fill As Action(Of Form) = Sub(dlg)
+                                          shown = dlg
+                                          Find(Of uecText)(dlg, "txtH").Text = "10"
+                                          Find(Of uecText)(dlg, "txtD").Text = "10"
+                                          Find(Of uecText)(dlg, "txtL").Text = "20"
+                                          Find(Of uecText)(dlg, "txtAlfa").Text = alfa
+                                          Find(Of Button)(dlg, "cmdOk").PerformClick()
+                                      End Sub
+        Using frm = Host(c, 800, 560), ui = New UiDriver().Answer("dlgShadowTool", fill)
             c.Latitudine_gr = 45
             c.ShadowTool()
             shown.Dispose()
@@ -38,6 +39,18 @@ Public Class ShadowsTests
             Assert.Equal(30, c.get_H(13))
             Dim pic = Find(Of PictureBox)(c, "picGraph")
             Assert.StartsWith(String.Format("{{\pict\pngblip\picw{0}\pich{1}", pic.Width, pic.Height), c.RTFShadowsBitmap())
+            ' South of the equator the axis runs 50..310: an obstacle at -150 (30° east of north) is at
+            ' 210, sectors 11 to 20.
+            For i As Integer = 0 To 25
+                c.set_H(i, 0)
+            Next
+            c.Latitudine_gr = -40
+            alfa = "-150"
+            ui.Answer("dlgShadowTool", fill)
+            c.ShadowTool()
+            shown.Dispose()
+            Assert.Equal(Enumerable.Range(0, 26).Select(Function(i) If(i >= 11 AndAlso i <= 20, 45, 0)).ToArray(),
+                         Enumerable.Range(0, 26).Select(Function(i) c.get_H(i)).ToArray())
         End Using
     End Sub
 
