@@ -31,7 +31,7 @@ Public Class ctlEcDynamicShadowsLegend
 
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent()
 
-        Me.lOraSolare.Text = EcShadow.mdlEcShadow.SolarTime(Now).ToString("HH:mm")
+        Me.UpdateLabels()
     End Sub
 
 #End Region

@@ -58,6 +58,10 @@ Public Class ShadowsTests
     Public Sub LegendShowsSunriseAndSunsetOfItsDay()
         Dim lg As New ctlEcDynamicShadowsLegend
         Using frm = Host(lg, 300, 200)
+            ' Left at its default 45° and date, it already shows that day.
+            Assert.Matches("^\d\d:\d\d$", Find(Of Label)(lg, "lAlba").Text)
+            Assert.Matches("^\d\d:\d\d$", Find(Of Label)(lg, "lTramonto").Text)
+            Assert.Equal(lg.SunDateTime.ToString("dd MMMM", Threading.Thread.CurrentThread.CurrentUICulture), Find(Of Label)(lg, "lOggi").Text)
             lg.Latitude = 45
             lg.SunDateTime = New Date(2021, 6, 21)
             Assert.Equal("04:17", Find(Of Label)(lg, "lAlba").Text)
