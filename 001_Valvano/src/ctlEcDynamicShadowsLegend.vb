@@ -71,6 +71,7 @@ Public Class ctlEcDynamicShadowsLegend
             ' The degree value is checked together with the current minutes; an out-of-range
             ' result is ignored without error.
             If -90.0 <= sngLatitude AndAlso sngLatitude <= 90.0 AndAlso Me.Set(mintLatitudeDeg, Value, "Latitude_deg") Then
+                Me.NotifyPropertyChanged("Latitude")
                 Me.UpdateLabels()
             End If
         End Set
@@ -87,6 +88,7 @@ Public Class ctlEcDynamicShadowsLegend
                 Dim sngLatitude As Single = EcShadow.mdlEcShadow.AngleSess2Dec(Me.Latitude_deg, Value)
 
                 If -90.0 <= sngLatitude AndAlso sngLatitude <= 90.0 AndAlso Me.Set(mintLatitudeMins, Value, "Latitude_mm") Then
+                    Me.NotifyPropertyChanged("Latitude")
                     Me.UpdateLabels()
                 End If
             End If

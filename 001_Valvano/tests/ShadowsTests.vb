@@ -157,7 +157,7 @@ Public Class ShadowsTests
             c.DrawHours = False
             lg.SunDateTime = New Date(2021, 6, 21)
             lg.Latitude_mm = 15
-            Assert.Equal({"c.ObservationAzimuth", "c.DrawHours", "lg.SunDateTime", "lg.Latitude_mm"}, names.ToArray())
+            Assert.Equal({"c.ObservationAzimuth", "c.DrawHours", "lg.SunDateTime", "lg.Latitude_mm", "lg.Latitude"}, names.ToArray())
         End Using
     End Sub
 End Class
