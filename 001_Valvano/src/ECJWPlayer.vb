@@ -440,7 +440,7 @@ Public Class ECJWPlayer
         If Playlist.Count > 0 Then
             strPlaylist = "playlist: ["
             For Each itm As clsPlaylistItem In Playlist
-                strPlaylist &= String.Format("{{sources: [{{file: ""{0}""}}], title: ""{1}"", description: ""{2}"", image: ""{3}""}},", itm.file, itm.title, itm.description, itm.image)
+                strPlaylist &= String.Format("{{sources: [{{file: ""{0}""}}], title: ""{1}"", description: ""{2}"", image: ""{3}""}},", itm.file, JsString(itm.title), JsString(itm.description), itm.image)
             Next
             strPlaylist = strPlaylist.TrimEnd(","c) & String.Format("], listbar: {{position: ""{0}"", size: {1}, layout: ""{2}""}},", ListbarPosition, ListbarSize, ListbarLayout)
         Else
@@ -448,6 +448,11 @@ Public Class ECJWPlayer
         End If
 
         Return strRes.Replace("_VIDEO_URL_", strFile).Replace("_PLAYLIST_", strPlaylist).Replace("_AUTOSTART_", strAutostart).Replace("_PLAYER_URL_", PlayerURL).Replace("_LICENSE_KEY_", strLicense).Replace("_IMAGE_URL_", strImageUrl)
+    End Function
+
+    'Rende il testo utilizzabile all'interno di una stringa JavaScript tra doppi apici
+    Private Shared Function JsString(ByVal vstrText As String) As String
+        Return vstrText.Replace("\", "\\").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n")
     End Function
 
     Private Sub mobjTimer_Tick(sender As Object, e As EventArgs) Handles mobjEventsTimer.Tick

@@ -87,6 +87,10 @@ Public Class PlayersTests
         Assert.DoesNotContain("jwplayer.key", strPage)
         Assert.DoesNotContain("file: ""http://127.0.0.1/v.mp4""", strPage)
         Assert.Equal("", GetVideoPillolaEC700Desc(VIDEOPILLOLE_EC700_100_CENED01_ID))
+        ' Quotes, backslashes and line breaks in a title or description stay inside their script string.
+        pl.Playlist = New List(Of ECJWPlayer.clsPlaylistItem) From {New ECJWPlayer.clsPlaylistItem("v", "Il ""ponte""", "C:\dati" & vbCrLf & "fine", "")}
+        strPage = CStr(CallPriv(pl, "GetHtml", ECJWPlayer.eRenderingMode.eHTML5))
+        Assert.Contains("title: ""Il \""ponte\"""", description: ""C:\\dati\r\nfine"", image", strPage)
     End Sub
 
     <Fact>
