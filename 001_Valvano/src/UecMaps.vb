@@ -1150,6 +1150,8 @@ Public Class UecMaps
                     ' ends with the download error message and no bitmap.
                     If mstate.MemStream IsNot Nothing AndAlso mstate.MemStream.Position = mstate.Response.ContentLength Then
                         Try
+                            ' Writing left the stream at its end, and the image is read from its start.
+                            mstate.MemStream.Position = 0
                             ' A Bitmap built on a stream needs that stream for its whole life. The
                             ' copy made next is detached from MemStream, so the stream can be
                             ' closed a few lines below.
