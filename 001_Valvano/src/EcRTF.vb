@@ -417,12 +417,12 @@ L1:     If ErrorCls("TableParag", Err) Then Resume
 
     ''' <summary>
     ''' The OnPicBox handler is expected to assign Bitmap; if it does not, the image from the
-    ''' previous call is used again. Width and Height of the layout row become the target size for
-    ''' the scale factors.
+    ''' previous call is used again. Width and Height of the layout row, in twips, become the target
+    ''' size for the scale factors, turned into pixels at the bitmap's resolution (1440 twips an inch).
     ''' </summary>
     Public Function PictureDraw(ByRef recRpt As System.Data.OleDb.OleDbDataReader, ByRef recData As System.Data.OleDb.OleDbDataReader) As String
         RaiseEvent OnPicBox(recRpt, recData)
-        PictureDraw = RtfPicturePNG(mobjBitmap, CInt(recRpt("Width")), CInt(recRpt("Height")))
+        PictureDraw = RtfPicturePNG(mobjBitmap, CInt(recRpt("Width") * mobjBitmap.HorizontalResolution / 1440), CInt(recRpt("Height") * mobjBitmap.VerticalResolution / 1440))
     End Function
 
     <Obsolete("Usare la RtfPicturePNG per migliorare la compatibilità con OpenOffice")>

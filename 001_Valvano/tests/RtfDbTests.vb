@@ -63,7 +63,7 @@ Public Class RtfDbTests
             fraGrp.Tag = "Gruppo"
             frm.Controls.Add(fraGrp)
             frm.Controls.Add(Frame("fraBody-", Lbl("lblDescr", "", 10, "Descr"), lblImp,
-                                   New PictureBox With {.Name = "picIcona", .Left = 400, .Top = 10, .Width = 16, .Height = 20}))
+                                   New PictureBox With {.Name = "picIcona", .Left = 400, .Top = 10, .Width = 240, .Height = 300}))
             frm.Controls.Add(Frame("fraRptF-", Lbl("lblFine", "Fine elenco", 10)))
             frm.Controls.Add(Lbl("lblFuori", "not in a frame", 10))
 
@@ -75,7 +75,9 @@ Public Class RtfDbTests
             Dim intPics As Integer
             AddHandler rtf.OnPicBox, Sub()
                                          intPics += 1
-                                         rtf.Bitmap = New Bitmap(16, 16)
+                                         Dim bmp As New Bitmap(16, 16)
+                                         bmp.SetResolution(96, 96)
+                                         rtf.Bitmap = bmp
                                      End Sub
             Dim s = rtf.Initialize(dbRpt, "Lavori") &
                     rtf.Report("rptLavori", dbDati, "SELECT * FROM Righe ORDER BY Gruppo, Descr") &
@@ -83,6 +85,8 @@ Public Class RtfDbTests
             IO.File.WriteAllText(Path.Combine(k.Dir, "lavori.rtf"), s)
             Assert.Equal(3, intPics)
             Assert.Equal(3, Count(s, "\pngblip"))
+            ' The layout's 240 x 300 twips are 16 x 20 pixels at 96 dpi.
+            Assert.Equal(3, Count(s, "\picscalex100\picscaley125"))
             For Each strVal In {"Caldaia", "Radiatore", "Pompa", "1200,50", "80,00", "300,00", "Nord", "Sud", "Elenco \{lavori\}", "Fine elenco"}
                 Assert.Equal(1, Count(s, strVal))
             Next
