@@ -523,7 +523,10 @@ L1:     If ErrorCls("TableParag", Err) Then Resume
         Dim handle As GCHandle = GCHandle.Alloc(mobjRGB, GCHandleType.Pinned)
         Dim myPictureBox As System.Windows.Forms.PictureBox = New System.Windows.Forms.PictureBox
         myPictureBox.Image = objBitMap
-        GetDIBits(myPictureBox.CreateGraphics.GetHdc, objBitMap.GetHbitmap, 0, objBitMap.Height, handle.AddrOfPinnedObject, mobjBMI, 0)
+        Dim objGraph As Graphics = myPictureBox.CreateGraphics
+        Dim hBitmap As IntPtr = objBitMap.GetHbitmap
+        GetDIBits(objGraph.GetHdc, hBitmap, 0, objBitMap.Height, handle.AddrOfPinnedObject, mobjBMI, 0)
+        objGraph.ReleaseHdc() : objGraph.Dispose() : DeleteObject(hBitmap)
         handle.Free()
         myPictureBox.Dispose()
         strRtf1 = "{\pict\dibitmap0" & _
@@ -1449,6 +1452,10 @@ L0:     If ErrorCls("FormatStr", Err) Then Resume
     Private Shared Function GetDIBits(ByVal aHDC As IntPtr, ByVal hBitmap As IntPtr,
     ByVal nStartScan As Integer, ByVal nNumScans As Integer,
     ByVal lpBits As IntPtr, ByRef lpBI As BITMAPINFO, ByVal wUsage As Integer) As Integer
+    End Function
+
+    <System.Runtime.InteropServices.DllImportAttribute("gdi32", EntryPoint:="DeleteObject", SetLastError:=True, ExactSpelling:=True)>
+    Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
     End Function
 
     '********************
