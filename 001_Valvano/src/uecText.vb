@@ -1086,7 +1086,7 @@ Public Class uecText
                     Me.mudtCbo.DatCombo.Columns.Count > 0 Then
 
                     For Each objRowCbo As System.Data.DataRow In Me.mudtCbo.DatCombo.Rows
-                        If Me.Text = objRowCbo.Item(Me.mudtCbo.CfgCols(0).Field) Then
+                        If Not IsDBNull(objRowCbo.Item(Me.mudtCbo.CfgCols(0).Field)) AndAlso Me.Text = objRowCbo.Item(Me.mudtCbo.CfgCols(0).Field) Then
                             Return objRowCbo.Item(Me.mudtCbo.ValueMember)
                         End If
                     Next
@@ -1115,7 +1115,7 @@ Public Class uecText
 
                     If DaoObj.EcForwardOnly(rs, Me.ComboSql, Me.mudtCbo.ConDati, sError) = eDataErr.daoNormal Then
                         Do While rs.Read
-                            If Me.Text = rs(Me.mudtCbo.CfgCols(0).Field) Then
+                            If Not IsDBNull(rs(Me.mudtCbo.CfgCols(0).Field)) AndAlso Me.Text = rs(Me.mudtCbo.CfgCols(0).Field) Then
                                 objRet = rs(Me.mudtCbo.ValueMember)
                                 Exit Do
                             End If
@@ -1158,7 +1158,7 @@ Public Class uecText
                         End If
                         Call DaoObj.EcObjClose(rsConf)
                         Do While rsCombo.Read
-                            If Me.Text = rsCombo(strCol) Then
+                            If Not IsDBNull(rsCombo(strCol)) AndAlso Me.Text = rsCombo(strCol) Then
                                 objRet = rsCombo(Me.mudtCbo.ValueMember)
                                 Exit Do
                             End If
@@ -1194,7 +1194,7 @@ Public Class uecText
                     For Each objRowCbo As System.Data.DataRow In Me.mudtCbo.DatCombo.Rows
                         ' Compares with the VB = operator on Object values.
                         If objRowCbo.Item(Me.mudtCbo.ValueMember) = value Then
-                            Me.Text = objRowCbo.Item(Me.mudtCbo.CfgCols(0).Field)
+                            Me.Text = objRowCbo.Item(Me.mudtCbo.CfgCols(0).Field) & ""
                             Exit For
                         End If
                     Next
@@ -1247,7 +1247,7 @@ Public Class uecText
                         ' When the query finds no row or fails, the text is cleared.
                         If DaoObj.EcForwardOnly(rs, sFrom, Me.mudtCbo.ConDati, sError) = eDataErr.daoNormal Then
                             If rs.Read Then
-                                Me.Text = rs(rsConf("Field").ToString)
+                                Me.Text = rs(rsConf("Field").ToString) & ""
                             Else
                                 Me.Text = ""
                             End If
@@ -1282,7 +1282,7 @@ Public Class uecText
                 Dim NextItem(0) As Object
                 For i As Integer = 0 To Me.mudtCbo.DatCombo.Rows.Count - 1
 
-                    If Me.Text = Me.mudtCbo.DatCombo.Rows(i).Item(Me.mudtCbo.CfgCols(0).Field) Then
+                    If Not IsDBNull(Me.mudtCbo.DatCombo.Rows(i).Item(Me.mudtCbo.CfgCols(0).Field)) AndAlso Me.Text = Me.mudtCbo.DatCombo.Rows(i).Item(Me.mudtCbo.CfgCols(0).Field) Then
                         Return i
                     End If
                 Next
@@ -1300,7 +1300,7 @@ Public Class uecText
                 Dim Track As Object = GetObjValue(Me.mudtCbo.DatList, "Item", NextItem)
                 Me.Text = GetObjValue(Track, Me.mudtCbo.CfgCols(0).Field, Nothing)
             ElseIf Not Me.mudtCbo.DatCombo Is Nothing Then
-                Me.Text = Me.mudtCbo.DatCombo.Rows(value).Item(Me.mudtCbo.CfgCols(0).Field)
+                Me.Text = Me.mudtCbo.DatCombo.Rows(value).Item(Me.mudtCbo.CfgCols(0).Field) & ""
             End If
         End Set
     End Property

@@ -164,6 +164,15 @@ Public Class UecTextTests
                 Assert.False(uTab.DroppedDown)
                 Assert.Equal("Acciaio", uTab.Text)
                 Assert.Equal(1, intPicks)
+                ' A row without a name gives an empty text when picked and matches no text when looked up.
+                t.Rows.Add(4, DBNull.Value)
+                uTab.SelectedValue = 4
+                Assert.Equal("", uTab.Text)
+                Assert.Null(uTab.SelectedValue)
+                Assert.Equal(-1, uTab.SelectedIndex)
+                uTab.Text = "Rame"
+                uTab.SelectedIndex = 3
+                Assert.Equal("", uTab.Text)
             End Using
             Assert.Empty(k.Dialogs)
         End Using
