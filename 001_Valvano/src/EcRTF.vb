@@ -422,7 +422,10 @@ L1:     If ErrorCls("TableParag", Err) Then Resume
     ''' </summary>
     Public Function PictureDraw(ByRef recRpt As System.Data.OleDb.OleDbDataReader, ByRef recData As System.Data.OleDb.OleDbDataReader) As String
         RaiseEvent OnPicBox(recRpt, recData)
-        PictureDraw = RtfPicturePNG(mobjBitmap, CInt(recRpt("Width") * mobjBitmap.HorizontalResolution / 1440), CInt(recRpt("Height") * mobjBitmap.VerticalResolution / 1440))
+        ' A bitmap made in memory under Mono has no resolution (0 dpi); it is taken at the screen's 96.
+        Dim sngDpiX As Single = If(mobjBitmap.HorizontalResolution > 0, mobjBitmap.HorizontalResolution, 96)
+        Dim sngDpiY As Single = If(mobjBitmap.VerticalResolution > 0, mobjBitmap.VerticalResolution, 96)
+        PictureDraw = RtfPicturePNG(mobjBitmap, CInt(recRpt("Width") * sngDpiX / 1440), CInt(recRpt("Height") * sngDpiY / 1440))
     End Function
 
     <Obsolete("Usare la RtfPicturePNG per migliorare la compatibilità con OpenOffice")>

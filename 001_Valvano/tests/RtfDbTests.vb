@@ -75,9 +75,7 @@ Public Class RtfDbTests
             Dim intPics As Integer
             AddHandler rtf.OnPicBox, Sub()
                                          intPics += 1
-                                         Dim bmp As New Bitmap(16, 16)
-                                         bmp.SetResolution(96, 96)
-                                         rtf.Bitmap = bmp
+                                         rtf.Bitmap = New Bitmap(16, 16)
                                      End Sub
             Dim s = rtf.Initialize(dbRpt, "Lavori") &
                     rtf.Report("rptLavori", dbDati, "SELECT * FROM Righe ORDER BY Gruppo, Descr") &
