@@ -1030,8 +1030,8 @@ Partial Public Class EcBindingList(Of T)
                                 vobjFilterState = parsingFilterState.pfsError
                         End Select
 
-                    ' A bare < is recorded only when a quote, # or digit follows it. <> continues
-                    ' in the > state and <= continues in the = state.
+                    ' A bare < is recorded only when a quote, #, minus or digit follows it. <>
+                    ' continues in the > state and <= continues in the = state.
                     Case parsingFilterState.pfsMinorChar
                         objCurrentCriterium.PropertyValue = ""
                         Select Case vchrCurrentChar
@@ -1051,6 +1051,7 @@ Partial Public Class EcBindingList(Of T)
                                 objCurrentCriterium.ValueType = GetType(DateTime)
                                 vobjFilterState = parsingFilterState.pfsReadingMonth
                             Case "-"c
+                                objCurrentCriterium.TestType = "<"
                                 vobjFilterState = parsingFilterState.pfsMinusChar
                                 objCurrentCriterium.PropertyValue += vchrCurrentChar
                             Case "0"c To "9"c

@@ -890,6 +890,7 @@ Public Class EcList(Of T)
                             objOutCriterium.ValueType = GetType(Date)
                             intCurStatus = parsingFilterState.pfsReadingMonth
                         Case "-"c
+                            objOutCriterium.TestType = "<"
                             intCurStatus = parsingFilterState.pfsMinusChar
                             objOutCriterium.PropertyValue &= chrCurChar
                         Case "0"c To "9"c

@@ -40,7 +40,8 @@ Public Class ListsTests
         For Each objCase In {Tuple.Create("Qty>1 & Price<3.0", "b,c,e"), Tuple.Create("Qty=1 | Name='e'", "a,e"),
                              Tuple.Create("(Qty>2 | Price<1.0) & Name<>'c'", "e,d"), Tuple.Create("Qty >= 2, Qty <= 3", "b,c"),
                              Tuple.Create("Name LIKE 'b%' | Name like '?'", "b,a,c,d,e"), Tuple.Create("Name LIKE 'x%'", ""),
-                             Tuple.Create("Made>#01/15/2024 00:00:00#", "c,d,e"), Tuple.Create("Maker.Name='m2'", "b,d")}
+                             Tuple.Create("Made>#01/15/2024 00:00:00#", "c,d,e"), Tuple.Create("Maker.Name='m2'", "b,d"),
+                             Tuple.Create("Qty<-1", "")}
             objList.Filter = objCase.Item1
             Assert.Equal(objCase.Item2, Names(objList))
             Assert.Equal(objCase.Item1, objList.Filter)
