@@ -2122,6 +2122,7 @@ Partial Public Class EcBindingList(Of T)
         'Ripristino dello stato della lista
         menuListStatus = objAfterList
         menuCurrentOperation = objListCarryState
+        mstrFilter = ""
     End Sub
 
 

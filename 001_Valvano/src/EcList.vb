@@ -1818,6 +1818,7 @@ Public Class EcList(Of T)
         End Select
         menuListStatus = newstatus
         menuCurrentOperation = opState
+        mstrFilter = ""
     End Sub
 
     Public ReadOnly Property SortDescriptions() As System.ComponentModel.ListSortDescriptionCollection Implements System.ComponentModel.IBindingListView.SortDescriptions

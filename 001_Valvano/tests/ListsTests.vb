@@ -48,6 +48,7 @@ Public Class ListsTests
         Next
         objList.RemoveFilter()
         Assert.Equal("a,b,c,d,e", Names(objList))
+        Assert.Equal("", objList.Filter)
         Dim objErr = Assert.ThrowsAny(Of Exception)(Sub() objList.Filter = "Qty>>1")
         Assert.Equal("Filtro non valido: carattere '1' non atteso alla posizione 5.", objErr.Message)
     End Sub
