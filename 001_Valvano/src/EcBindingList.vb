@@ -1977,6 +1977,7 @@ Partial Public Class EcBindingList(Of T)
                         'le liste parallele e lo stato restano invariati
                 End Select
 
+                Try
                 'Cancello la lista che tanto c'è già la mia, quella originale
                 Clear()
 
@@ -1997,6 +1998,14 @@ Partial Public Class EcBindingList(Of T)
                         Next
                     End If
                 End If
+                ' A filter that fails puts the previous one back, with its state and view, before the
+                ' error reaches the caller. If setting the previous text fails too, it skips this Catch.
+                Catch When mstrFilter <> value
+                menuListStatus = objNewAfterState
+                menuCurrentOperation = objListCarryState
+                Filter = mstrFilter
+                Throw
+                End Try
 
                 'Ripristino dello stato filtrato della lista
                 menuListStatus = objNewAfterState

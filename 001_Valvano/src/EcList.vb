@@ -1720,6 +1720,7 @@ Public Class EcList(Of T)
                         '   Non devo fare nulla poichè la piattà è già settata e la NotFiltered idem
                 End Select
 
+                Try
                 '   Quando eseguo operazioni in cui la collection di passaggio è troppo articolata
                 'è necessario ripulirla con una Clear per evitare incoerenze
                 Me.Clear()
@@ -1739,6 +1740,14 @@ Public Class EcList(Of T)
                         Next
                     End If
                 End If
+                ' A filter that fails puts the previous one back, with its state and view, before the
+                ' error reaches the caller. If setting the previous text fails too, it skips this Catch.
+                Catch When mstrFilter <> value
+                menuListStatus = curStatus
+                menuCurrentOperation = initStatus
+                Me.Filter = mstrFilter
+                Throw
+                End Try
 
                 '  Valore di ritorno specifico alla proprietà
                 menuListStatus = curStatus

@@ -51,6 +51,10 @@ Public Class ListsTests
         Assert.Equal("", objList.Filter)
         Dim objErr = Assert.ThrowsAny(Of Exception)(Sub() objList.Filter = "Qty>>1")
         Assert.Equal("Filtro non valido: carattere '1' non atteso alla posizione 5.", objErr.Message)
+        Assert.Equal("a,b,c,d,e", Names(objList))
+        objList.Add(New Part With {.Name = "f", .Qty = 7})
+        objList.Filter = "Qty>1"
+        Assert.Equal("b,c,e,f", Names(objList))
     End Sub
 
     <Theory, InlineData("EcBindingList"), InlineData("EcList")>
