@@ -211,8 +211,8 @@ Partial Public Class EcBindingList(Of T)
 
         Select Case objListState
             Case creationStatus.AdvanceSorted, creationStatus.PlainSorted
-                ' Clear runs while an operation is set. With SaveRemovedItems off, only the
-                ' visible list is emptied and the snapshot survives.
+                ' Clear runs while an operation is set, so only the visible list is emptied and
+                ' the snapshot survives.
                 Clear()
                 For Each objItem As T In mlstCollectionNotSorted
                     'Inserisco gli oggetti senza preoccuparmi di cambiare la lista
@@ -463,8 +463,8 @@ Partial Public Class EcBindingList(Of T)
         Else
             'Siamo in qualche strana modalità quindi non faccio niente di particolare
             MyBase.InsertItem(index, item)
-            ' Internal rebuilds insert items back here. Dropping them from RemovedItems undoes any
-            ' record that Clear made earlier in the same rebuild. No events are raised.
+            ' Internal rebuilds insert items back here. An item shown again is also dropped from
+            ' RemovedItems. No events are raised.
             ClearFromRemovedList(item)
         End If
     End Sub
@@ -478,11 +478,12 @@ Partial Public Class EcBindingList(Of T)
     ''' dall'apposita funzione
     ''' </remarks>
     Public Shadows Sub Clear()
-        ' With SaveRemovedItems on, items are removed back to front through RemoveAt. Each one
-        ' raises BeforeDelete, can be cancelled, and is recorded. Going backwards keeps the
-        ' remaining indexes valid. With it off, ClearItems runs. A call made through a BindingList
-        ' or IList reference reaches the base Clear, because Shadows does not apply there.
-        If mblnSaveRemovedItems Then
+        ' With SaveRemovedItems on and no internal operation running, items are removed back to
+        ' front through RemoveAt. Each one raises BeforeDelete, can be cancelled, and is recorded.
+        ' Going backwards keeps the remaining indexes valid. Otherwise ClearItems runs. A call made
+        ' through a BindingList or IList reference reaches the base Clear, because Shadows does not
+        ' apply there.
+        If mblnSaveRemovedItems AndAlso menuCurrentOperation = currentStatus.Idle Then
             For vintIndex As Integer = Me.Count - 1 To 0 Step -1
                 Me.RemoveAt(vintIndex)
             Next
@@ -719,7 +720,7 @@ Partial Public Class EcBindingList(Of T)
 
         For i = 0 To vlstCurrList.Count - 1
             ' The only caller sets the operation to Inserting, so these base inserts bypass
-            ' routing. They also take each item back off RemovedItems in case Clear recorded it.
+            ' routing. They also take each item back off RemovedItems.
             MyBase.Insert(i, vlstCurrList.Item(i))
         Next
 

@@ -132,6 +132,13 @@ Public Class ListsTests
         Assert.Empty(objList.RemovedItems)
         objList.Clear()
         Assert.Equal("a,b,c,d,e", Names(CType(objList.RemovedItems, List(Of Part)).OrderBy(Function(p) p.Name)))
+
+        objList = NewList(vstrKind)
+        objList.SaveRemovedItems = True
+        CType(objList, IBindingList).ApplySort(Props("Qty"), ListSortDirection.Descending)
+        CType(objList, IBindingList).RemoveSort()
+        Assert.Equal("a,b,c,d,e", Names(objList))
+        Assert.Empty(objList.RemovedItems)
     End Sub
 
     <Theory, InlineData("EcBindingList"), InlineData("EcList")>
