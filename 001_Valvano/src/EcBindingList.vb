@@ -288,9 +288,9 @@ Partial Public Class EcBindingList(Of T)
                 mlstCollectionNotFiltered.Clear()
                 mlstCollectionNotSorted.Clear()
                 mlstPlainCollection.Clear()
-                ' In the None state OriginalList is the live item list, so it has to be copied
-                ' before MyBase.ClearItems empties it.
-                If mblnSaveRemovedItems Then mlstRemovedItems.AddRange(OriginalList)
+                ' No filter is on in these states, so the visible items are all the items. They
+                ' have to be copied before MyBase.ClearItems empties them.
+                If mblnSaveRemovedItems Then mlstRemovedItems.AddRange(Me)
 
         End Select
 

@@ -236,7 +236,7 @@ Public Class EcList(Of T)
                     mlstCollectionNotSorted.Clear()
                     mlstPlainCollection.Clear()
                     If mblnSaveRemovedItems = True Then
-                        mlstRemovedItems.AddRange(Me.OriginalList)
+                        mlstRemovedItems.AddRange(Me)
                     End If
             End Select
         End If

@@ -139,6 +139,9 @@ Public Class ListsTests
         CType(objList, IBindingList).RemoveSort()
         Assert.Equal("a,b,c,d,e", Names(objList))
         Assert.Empty(objList.RemovedItems)
+        CType(objList, IBindingList).ApplySort(Props("Qty"), ListSortDirection.Descending)
+        CType(objList, IList).Clear()
+        Assert.Equal("e,c,b,a,d", Names(objList.RemovedItems))
     End Sub
 
     <Theory, InlineData("EcBindingList"), InlineData("EcList")>
