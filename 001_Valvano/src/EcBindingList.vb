@@ -707,7 +707,9 @@ Partial Public Class EcBindingList(Of T)
         vlstCurrList.AddRange(Me)
 
         'Riapplico il filtro
+        Try
         Filter = mstrFilter
+        Finally
 
         'Salvo la presenza o meno dell'elemento da inserire
         mlstCollectionNotFiltered.Clear()
@@ -723,6 +725,7 @@ Partial Public Class EcBindingList(Of T)
             ' routing. They also take each item back off RemovedItems.
             MyBase.Insert(i, vlstCurrList.Item(i))
         Next
+        End Try
 
         'Inserisco l'elemento, nel caso sia necessario, e mantengo le liste affini
         'in condizione di essere ordinate e filtrate correttamente

@@ -576,7 +576,9 @@ Public Class EcList(Of T)
         ' menuListStatus is ShutUpAndWork here, set by InsertItem, so the Filter setter skips its
         ' state transitions and filters just the single-item list. With an empty mstrFilter this
         ' goes through RemoveFilter instead, which shows the single item, so every item passes.
+        Try
         Me.Filter = mstrFilter
+        Finally
         mlstCollectionNotFiltered.Clear()
         mlstCollectionNotFiltered.AddRange(lstBakNotFiltered)
 
@@ -588,6 +590,7 @@ Public Class EcList(Of T)
         For i = 0 To lstBakFiltered.Count - 1
             MyBase.Insert(i, lstBakFiltered(i))
         Next
+        End Try
         '   Se l'ho trovato allora lo aggiungo a tutte le liste
         If blnIsContained = True Then
             If insert = True Then

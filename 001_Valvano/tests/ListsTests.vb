@@ -109,6 +109,12 @@ Public Class ListsTests
         Assert.Equal("b,c,e,z", Names(objList))
         objList.RemoveFilter()
         Assert.Equal("a,b,c,d,e,z", Names(objList))
+        objList = NewList(vstrKind)
+        objList.Filter = "Maker.Name='m2'"
+        Assert.Throws(Of NullReferenceException)(Sub() objList.Add(New Part With {.Name = "x"}))
+        Assert.Equal("b,d", Names(objList))
+        objList.RemoveFilter()
+        Assert.Equal("a,b,c,d,e", Names(objList))
     End Sub
 
     <Theory, InlineData("EcBindingList"), InlineData("EcList")>
