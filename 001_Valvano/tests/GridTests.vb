@@ -212,18 +212,45 @@ Public Class GridTests
             Assert.True(Count(bmp, caption, AddressOf Dark) > 10)
             Assert.True(Count(bmp, own, AddressOf Dark) > 10)
 
-            ' The group line lines up with the copied lines (Mono copies no row-header cell).
+            ' The group line lines up with the copied header line, row-header field first.
+            g.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
             g.SelectAll()
             Dim od As DataObject = g.GetClipboardContent()
-            Assert.StartsWith("Gruppo,," & Environment.NewLine & "0,0,c0", od.GetText(TextDataFormat.CommaSeparatedValue))
-            Assert.StartsWith("Gruppo" & vbTab & vbTab & Environment.NewLine & "0" & vbTab, od.GetText(TextDataFormat.Text))
+            Assert.StartsWith(",Gruppo,," & Environment.NewLine & ",A,B,C" & Environment.NewLine & ",0,0,c0", od.GetText(TextDataFormat.CommaSeparatedValue))
+            Assert.StartsWith(vbTab & "Gruppo" & vbTab & vbTab & Environment.NewLine & vbTab & "A" & vbTab, od.GetText(TextDataFormat.Text))
 
             Assert.True(g.ColumnsHeaderGroupRemove("A"))
             Assert.False(g.ColumnsHeaderGroupRemove("A"))
             Assert.Equal(before, Count(Snap(g), seams, line))
             g.ColumnsHeaderGroupAdd("B", "Altro", 2)
             g.ColumnsHeaderGroupClear()
-            Assert.StartsWith(",," & Environment.NewLine, g.GetClipboardContent().GetText(TextDataFormat.CommaSeparatedValue))
+            Assert.StartsWith(",,," & Environment.NewLine & ",A,B,C", g.GetClipboardContent().GetText(TextDataFormat.CommaSeparatedValue))
+        End Using
+    End Sub
+
+    ' A group line is added only where a header line is copied, and then over the copied columns
+    ' only, with a first field for the row header only where the copy has one.
+    <Fact>
+    Public Sub GroupLineGoesOnlyOverTheCopiedHeaderLine()
+        Dim g As UecDataGridViewGroupH = NewGrid(New UecDataGridViewGroupH)
+        g.ColumnsHeaderGroupAdd("A", "G", 2)
+        Using frm As Form = HostGrid(g)
+            g.SelectAll()
+            Assert.EndsWith("0,0,c0", g.GetClipboardContent().GetText(TextDataFormat.CommaSeparatedValue).Split({Environment.NewLine}, StringSplitOptions.None)(0))
+
+            g.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
+            g.RowHeadersVisible = False
+            g.ClearSelection()
+            g(1, 1).Selected = True
+            g(2, 2).Selected = True
+            Dim od As DataObject = g.GetClipboardContent()
+            Dim lines() As String = od.GetText(TextDataFormat.CommaSeparatedValue).Split({Environment.NewLine}, StringSplitOptions.None)
+            Dim head() As String = lines(1).Split(","c), grp() As String = lines(0).Split(","c)
+            Assert.EndsWith("B,C", lines(1))
+            Assert.Equal(head.Length, grp.Length)
+            Assert.Equal(Array.IndexOf(head, "B"), Array.IndexOf(grp, "G"))
+            Dim html As Object = od.GetData(DataFormats.Html)
+            Assert.Contains("<TH colspan=""1"">G</TH><TH>&nbsp;</TH></TR>", If(TypeOf html Is String, html, Text.Encoding.UTF8.GetString(CType(html, MemoryStream).ToArray())))
         End Using
     End Sub
 End Class

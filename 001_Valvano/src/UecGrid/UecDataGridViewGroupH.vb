@@ -141,12 +141,13 @@ Namespace UecGrid
       hgroupHeight = Me.FontHeight * GroupHeaderHeightFactor
     End Sub
     ''' <summary>
-    ''' Builds one header line for copied CSV or text. Each visible column adds exactly one
-    ''' separator. A group puts its caption after its first separator and counts only its visible
-    ''' columns. With A visible, group "G" over B and C, D visible and ",": ",,G,,". On any error it
-    ''' returns "", so no header line is added.
+    ''' Builds one header line for copied CSV or text. Each copied column (visible, from vintFirst
+    ''' to vintLast) adds exactly one separator. A group puts its caption after its first separator
+    ''' and counts only its copied columns. The first separator stands for the row-header field and
+    ''' goes when none was copied. With A visible, group "G" over B and C, D visible, a row-header
+    ''' field and ",": ",,G,,". On any error it returns "", so no header line is added.
     ''' </summary>
-    Private Function createTxtGroupHeader(vcSepChar As Char) As String
+    Private Function createTxtGroupHeader(vcSepChar As Char, vintFirst As Integer, vintLast As Integer, vblnRowHeader As Boolean) As String
       Try
         Dim strRet As String = ""
         Dim j As Integer = 0
@@ -157,19 +158,18 @@ Namespace UecGrid
             Dim vc As Integer = 0
             For i As Integer = 0 To iColspan - 1
               If j + i < Me.Columns.Count Then
-                If Me.Columns(j + i).Visible = True Then vc += 1
+                If j + i >= vintFirst AndAlso j + i <= vintLast AndAlso Me.Columns(j + i).Visible = True Then vc += 1
               End If
             Next
             ' A group whose columns are all hidden adds nothing.
             If vc > 0 Then strRet &= vcSepChar & CellGroups.Item(Me.Columns(j).Name).Text & If(vc > 1, New String(vcSepChar, vc - 1), "")
           Else
-            If Me.Columns(j).Visible = True Then strRet &= vcSepChar
+            If j >= vintFirst AndAlso j <= vintLast AndAlso Me.Columns(j).Visible = True Then strRet &= vcSepChar
           End If
           ' Skips the columns the group covers, so they are not emitted one by one as well.
           j += iColspan
         End While
-        ' Mono copies no row-header cell, so the first separator goes; lines end as the copied ones do.
-        If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix AndAlso strRet.Length > 0 Then strRet = strRet.Substring(1)
+        If Not vblnRowHeader AndAlso strRet.Length > 0 Then strRet = strRet.Substring(1)
         Return strRet & Environment.NewLine
       Catch ex As Exception
         Return ""
@@ -383,23 +383,31 @@ Namespace UecGrid
       If EnableGroupHeader Then InvalidateColHeadersRect()
     End Sub
     ''' <summary>
-    ''' Adds the group row to the copied HTML, CSV and text. The base result is returned unchanged
-    ''' when nothing is copied, groups are off, or header text is excluded.
+    ''' Adds the group row to the copied HTML, CSV and text, over the copied header row and its
+    ''' columns only. The base result is returned unchanged when nothing is copied, groups are off,
+    ''' or no header row was copied.
     ''' </summary>
     Public Overrides Function GetClipboardContent() As DataObject
       Dim od As DataObject = MyBase.GetClipboardContent
 
       If od Is Nothing OrElse Not EnableGroupHeader OrElse ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText Then Return od
 
+      ' The base copies the visible columns from the first to the last one holding a selected cell.
+      Dim intFirst As Integer = Me.Columns.Count, intLast As Integer = -1
+      For Each objCell As DataGridViewCell In Me.SelectedCells
+        If objCell.Visible Then intFirst = Math.Min(intFirst, objCell.ColumnIndex) : intLast = Math.Max(intLast, objCell.ColumnIndex)
+      Next
+      Dim blnHeader As Boolean = False
+      Dim blnRowHeader As Boolean = False
       Try
         Dim objHtml As Object = od.GetData(DataFormats.Html)
-        If objHtml IsNot Nothing AndAlso TypeOf objHtml Is MemoryStream Then
-          Dim html() As Byte = CType(objHtml, MemoryStream).GetBuffer
-          Dim strHtml As String = Encoding.UTF8.GetString(html)
+        ' .NET gives the HTML as a UTF-8 byte stream, Mono as a string; it goes back the same way.
+        If objHtml IsNot Nothing AndAlso (TypeOf objHtml Is MemoryStream OrElse TypeOf objHtml Is String) Then
+          Dim strHtml As String = If(TypeOf objHtml Is String, objHtml, Encoding.UTF8.GetString(CType(objHtml, MemoryStream).GetBuffer))
           'recupero il CF_HTML
           Dim iStartHeader As Integer = strHtml.IndexOf("<!--StartFragment-->", StringComparison.InvariantCultureIgnoreCase)
           ' Without the fragment markers the HTML is left as copied. The catch below keeps the
-          ' original HTML, and CSV and text still get their header line.
+          ' original HTML, and CSV and text get no group line, as no copied header row is seen.
           If iStartHeader < 0 Then Throw New System.IndexOutOfRangeException
           iStartHeader += "<!--StartFragment-->".Length
           Dim iEndHtml As Integer = strHtml.IndexOf("<!--EndFragment-->", StringComparison.InvariantCultureIgnoreCase) - 1
@@ -407,13 +415,18 @@ Namespace UecGrid
           'estraggo
           Dim strFrag As String = strHtml.Substring(iStartHeader, (iEndHtml - iStartHeader - 1))
           Dim intTHEAD As Integer = strFrag.IndexOf("<THEAD>", StringComparison.InvariantCultureIgnoreCase)
-          ' Only a fragment with a THEAD is changed. Everything up to and including the original
-          ' THEAD tag is replaced, and the group row becomes the first header row.
+          ' Only a fragment with a THEAD, the copied header row, is changed. Everything up to and
+          ' including the original THEAD tag is replaced, and the group row becomes the first
+          ' header row.
           If intTHEAD >= 0 Then
             intTHEAD += "<THEAD>".Length
+            ' One header cell more than the copied columns is the row header's corner.
+            Dim strTH As String = strFrag.Substring(intTHEAD, strFrag.IndexOf("</THEAD>", intTHEAD, StringComparison.InvariantCultureIgnoreCase) - intTHEAD)
+            blnRowHeader = Split(strTH, "</TH>", , CompareMethod.Text).Length - 1 > Me.Columns.Cast(Of DataGridViewColumn).Count(Function(c) c.Visible AndAlso c.Index >= intFirst AndAlso c.Index <= intLast)
+            blnHeader = True
             Dim strHead As String = "<TABLE><THEAD><TR>"
             ' Empty cell over the row header column keeps the group cells lined up.
-            If Me.RowHeadersVisible Then strHead &= "<TH>&nbsp;</TH>"
+            If blnRowHeader Then strHead &= "<TH>&nbsp;</TH>"
             Dim i As Integer = 0
             While i < Me.Columns.Count
               'aggiunge un group header
@@ -423,13 +436,13 @@ Namespace UecGrid
                 Dim vc As Integer = 0
                 For j = 0 To iColspan - 1
                   If i + j < Me.Columns.Count Then
-                    If Me.Columns(i + j).Visible = True Then vc += 1
+                    If i + j >= intFirst AndAlso i + j <= intLast AndAlso Me.Columns(i + j).Visible = True Then vc += 1
                   End If
                 Next
-                ' colspan counts only the visible columns of the group.
+                ' colspan counts only the copied columns of the group.
                 If vc > 0 Then strHead &= String.Format("<TH colspan=""{0}"">{1}</TH>", vc, CellGroups.Item(Me.Columns(i).Name).Text)
               Else
-                If Me.Columns(i).Visible = True Then strHead &= "<TH>&nbsp;</TH>"
+                If i >= intFirst AndAlso i <= intLast AndAlso Me.Columns(i).Visible = True Then strHead &= "<TH>&nbsp;</TH>"
               End If
               i += iColspan
             End While
@@ -458,21 +471,21 @@ Namespace UecGrid
             Dim completeString As String = clipPrefix & htmlStartString & strHead & htmlEndString
             Dim utf8Bytes As Byte() = encoding.GetBytes(completeString)
             Dim stream As New MemoryStream(utf8Bytes)
-            od.SetData(DataFormats.Html, True, stream)
+            od.SetData(DataFormats.Html, True, If(TypeOf objHtml Is String, CObj(completeString), stream))
           End If
         End If
       Catch ex As Exception
       End Try
 
-      If od.ContainsText(TextDataFormat.CommaSeparatedValue) Then
+      If blnHeader AndAlso od.ContainsText(TextDataFormat.CommaSeparatedValue) Then
         Dim txtClip As String = od.GetText(TextDataFormat.CommaSeparatedValue)
         ' CSV uses commas and plain text uses tabs. The group line is put before the copied rows.
-        txtClip = createTxtGroupHeader(",") & txtClip
+        txtClip = createTxtGroupHeader(",", intFirst, intLast, blnRowHeader) & txtClip
         od.SetText(txtClip, TextDataFormat.CommaSeparatedValue)
       End If
-      If od.ContainsText(TextDataFormat.Text) Then
+      If blnHeader AndAlso od.ContainsText(TextDataFormat.Text) Then
         Dim txtClip As String = od.GetText(TextDataFormat.Text)
-        txtClip = createTxtGroupHeader(vbTab) & txtClip
+        txtClip = createTxtGroupHeader(vbTab, intFirst, intLast, blnRowHeader) & txtClip
         od.SetText(txtClip, TextDataFormat.Text)
       End If
 
