@@ -1,4 +1,5 @@
 Imports System.Data.SQLite
+Imports System.Data.SqlServerCe
 Imports System.Globalization
 Imports System.Threading
 Imports Valvano.UecGrid
@@ -116,6 +117,53 @@ Public Class GridCellsTests
                 Assert.Equal(GetType(Long), g(1, 0).ValueType)
             End Using
         End Using
+    End Sub
+
+    ' SQL Server Compact opens a query that has no rows like any other. A configured combo with no
+    ' GridCols row for its grid shows an empty text, a select combo whose query is empty takes the
+    ' value type of its text type, and no reader is left open, painting included.
+    <Fact>
+    Public Sub CombosOnEmptyCompactQueriesFormatAndCloseTheirReaders()
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), "gridcells-" & Guid.NewGuid().ToString("N") & ".db")
+        Using cnn As New SQLiteConnection("Data Source=" & strFile)
+            cnn.Open()
+            Using cmd As New SQLiteCommand("CREATE TABLE Voci (ID INTEGER, Nome TEXT); INSERT INTO Voci VALUES (1, 'Uno'), (2, 'Due'); CREATE TABLE Vuota (ID INTEGER);" &
+                    "CREATE TABLE GridCols (Grid TEXT, [Order] INTEGER, [Table] TEXT, Field TEXT, Alias TEXT, Width INTEGER, Visible INTEGER, Caption TEXT, ColType TEXT, ColFormat TEXT);", cnn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Try
+            Using ce As New SqlCeConnection With {.ConnectionString = "Data Source=" & strFile}
+                ce.Open()
+                Dim cfg As New UecTextDataGridViewCell, sel As New UecTextDataGridViewCell
+                cfg.SetText("", uecText.eCmdType.ecCmdComboList)
+                cfg.ComboType = UecTextDataGridViewCell.comboInitType.ComboDBCFG
+                cfg.Tabella = "Voci"
+                cfg.CFGConnection = ce
+                cfg.ComboCFGGrid = "VOCI"
+                sel.SetInteger("0", uecText.eCmdType.ecCmdComboList)
+                sel.ComboType = UecTextDataGridViewCell.comboInitType.ComboSelect
+                sel.Tabella = "Vuota"
+                For Each c As UecTextDataGridViewCell In {cfg, sel}
+                    c.ValueMember = "ID"
+                    c.DBConnection = ce
+                Next
+                Dim g As UecDataGridView = GridOf(cfg, sel)
+                g(0, 0).Value = 2L
+                Using frm As Form = HostGrid(g, False)
+                    Assert.Equal("", g(0, 0).FormattedValue)
+                    Assert.Equal(GetType(Long), g(1, 0).ValueType)
+                    Snap(g)
+                End Using
+                ' A table read by an open reader cannot be dropped.
+                Using cmd As New SqlCeCommand("DROP TABLE GridCols; DROP TABLE Voci; DROP TABLE Vuota", ce)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End Using
+        Finally
+            SQLiteConnection.ClearAllPools()
+            File.Delete(strFile)
+        End Try
     End Sub
 
     <Fact>

@@ -310,8 +310,7 @@ Namespace UecGrid
                         Dim strDBDicField As String = String.Empty
                         ' Quotes in the grid name are doubled, so the name stays inside the SQL
                         ' string literal.
-                        If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.daoNormal Then
-                            objCFGDR.Read()
+                        If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.daoNormal AndAlso objCFGDR.Read() Then
                             strDBDicField = objCFGDR("Field")
                             ' Appending "" turns a DBNull Alias into an empty string before the
                             ' comparison.
@@ -321,7 +320,9 @@ Namespace UecGrid
                         End If
                         EcObjClose(objCFGDR)
 
-                        Do While objDR.Read
+                        ' Without a GridCols row for the grid there is no column to show, and the
+                        ' result stays empty.
+                        Do While strDBDicField.Length > 0 AndAlso objDR.Read
                             If value = objDR.Item(Me.ValueMember) Then
                                 strResult = objDR.Item(strDBDicField).ToString
                                 Exit Do
@@ -659,9 +660,9 @@ Namespace UecGrid
                                             Dim strDBDicField As String = String.Empty
                                             ' The display column is the Field of the first
                                             ' GridCols row for this grid, in Order sequence. A
-                                            ' non-empty Alias replaces it.
-                                            If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.daoNormal Then
-                                                objCFGDR.Read()
+                                            ' non-empty Alias replaces it. Without such a row
+                                            ' nothing is looked up.
+                                            If EcForwardOnly(objCFGDR, "SELECT * FROM GridCols WHERE Grid='" & Replace(Me.ComboCFGGrid, "'", "''") & "' ORDER BY [Order]", Me.CFGConnection, strCFGError) = eDataErr.daoNormal AndAlso objCFGDR.Read() Then
                                                 strDBDicField = objCFGDR("Field")
                                                 If objCFGDR("Alias") & "" <> "" Then
                                                     strDBDicField = objCFGDR("Alias")
@@ -669,7 +670,7 @@ Namespace UecGrid
                                             End If
                                             EcObjClose(objCFGDR)
 
-                                            Do While objDR.Read
+                                            Do While strDBDicField.Length > 0 AndAlso objDR.Read
                                                 If value = objDR.Item(Me.ValueMember) Then
                                                     objValueToShow = objDR.Item(strDBDicField)
                                                     Exit Do
@@ -875,8 +876,7 @@ Namespace UecGrid
                     End If
 
                     If strCmd.Length > 0 Then
-                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
-                            objDR.Read()
+                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal AndAlso objDR.Read() Then
                             objValueType = objDR.Item(Me.ValueMember).GetType()
                         Else
                             blnFound = False
@@ -903,8 +903,7 @@ Namespace UecGrid
                     End If
 
                     If strCmd.Length > 0 Then
-                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal Then
-                            objDR.Read()
+                        If EcForwardOnly(objDR, strCmd, Me.DBConnection, strError) = eDataErr.daoNormal AndAlso objDR.Read() Then
                             objValueType = objDR.Item(Me.ValueMember).GetType()
                         Else
                             blnFound = False
