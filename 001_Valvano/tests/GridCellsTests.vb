@@ -241,6 +241,25 @@ Public Class GridCellsTests
         End Using
     End Sub
 
+    ' In a plain DataGridView, which has no PaintOnlySelected, the spin and text cells paint their
+    ' values as in the project's own grid.
+    <Fact>
+    Public Sub SpinAndTextCellsPaintTheirValuesInAPlainGrid()
+        Dim dec As New UecTextDataGridViewCell
+        dec.SetDecimal("0.00")
+        Dim g As New DataGridView With {.AllowUserToAddRows = False}
+        g.Columns.Add(New DataGridViewColumn(New UecUpDownDataGridViewCell With {.DecimalPlaces = 2}) With {.Name = "c0", .Width = 100})
+        g.Columns.Add(New DataGridViewColumn(dec) With {.Name = "c1", .Width = 100})
+        g.Rows.Add(3.5D, 12.5)
+        Using frm As Form = HostGrid(g)
+            g.ClearSelection()
+            Dim bmp As Bitmap = Snap(g)
+            For i As Integer = 0 To 1
+                Assert.True(Count(bmp, g.GetCellDisplayRectangle(i, 0, False), AddressOf Dark) > 10)
+            Next
+        End Using
+    End Sub
+
     ' The shared spin control is disposed with the first grid's form; the one put in its place must
     ' paint without failing (it used to be an editing control with no grid, whose TextChanged threw).
     <Fact>

@@ -515,10 +515,10 @@ Namespace UecGrid
                 End If
 
                 ' The cell is drawn as an image of its editing control only when three things
-                ' hold. The grid paints every cell, or this cell is selected. The cell is not
-                ' read-only, or its command type is ReadOnly or PadLock. Gray-on-disable is off.
-                ' Otherwise the cell is drawn as plain grid text.
-                If (Not DirectCast(Me.DataGridView, UecDataGridView).PaintOnlySelected Or (DirectCast(Me.DataGridView, UecDataGridView).PaintOnlySelected And Me.Selected)) And (Not mblnReadOnly Or mintCommandType = uecText.eCmdType.ecCmdCommandReadOnly Or mintCommandType = uecText.eCmdType.ecCmdPadLock) And Not blmGrayOnDisable Then
+                ' hold. The grid paints every cell (a grid of another type always does), or this
+                ' cell is selected. The cell is not read-only, or its command type is ReadOnly or
+                ' PadLock. Gray-on-disable is off. Otherwise the cell is drawn as plain grid text.
+                If (TypeOf Me.DataGridView IsNot UecDataGridView OrElse Not DirectCast(Me.DataGridView, UecDataGridView).PaintOnlySelected OrElse Me.Selected) And (Not mblnReadOnly Or mintCommandType = uecText.eCmdType.ecCmdCommandReadOnly Or mintCommandType = uecText.eCmdType.ecCmdPadLock) And Not blmGrayOnDisable Then
                     ' The base paints the background and border with no text. The control image is
                     ' then drawn on top of it.
                     MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, String.Empty, errorText, cellStyle, advancedBorderStyle, paintParts)

@@ -258,9 +258,9 @@ Public Class UecUpDownDataGridViewCell
 
 
             ' The spin box is drawn only for editable cells that are not greyed. When
-            ' PaintOnlySelected is set, it is drawn only for the selected cell. Otherwise the
-            ' plain text cell is painted.
-            If (Not Me.ReadOnly) And ((CType(Me.DataGridView, UecDataGridView).PaintOnlySelected And Me.Selected) Or (Not (CType(Me.DataGridView, UecDataGridView).PaintOnlySelected))) And Not blnEnable Then
+            ' PaintOnlySelected is set, it is drawn only for the selected cell; a grid of another
+            ' type has no such setting. Otherwise the plain text cell is painted.
+            If (Not Me.ReadOnly) And (TypeOf Me.DataGridView IsNot UecDataGridView OrElse Not CType(Me.DataGridView, UecDataGridView).PaintOnlySelected OrElse Me.Selected) And Not blnEnable Then
 
 
                 ' The DataGridView is responsible for drawing DataGridViewCell contents. In order 
