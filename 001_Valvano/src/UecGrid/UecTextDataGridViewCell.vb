@@ -740,6 +740,7 @@ Namespace UecGrid
                         rectDestination = New Rectangle(cellCurrBounds.Location, cellCurrBounds.Size)
                         graphics.DrawImage(objBMP, rectDestination, objCellImageRect, GraphicsUnit.Pixel)
                     End If
+                    objBMP.Dispose()
                 Else
                     ' Gray-on-disable overrides the cell style, including the selection colours,
                     ' before the base paints text.

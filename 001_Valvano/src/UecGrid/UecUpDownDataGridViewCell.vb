@@ -322,6 +322,7 @@ Public Class UecUpDownDataGridViewCell
                     If EcBase.InstalledOS() = EcBase.eInstalledOS.Unix Then UecTextDataGridViewCell.DrawChildrenToBitmap(mobjPaintingNUD, bmp)
                     graphics.DrawImage(bmp, New Rectangle(drpRect.Location, drpRect.Size), drpPos, GraphicsUnit.Pixel)
                 End If
+                bmp.Dispose()
 
             Else
                 If blnEnable Then
