@@ -529,7 +529,9 @@ L1:     If ErrorCls("TableParag", Err) Then Resume
         Dim objGraph As Graphics = myPictureBox.CreateGraphics
         Dim hBitmap As IntPtr = objBitMap.GetHbitmap
         GetDIBits(objGraph.GetHdc, hBitmap, 0, objBitMap.Height, handle.AddrOfPinnedObject, mobjBMI, 0)
-        objGraph.ReleaseHdc() : objGraph.Dispose() : DeleteObject(hBitmap)
+        objGraph.ReleaseHdc()
+        objGraph.Dispose()
+        DeleteObject(hBitmap)
         handle.Free()
         myPictureBox.Dispose()
         strRtf1 = "{\pict\dibitmap0" & _
