@@ -301,9 +301,8 @@ Partial Public Class EcBindingList(Of T)
         MyBase.EndNew(vintIndex)
 
         'Evento da invocare senza filtri
-        If vintIndex > 0 Then
-            ' Only an index above 0 reaches here, so a new row committed at position 0 raises no
-            ' AfterUpdate. The sender is the committed item.
+        If vintIndex >= 0 Then
+            ' The sender is the committed item.
             Dim objArgs As New EventArgs
             RaiseEvent AfterUpdate(Items(vintIndex), objArgs)
         End If

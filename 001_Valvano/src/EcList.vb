@@ -244,11 +244,11 @@ Public Class EcList(Of T)
     End Sub
 
     ''' <summary>
-    ''' Only indexes above 0 raise AfterUpdate; committing a new row at index 0 raises nothing.
+    ''' Committing a new row raises AfterUpdate, at index 0 too.
     ''' </summary>
     Public Overrides Sub EndNew(ByVal vintIndex As Integer)
         MyBase.EndNew(vintIndex) 'Mette null prop vuota
-        If vintIndex > 0 Then
+        If vintIndex >= 0 Then
             Dim e As New System.EventArgs
             RaiseEvent AfterUpdate(Me.Items(vintIndex), e)
         End If

@@ -150,6 +150,22 @@ Public Class ListsTests
         Assert.Equal("e,c,b,a,d", Names(objList.RemovedItems))
     End Sub
 
+    <Fact>
+    Public Sub NewRowCommittedAtTheTopRaisesAfterUpdate()
+        Dim objUpdated As New List(Of Object)
+        Dim objBindingList As New EcBindingList(Of Part)
+        AddHandler objBindingList.AfterUpdate, Sub(sender, e) objUpdated.Add(sender)
+        Dim objList As New EcList(Of Part)
+        AddHandler objList.AfterUpdate, Sub(objItem, e) objUpdated.Add(objItem)
+        For Each objEmpty As IBindingList In {objBindingList, objList}
+            Dim cm = CType(New BindingContext().Item(objEmpty), CurrencyManager)
+            cm.AddNew()
+            cm.EndCurrentEdit()
+            Assert.Same(objEmpty(0), objUpdated.Last)
+        Next
+        Assert.Equal(2, objUpdated.Count)
+    End Sub
+
     <Theory, InlineData("EcBindingList"), InlineData("EcList")>
     Public Sub SortWithMissingValuesPutsThemFirst(ByVal vstrKind As String)
         Dim objList As IBindingListView = NewList(vstrKind)
