@@ -683,7 +683,7 @@ L0:     If ErrorCls("RtfPicture", Err) Then Resume
         ElseIf (imgWidthInches <= vdblMaxWidthInches) And (imgHeightInches > vdblMaxHeightInches) Then
             imgHeight = Math.Round(vdblMaxHeightInches * vbmpImg.Height / imgHeightInches)
             imgWidth = Math.Round(vdblMaxHeightInches * vbmpImg.Width / imgHeightInches)
-        ElseIf (imgWidthInches - vdblMaxWidthInches > imgHeightInches - vdblMaxHeightInches) Then
+        ElseIf (imgWidthInches / vdblMaxWidthInches > imgHeightInches / vdblMaxHeightInches) Then
             imgWidth = Math.Round(vdblMaxWidthInches * vbmpImg.Width / imgWidthInches)
             imgHeight = Math.Round(vdblMaxWidthInches * vbmpImg.Height / imgWidthInches)
         Else

@@ -85,6 +85,10 @@ Public Class RtfDbTests
             Assert.Equal(3, Count(s, "\pngblip"))
             ' The layout's 240 x 300 twips are 16 x 20 pixels at 96 dpi.
             Assert.Equal(3, Count(s, "\picscalex100\picscaley125"))
+            ' 10 x 2 in into a 5 x 0.5 in box: the height overflows most, so both sides take 25%.
+            Dim bmpWide As New Bitmap(1000, 200)
+            bmpWide.SetResolution(100, 100)
+            Assert.Contains("\picscalex25\picscaley25", rtf.RtfPicturePNG(bmpWide, 5, 0.5))
             For Each strVal In {"Caldaia", "Radiatore", "Pompa", "1200,50", "80,00", "300,00", "Nord", "Sud", "Elenco \{lavori\}", "Fine elenco"}
                 Assert.Equal(1, Count(s, strVal))
             Next
