@@ -1206,11 +1206,15 @@ Public Class uecText
                 Dim rs As Data.Common.DbDataReader = Nothing
                 Dim sError As String = ""
                 'only one dataProvide
-                If DaoObj.EcForwardOnly(rsConf, "SELECT * FROM GridCols " & _
+                ' With a data connection alone, as the getter, the display column is the first of
+                ' CfgCols; else it is the first GridCols row, whose Alias replaces Field when set.
+                If (Me.mudtCbo.ConConf Is Nothing AndAlso Me.mudtCbo.ConDati IsNot Nothing) OrElse DaoObj.EcForwardOnly(rsConf, "SELECT * FROM GridCols " & _
                 "WHERE Grid='" & Replace(Me.mudtCbo.Grid, "'", "''") & "' " & _
                 "ORDER BY [Order]", Me.mudtCbo.ConConf, sError) = eDataErr.daoNormal Then
 
-                    If rsConf.Read() Then
+                    If rsConf Is Nothing OrElse rsConf.Read() Then
+                        Dim strCol As String = If(rsConf Is Nothing, Me.mudtCbo.CfgCols(0).Field, rsConf("Field").ToString)
+                        If rsConf IsNot Nothing AndAlso rsConf("Alias") & "" <> "" Then strCol = rsConf("Alias")
                         'Stesso codice della getObjectValue ma in set
                         If Me.ComboSql IsNot Nothing Then
                             ' ComboSql is upper-cased and cut before " ORDER BY ", then filtered
@@ -1247,7 +1251,7 @@ Public Class uecText
                         ' When the query finds no row or fails, the text is cleared.
                         If DaoObj.EcForwardOnly(rs, sFrom, Me.mudtCbo.ConDati, sError) = eDataErr.daoNormal Then
                             If rs.Read Then
-                                Me.Text = rs(rsConf("Field").ToString) & ""
+                                Me.Text = rs(strCol) & ""
                             Else
                                 Me.Text = ""
                             End If
@@ -1647,13 +1651,12 @@ Public Class uecText
     Public Sub ComboLostFocus(ByVal vstrSql As String)
         Dim rs As Data.Common.DbDataReader = Nothing
         ' Runs the given SQL on the data connection and copies its first row into the bound
-        ' controls by column name. A failed query blanks them.
+        ' controls by column name. A failed query, or one with no row, blanks them.
         If Me.mudtCbo.Bound.Count > 0 Then
             Dim strErr As String = String.Empty
             Dim Sql As String = vstrSql
             Dim bound As tBound
-            If DaoObj.EcForwardOnly(rs, Sql, Me.mudtCbo.ConDati, strErr) = eDataErr.daoNormal Then
-                rs.Read()
+            If DaoObj.EcForwardOnly(rs, Sql, Me.mudtCbo.ConDati, strErr) = eDataErr.daoNormal AndAlso rs.Read() Then
                 For Each bound In Me.mudtCbo.Bound
                     bound.Ctrl.Text = rs(bound.ColName)
                 Next
