@@ -188,6 +188,7 @@ Public Class UecTextTests
             For Each strSql In {"CREATE TABLE GridCols (Grid TEXT, [Order] INTEGER, [Table] TEXT, Field TEXT, Alias TEXT, Width INTEGER, Visible INTEGER, Caption TEXT, ColType TEXT, ColFormat TEXT)",
                                 "INSERT INTO GridCols VALUES ('cboMat', 1, 'Mat', 'Nome', '', 120, 1, 'Materiale', 'T', '')",
                                 "INSERT INTO GridCols VALUES ('cboMat', 2, 'Mat', 'Lambda', '', 60, 1, 'W/mK', 'N', '0.00')",
+                                "INSERT INTO GridCols VALUES ('cboAlias', 1, 'Mat', 'Nome', 'Materiale', 120, 1, 'Materiale', 'T', '')",
                                 "CREATE TABLE Mat (ID INTEGER, Nome TEXT, Lambda REAL)",
                                 "INSERT INTO Mat VALUES (7, 'Laterizio', 0.3)", "INSERT INTO Mat VALUES (8, 'Sughero', 0.045)"}
                 Assert.Equal("", DaoObj.EcSqlExec(con, strSql, 0))
@@ -208,6 +209,18 @@ Public Class UecTextTests
                 CallPriv(lvw, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
                 Assert.Equal("Laterizio", uSql.Text)
                 Assert.Equal(7L, uSql.SelectedValue)
+                ' A GridCols Alias names the column; a tCols array with a data connection alone.
+                Dim uAlias As New uecText With {.ControlType = uecText.eTxtType.ecTxtText}
+                uAlias.ComboInit("cboAlias", con, "SELECT ID, Nome AS Materiale FROM Mat", 5S, con, "ID")
+                uAlias.SelectedValue = 8
+                Assert.Equal("Sughero", uAlias.Text)
+                Dim cols(0) As EcCtl.tCols
+                cols(0).Field = "Nome" : cols(0).Visible = 1 : cols(0).Width = 100 : cols(0).ColType = "T"
+                Dim uCols As New uecText With {.ControlType = uecText.eTxtType.ecTxtText}
+                uCols.ComboInit(cols, "SELECT * FROM Mat", con, "ID")
+                uCols.SelectedValue = 8
+                Assert.Equal("Sughero", uCols.Text)
+                Assert.Equal(8L, uCols.SelectedValue)
 
                 uK.DroppedDown = True
                 Assert.True(uK.DroppedDown)
