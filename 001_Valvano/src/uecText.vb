@@ -1147,9 +1147,9 @@ Public Class uecText
                                                 "WHERE Grid='" & Replace(Me.mudtCbo.Grid, "'", "''") & "' " & _
                                                 "ORDER BY [Order]", _
                                                 Me.mudtCbo.ConConf, _
-                                                sError2) = eDataErr.daoNormal Then
-                            ' Only the first configuration row is read.
-                            rsConf.Read()
+                                                sError2) = eDataErr.daoNormal AndAlso rsConf.Read() Then
+                            ' Only the first configuration row is read. Without one, nothing is
+                            ' looked up.
                             strCol = rsConf("Field")
 
                             If rsConf("Alias") & "" <> "" Then
@@ -1157,7 +1157,7 @@ Public Class uecText
                             End If
                         End If
                         Call DaoObj.EcObjClose(rsConf)
-                        Do While rsCombo.Read
+                        Do While strCol.Length > 0 AndAlso rsCombo.Read
                             If Not IsDBNull(rsCombo(strCol)) AndAlso Me.Text = rsCombo(strCol) Then
                                 objRet = rsCombo(Me.mudtCbo.ValueMember)
                                 Exit Do

@@ -214,6 +214,9 @@ Public Class UecTextTests
                 uAlias.ComboInit("cboAlias", con, "SELECT ID, Nome AS Materiale FROM Mat", 5S, con, "ID")
                 uAlias.SelectedValue = 8
                 Assert.Equal("Sughero", uAlias.Text)
+                Dim uNone As New uecText With {.ControlType = uecText.eTxtType.ecTxtText, .Text = "Sughero"}
+                uNone.ComboInit("cboNone", con, "SELECT * FROM Mat", 5S, con, "ID")
+                Assert.Null(uNone.SelectedValue)
                 Dim cols(0) As EcCtl.tCols
                 cols(0).Field = "Nome" : cols(0).Visible = 1 : cols(0).Width = 100 : cols(0).ColType = "T"
                 Dim uCols As New uecText With {.ControlType = uecText.eTxtType.ecTxtText}
