@@ -1658,7 +1658,7 @@ Public Class uecText
             Dim bound As tBound
             If DaoObj.EcForwardOnly(rs, Sql, Me.mudtCbo.ConDati, strErr) = eDataErr.daoNormal AndAlso rs.Read() Then
                 For Each bound In Me.mudtCbo.Bound
-                    bound.Ctrl.Text = rs(bound.ColName)
+                    bound.Ctrl.Text = rs(bound.ColName) & ""
                 Next
             Else
                 For Each bound In Me.mudtCbo.Bound

@@ -224,6 +224,11 @@ Public Class UecTextTests
                 uCols.SelectedValue = 8
                 Assert.Equal("Sughero", uCols.Text)
                 Assert.Equal(8L, uCols.SelectedValue)
+                ' A bound control takes an empty text for a null column.
+                Dim txtLambda As New TextBox With {.Text = "x"}
+                uSql.ComboAddBound(txtLambda, "Lambda")
+                uSql.ComboLostFocus("SELECT NULL AS Lambda")
+                Assert.Equal("", txtLambda.Text)
 
                 uK.DroppedDown = True
                 Assert.True(uK.DroppedDown)
