@@ -209,7 +209,8 @@ Public Class UecTextTests
                 CallPriv(lvw, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
                 Assert.Equal("Laterizio", uSql.Text)
                 Assert.Equal(7L, uSql.SelectedValue)
-                ' A GridCols Alias names the column; a tCols array with a data connection alone.
+                ' A GridCols Alias names the column, a grid without GridCols rows looks nothing up, and a
+                ' tCols array works on a data connection alone.
                 Dim uAlias As New uecText With {.ControlType = uecText.eTxtType.ecTxtText}
                 uAlias.ComboInit("cboAlias", con, "SELECT ID, Nome AS Materiale FROM Mat", 5S, con, "ID")
                 uAlias.SelectedValue = 8
